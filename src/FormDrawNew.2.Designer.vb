@@ -1,0 +1,55 @@
+Partial Class FormDrawNew
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Button_Close As System.Windows.Forms.Button
+    Friend WithEvents Button_Max As System.Windows.Forms.Button
+    Friend WithEvents Button_Min As System.Windows.Forms.Button
+    Friend WithEvents PictureBox_Plot As System.Windows.Forms.PictureBox
+    Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents 背景ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 内景ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 外景ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 内外景ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 透明背景ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 保存ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 标题ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 文本ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 字体ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 横轴ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 左纵轴ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 右纵轴ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 名称ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 字体ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 刻度ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 间距ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 最小值ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 最大值ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 刻度值ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 位置ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 名称ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 字体ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 刻度ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 间距ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 最小值ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 最大值ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 刻度值ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 位置ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 名称ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 字体ToolStripMenuItem3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 刻度ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 间距ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 最小值ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 最大值ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 刻度值ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 位置ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 相对于左纵轴ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 相对于右纵轴ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 网格ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 网格ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 网格ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 刻度线条数ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+End Class

@@ -1,0 +1,54 @@
+Partial Class FormPlotData
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents 颜色取值ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 取值区域ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 取值间隔ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 颜色拾取ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 获取数据ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 起点ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 终点ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 重置ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents Label_Color As System.Windows.Forms.Label
+    Friend WithEvents ToolStripMenuItem14 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem15 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Button_Paste As System.Windows.Forms.Button
+    Friend WithEvents ToolStripMenuItem16 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem19 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Panel_Left As System.Windows.Forms.Panel
+    Friend WithEvents Panel_Down As System.Windows.Forms.Panel
+    Friend WithEvents 绘制ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 颜色ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 线宽ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 到IDToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 间隔ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 设置ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem20 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem21 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem18 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 折线ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 执行ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 二值图ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 二值图分隔值ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RadioButton_Mouse As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton_SelectID As System.Windows.Forms.RadioButton
+    Friend WithEvents CheckBox_Draw As System.Windows.Forms.CheckBox
+    Friend WithEvents ToolStripMenuItem12 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem17 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 亮度权重ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 色调权重ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 饱和度权重ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 导入数据ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 间隔值ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 范围值ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem22 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 颜色ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 线宽ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 据点ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 隐藏ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 颜色ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 大小ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 开启ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 跟随鼠标ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+End Class
