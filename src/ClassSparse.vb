@@ -816,7 +816,7 @@ Next_Loop2:
             Alfa = Pei1 / Pei0
             '求新的Pi
             For is_ = 0 To n
-                P1(is_) = Qr(is_) - Alfa * P1(is_)
+                P1(is_) = Qr(is_) + Alfa * P1(is_)
 
             Next
             Mul(P1, t1)

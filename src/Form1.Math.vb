@@ -1,7 +1,6 @@
 Partial Public Class FormNumber
     Inherits System.Windows.Forms.Form
 
-    Public ApplicationDirectoryName As String
     ''' <summary>
     ''' Rewrites min( and max( calls to two-argument Double helpers appended after the code, unless
     ''' the code declares its own. Because the helpers are appended, the code must end where a new
@@ -45,10 +44,6 @@ Partial Public Class FormNumber
 
         Return ret
     End Function
-    Public Math1() As Matrix
-    Public SymsMath(,) As String
-    Public Run_Function As ClassMatrix
-    Public Names() As String
     ''' <summary>
     ''' Loads the digit text from Calculator\&lt;Filename&gt;.s beside the executable into symbol
     ''' name_. When n is given, only the first n+2 characters are kept; n must be at least 1 and n+2

@@ -6,7 +6,6 @@ Imports Microsoft.Win32
 Partial Public Class FormNumber
     Inherits System.Windows.Forms.Form
 
-    Public ArrowTop As Integer
 
     '处理矩阵. 归一化
     Private Sub Eye2(ByVal A(,) As Double, ByRef Ret(,) As Double, ByVal m As Integer)

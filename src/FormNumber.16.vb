@@ -742,8 +742,6 @@ Lab1:
             Tool_Plugin.Visible = False
         End If
     End Sub
-    Public PluralZero As Double, MatrixZero As Double
-    Public PluralZeroIsOpen As Boolean, MatrixZeroIsOpen As Boolean
     Private Sub GetInfo(ByVal f As String)
         Dim r As Regex
         ' Reads a value written as [plural=...] anywhere in the text, in any letter case. The

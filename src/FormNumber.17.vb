@@ -458,7 +458,6 @@ jiemian:
         Return ret
     End Function
     '弹出菜单
-    Dim PopLength, PopStart As Integer
     Private Sub PopUpSk(ByRef RichTextBox_obj As RichTextBox)
         Try
             ' While this sub or the list handler is changing the text, calls are ignored, so the

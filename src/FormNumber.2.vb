@@ -3,20 +3,7 @@ Imports System.Text.RegularExpressions
 Partial Public Class FormNumber
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents ContextMenuStrip11 As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents ContextMenuStrip13 As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents 在线科学计算ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem3 As System.Windows.Forms.ToolStripMenuItem
 
-    Public TempFileNumber As Integer
-    Public HighlightF As Color
-    Public HighlightN As Color
-    Public MatrixBack As Color
-    Public PluralBack As Color
-    Public History, HistoryPlural As String
-    Public RunCodeFunction As String
-    Public CloseTime As String
-    Public LoadOrCloseTime As Integer
     Private Sub LoadInformation(ByRef IsClose As Boolean)
         Dim Reg As New Regex("(?<=fontsize:)\d+")
         Dim PPath As String, ProgramInfo As String
@@ -386,7 +373,6 @@ Partial Public Class FormNumber
     End Sub
 
 
-    Public IntegralCode As String, IntegralCodeReturn As String, IntergalIndex As Short
     Public Function IntegralFunctionReplace(ByVal temp As System.Text.RegularExpressions.Match) As String
         Dim tem1 As String = temp.Value
         ' Keeps characters 10 through Length-1, dropping a 9-character prefix and the last
@@ -477,8 +463,6 @@ Partial Public Class FormNumber
         End If
         Return Str
     End Function
-    Public Reg_Integral_0 As Regex
-    Private Reg_Integral_4, Reg_Integral_8 As Regex, Reg_Integral_2 As Regex
     Public Function IntergalArry(ByVal f As String) As String()
         f = Me.RegReplace(f, ",{2,}", ",")
         If f.EndsWith(",") = True Then
@@ -495,7 +479,6 @@ Partial Public Class FormNumber
         Next
         Return Str
     End Function
-    Private FunctinoNameVar As String
     ''' <summary>
     ''' f is changed by reference. When the file has a Public/Private declaration, f becomes
     ''' "name(args)" and the file text is returned. When it has none, f becomes the file text and ""

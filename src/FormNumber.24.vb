@@ -6,11 +6,9 @@ Partial Public Class FormNumber
     '-----计算函数类
     '定义为点
     '按住鼠标或在移动
-    Dim OldCursor As Windows.Forms.Cursor
     ''' <summary>
     ''' The screen position where the last resize step was applied.
     ''' </summary>
-    Dim CursorPoint As Point
     Public Sub Matrix_AddSubMulDiv(ByVal var1 As String, ByVal var2 As String, ByRef Name_ As String, ByRef Type_ As Integer)
 
         Dim i As Integer, j As Integer, K1(0, 0) As Double

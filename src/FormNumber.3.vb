@@ -4,9 +4,7 @@ Partial Public Class FormNumber
     Inherits System.Windows.Forms.Form
 
     Private IsUseCov As Boolean '输入资料时只考虑半角的数学符号
-    Private CodePath As String '保存源代码内容到此文件路径下,监理禁用或文件或路径不存在
 
-    Public Ans As String '用什么代替ano关键字
 
     Public Sub CloseForm(ByRef Obj As Form, ByRef MinW As Integer, ByRef MinH As Integer) '窗体关闭时的动态效果
         If LoadOrCloseTime <= 100 Then Exit Sub '时间必需大于100毫秒才开始动画

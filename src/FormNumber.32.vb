@@ -4,9 +4,6 @@ Imports System.Text.RegularExpressions
 Partial Public Class FormNumber
     Inherits System.Windows.Forms.Form
 
-    Private Reg_Judge_IsOK As Regex
-    Private Reg_IfLoop As Regex
-    Private Reg_Judge As Regex
 
     Private Sub FourierSeriesFit(ByVal x0 As String, ByVal y0 As String, ByVal times As String, ByVal np As String, ByVal name_ As String)
         '傅里叶级数拟合

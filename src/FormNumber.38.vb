@@ -5,7 +5,6 @@ Imports System.Text.RegularExpressions
 Partial Public Class FormNumber
     Inherits Form
 
-    Public CloseTimeLength As Long
 
     ''' <summary>
     ''' Type_ "0" expands a sum and "1" a product of f over the index range; any other Type_ leaves

@@ -2,7 +2,6 @@ Imports System.Text.RegularExpressions
 Partial Public Class FormNumber
     Inherits System.Windows.Forms.Form
 
-    Dim IsRunMulComment As Boolean     '是否处于注释状态
 
     ''' <summary>
     ''' Handles input of the form name="expression". The quoted text is stored as a symbolic

@@ -3,13 +3,7 @@ Imports System.Text.RegularExpressions
 Partial Public Class FormNumber
     Inherits System.Windows.Forms.Form
 
-    Dim Reg_IsExpress As Regex
 
-    Private MouseLeftDown As Boolean
-    Private CtrlDown As Boolean
-    Dim MouseLocation As Point
-    Dim MeLocation As Point
-    Dim MoveCursor As Cursor
 
     Public Sub RichTextBox_math1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         Dim i As Integer

@@ -6,7 +6,6 @@ Partial Public Class FormNumber
     Inherits System.Windows.Forms.Form
 
     '本软件所在的目录
-    Private Matlab As Object
 
     Private Sub SinIntOrCosInt(ByVal a As String, ByVal b As String, ByVal name_ As String, ByVal IsType As Integer)
         '计算正弦、余弦和指数函数积分

@@ -98,13 +98,6 @@ Partial Public Class FormNumber
     Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
 
     Public ObjForma As Form
-#If D_UseCov Then
-    ''' <summary>
-    ''' This field exists only while D_UseCov is defined, so any code using it must sit inside the
-    ''' same #If.
-    ''' </summary>
-    Dim IsUseCov As Boolean
-#End If
 
 #Region "定义及读取用户文件"
     Public TempFileNumber As Integer = 128

@@ -1,15 +1,7 @@
 Partial Public Class FormNumber
     Inherits System.Windows.Forms.Form
 
-    Public ObjForma As Form
-    Public HighlightC As Color
-    Public IsHighlightF As Boolean
-    Private IsDispConstant As Boolean
-    Private FunctionPlurlName As String
 
-    Friend WithEvents Tool_Plugin As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents RichTextBox_math1 As System.Windows.Forms.RichTextBox
-    Friend WithEvents RichTextBox_express As System.Windows.Forms.RichTextBox
 
     Private Sub 显示全部变量ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim i As Integer, j As Integer, k As Integer
@@ -102,7 +94,6 @@ Partial Public Class FormNumber
         PopIsTrue = False
     End Sub
 
-    Dim PopIsTrue As Boolean
     Private Sub 显示全部变量ToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim i As Integer
         Dim stra As String
@@ -155,7 +146,6 @@ Partial Public Class FormNumber
         RichTextBox_express.AppendText(vbNewLine)
     End Sub
 
-    Public PluralRunData() As Plural
 
     Private Sub SaveData(ByVal par() As String) '保存数据
         Dim strName As String, i As Integer = par.Length - 1
