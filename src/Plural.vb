@@ -60,4 +60,45 @@ Partial Public Class Plural
     Public Shared Widening Operator CType(ByVal x As Double) As Plural
         Return New Plural(x, 0)
     End Operator
+
+    '复数的模
+    Private Shared Function Abs(ByVal z As Plural) As Double
+        Dim a As Double = Math.Abs(z.Real), b As Double = Math.Abs(z.Imag)
+        If a < b Then
+            Dim t As Double = a : a = b : b = t
+        End If
+        If a = 0 Then Return 0
+        b /= a
+        Return a * Math.Sqrt(1 + b * b)
+    End Function
+
+    'e^z
+    Public Function PluralExp(ByVal z As Plural) As Plural
+        Dim r As Double = Math.Exp(z.Real)
+        If z.Imag = 0 Then Return New Plural(r, 0)
+        Return New Plural(r * Math.Cos(z.Imag), r * Math.Sin(z.Imag))
+    End Function
+
+    '主值对数 ln|z| + i arg z
+    Public Function PluralLog(ByVal z As Plural) As Plural
+        Return New Plural(Math.Log(Abs(z)), Math.Atan2(z.Imag, z.Real))
+    End Function
+
+    '主值平方根，实部非负
+    Public Function PluralSqrt(ByVal z As Plural) As Plural
+        Dim r As Double = Abs(z)
+        If r = 0 Then Return New Plural(0, 0)
+        Dim t As Double = Math.Sqrt((r + Math.Abs(z.Real)) / 2)
+        If z.Real >= 0 Then Return New Plural(t, z.Imag / (2 * t))
+        If z.Imag < 0 Then t = -t
+        Return New Plural(z.Imag / (2 * t), t)
+    End Function
+
+    Public Function PluralSin(ByVal z As Plural) As Plural
+        Return New Plural(Math.Sin(z.Real) * Math.Cosh(z.Imag), Math.Cos(z.Real) * Math.Sinh(z.Imag))
+    End Function
+
+    Public Function PluralCos(ByVal z As Plural) As Plural
+        Return New Plural(Math.Cos(z.Real) * Math.Cosh(z.Imag), -Math.Sin(z.Real) * Math.Sinh(z.Imag))
+    End Function
 End Class
