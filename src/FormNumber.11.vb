@@ -662,7 +662,7 @@ Partial Public Class FormNumber
 			Return
 		End Try
 
-		max_min = Max_Min(Math1(nIndex).K1, Math1(nIndex).m, m, IsMax)
+		max_min = Me.Max_Min(Math1(nIndex).K1, Math1(nIndex).m, m, IsMax)
 
 
 		' Names(0) receives the value as a 1×1 matrix.

@@ -328,7 +328,7 @@ Partial Public Class FormNumber
     End Function
 
 
-    Public Sub RichTextBox_express_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Public Sub RichTextBox_express_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles RichTextBox_express.KeyDown
         If e.KeyValue = 13 Then '输入enter
             If RichTextBox_express.Lines.Count = 0 Then Exit Sub
             ' Only the last line is evaluated. Spaces and tabs are removed, the text is
@@ -650,7 +650,7 @@ SetSelection:
         replacePi = "3.14159265358979"
     End Function
 
-    Private Sub 粘贴ToolStripMenuItem12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 粘贴ToolStripMenuItem12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 粘贴ToolStripMenuItem12.Click
         Paste_Rixh(RichTextBox_express, Clipboard.GetText, True)
     End Sub
 
@@ -735,11 +735,11 @@ SetSelection:
 
     End Sub
 
-    Private Sub 复制ToolStripMenuItem12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 复制ToolStripMenuItem12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 复制ToolStripMenuItem12.Click
         RichTextBox_express.Copy()
     End Sub
 
-    Private Sub 剪切ToolStripMenuItem12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 剪切ToolStripMenuItem12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 剪切ToolStripMenuItem12.Click
         RichTextBox_express.Cut()
     End Sub
 

@@ -3,15 +3,15 @@ Partial Public Class FormNumber
 
     '帮助函数内部使用的根据某一名称弹出列表的变量
 
-    Private Sub 全选ToolStripMenuItem12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 全选ToolStripMenuItem12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 全选ToolStripMenuItem12.Click
         RichTextBox_express.SelectAll()
     End Sub
 
-    Private Sub 清空ToolStripMenuItem12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 清空ToolStripMenuItem12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 清空ToolStripMenuItem12.Click
         RichTextBox_express.Clear()
     End Sub
 
-    Private Sub RichTextBox_express_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) '矩阵式改变时触发
+    Private Sub RichTextBox_express_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RichTextBox_express.TextChanged '矩阵式改变时触发
         '处理箭头位置
         Label_Jiantou.Top = RichTextBox_express.GetPositionFromCharIndex(RichTextBox_express.TextLength).Y + ArrowTop
         ' Keeps the arrow label from sitting above RichTextBox3.
@@ -25,7 +25,7 @@ Partial Public Class FormNumber
     End Sub
 
 
-    Private Sub RichTextBox_math1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RichTextBox_math1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RichTextBox_math1.TextChanged
         '处理箭头位置
         Label_Jiantou.Top = RichTextBox_math1.GetPositionFromCharIndex(RichTextBox_math1.TextLength).Y + ArrowTop
         If Label_Jiantou.Top < RichTextBox3.Top Then Label_Jiantou.Top = RichTextBox3.Top
@@ -35,7 +35,7 @@ Partial Public Class FormNumber
         PopIsTrue = False   '表示不允许弹出
     End Sub
 
-    Private Sub ToolStripMenuItem9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem9.Click
         FormFind.Text = "查找"
         FormFind.findTxe = RichTextBox_math1.SelectedText
         FormFind.rich = RichTextBox_math1
@@ -51,7 +51,7 @@ Partial Public Class FormNumber
         FormFind.Show()
     End Sub
 
-    Private Sub ToolStripMenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem10.Click
         Dim cmdName As String
         cmdName = StrConvSK(RichTextBox_math1.SelectedText.ToLower.Replace(" ", "")) '进行简写转换
         ' Names in FunctinoNameVar are delimited by "|", so wrapping the selection in bars matches

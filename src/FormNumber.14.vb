@@ -474,7 +474,7 @@ Partial Public Class FormNumber
         End If
     End Sub
 
-    Private Sub ToolStripMenuItem6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem6.Click
         MessageBox.Show(RichTextBox_math1.SelectionLength.ToString, "选区文本长度", MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
 

@@ -227,7 +227,7 @@ L2:
         DispContant(point_)
     End Sub
 
-    Private Sub WolframToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub WolframToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles WolframToolStripMenuItem.Click, MathWorldToolStripMenuItem.Click
         Try
             System.Diagnostics.Process.Start("http://mathworld.wolfram.com/")
         Catch ex As Exception
@@ -344,7 +344,7 @@ l2:
         frm.Number = True
         frm.Show()
     End Sub
-    Private Sub 关于本程序ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 关于本程序ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 关于本程序ToolStripMenuItem.Click, 关于本程序ToolStripMenuItem1.Click
         If FormDescription.Visible Then
             FormDescription.TopMost = TopMost
             FormDescription.TopLevel = True

@@ -768,7 +768,7 @@ Lab1:
         End If
     End Sub
 
-    Private Sub 清空全部变量ToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 清空全部变量ToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 清空全部变量ToolStripMenuItem1.Click
         ' Clearing leaves an empty symbol table of two rows by one column and a single 1x1 zero
         ' matrix named "ans".
         SymsMath = New String(1, 0) {}

@@ -749,14 +749,14 @@ jiemian:
 			End If
 		End If
 	End Sub
-	Private Sub ContextMenuStrip13_Opening(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs)
+	Private Sub ContextMenuStrip13_Opening(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ContextMenuStrip13.Opening
 		ListBox2.Hide()
 	End Sub
 
-	Private Sub ContextMenuStrip11_Opening(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs)
+	Private Sub ContextMenuStrip11_Opening(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ContextMenuStrip11.Opening
 		ListBox1.Hide()
 	End Sub
-	Private Sub RichTextBox_express_VScroll(ByVal sender As System.Object, ByVal e As System.EventArgs)
+	Private Sub RichTextBox_express_VScroll(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RichTextBox_express.VScroll
 		' The arrow follows the last character of RichTextBox_express but never goes above
 		' RichTextBox3.
 		Label_Jiantou.Top = RichTextBox_express.GetPositionFromCharIndex(RichTextBox_express.TextLength).Y + ArrowTop

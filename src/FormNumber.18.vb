@@ -1,7 +1,7 @@
 Partial Public Class FormNumber
     Inherits System.Windows.Forms.Form
 
-    Private Sub RichTextBox_math1_VScroll(sender As Object, e As EventArgs)
+    Private Sub RichTextBox_math1_VScroll(sender As Object, e As EventArgs) Handles RichTextBox_math1.VScroll
         ' The arrow follows the end of the text, shifted by ArrowTop, so it moves with the last
         ' line as the box scrolls.
         Label_Jiantou.Top = RichTextBox_math1.GetPositionFromCharIndex(RichTextBox_math1.TextLength).Y + ArrowTop

@@ -89,7 +89,7 @@ Partial Public Class FormNumber
             显示矩阵(k1, Math1(IndexA).m, IndexA)
         End If
     End Sub
-    Private Sub RichTextBox_math1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkClickedEventArgs)
+    Private Sub RichTextBox_math1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkClickedEventArgs) Handles RichTextBox_math1.LinkClicked
         System.Diagnostics.Process.Start(e.LinkText)
     End Sub
 #End Region

@@ -607,11 +607,11 @@ Partial Public Class FormNumber
     End Sub
 
 
-    Private Sub RichTextBox_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub RichTextBox_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles RichTextBox_math1.MouseLeave, RichTextBox_express.MouseLeave
         '鼠标移出控件
         Me.Cursor = Cursors.Default
     End Sub
-    Private Sub RichTextBox_MouseMove(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub RichTextBox_MouseMove(ByVal sender As Object, ByVal e As System.EventArgs) Handles RichTextBox_math1.MouseMove, RichTextBox_express.MouseMove
         '鼠标移动
         Dim K1, K2 As Integer
         ' Ctrl plus a left drag moves the window by the cursor's travel since the button was
@@ -654,7 +654,7 @@ Partial Public Class FormNumber
             End If
         End If
     End Sub
-    Private Sub RichTextBox_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub RichTextBox_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles RichTextBox_math1.MouseDown, RichTextBox_express.MouseDown
         '鼠标按下
         If Me.Cursor = Cursors.SizeAll Then
             ' The press picks the resize direction, side to side in the right band and up and down
@@ -686,7 +686,7 @@ Partial Public Class FormNumber
         End If
 
     End Sub
-    Private Sub RichTextBox_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub RichTextBox_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles RichTextBox_math1.MouseUp, RichTextBox_express.MouseUp
         If MouseLeftDown And CtrlDown Then
             Me.Cursor = MoveCursor
         ElseIf (Me.Cursor = Cursors.SizeNS) Or (Me.Cursor = Cursors.SizeWE) Then

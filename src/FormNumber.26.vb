@@ -905,7 +905,7 @@ Partial Public Class FormNumber
         显示矩阵(z1, myM, i)
     End Sub
 
-    Private Sub 导入ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub 导入ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles 导入ToolStripMenuItem.Click
         Dim Adim() As String
         ReDim Adim(0)
         ' IsMatrix is True here and False in the handler below; both accept .Stream and .Txt
@@ -913,7 +913,7 @@ Partial Public Class FormNumber
         ImportData(Adim, True, "*.Stream;*.Txt|*.Stream;*.Txt")
     End Sub
 
-    Private Sub 导入ToolStripMenuItem1_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub 导入ToolStripMenuItem1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles 导入ToolStripMenuItem1.Click
         Dim Adim() As String
         ReDim Adim(0)
         ImportData(Adim, False, "*.Stream;*.Txt|*.Stream;*.Txt")

@@ -93,19 +93,19 @@ Partial Public Class FormNumber
                     End If
                 Else
                     ' A one-element variable is a scalar and is later copied into every row.
-                    If Math1.Item(j).K1.Length = 1 Then
+                    If Math1(j).K1.Length = 1 Then
                         If rl = 0 Then
                             rl = 1
                         End If
                     Else
                         ' k is the row count of this matrix.
-                        k = Math1.Item(j).m
+                        k = Math1(j).m
                         ' K1.Length counts every element of the two-dimensional array, while m is
                         ' its row count, so the column count follows from the ratio. Length = m
                         ' means one column (real parts only) and Length = 2m means two columns
                         ' (real, imaginary). A 3-row matrix must hold 3 or 6 elements; a 3×3
                         ' matrix (9 elements) is rejected here.
-                        If k <> Math1.Item(j).K1.Length And k + k <> Math1.Item(j).K1.Length Then
+                        If k <> Math1(j).K1.Length And k + k <> Math1(j).K1.Length Then
                             Me.DispContant("矩阵变量【" & sf & "】的列数必须为1或2")
                             Exit Sub
                         ElseIf k = 1 Then
@@ -159,7 +159,7 @@ Partial Public Class FormNumber
                 '矩阵变量或者数
                 Dim v As Double
                 ' From here j is the variable index, but the For j loops below reuse it as the row
-                ' counter. Anything that reads Math1.Item(j) must do so before a loop starts.
+                ' counter. Anything that reads Math1(j) must do so before a loop starts.
                 j = Me.GetMathIndex(sf)
                 If j = -1 Then
                     ' This conversion cannot fail here because the first pass already parsed the
@@ -169,16 +169,16 @@ Partial Public Class FormNumber
                     For j = 0 To rl
                         lc(ii, j, 0) = v
                     Next
-                ElseIf Math1.Item(j).K1.Length = 1 Then
+                ElseIf Math1(j).K1.Length = 1 Then
                     ' A scalar variable's only element is broadcast as a real value.
-                    v = Math1.Item(j).K1(0, 0)
+                    v = Math1(j).K1(0, 0)
                     For j = 0 To rl
                         lc(ii, j, 0) = v
                     Next
-                ElseIf Math1.Item(j).K1.Length = 2 And Math1.Item(j).m = 1 Then
+                ElseIf Math1(j).K1.Length = 2 And Math1(j).m = 1 Then
                     ' The matrix is captured before the loop because the loop overwrites j, which
                     ' until now held the variable index.
-                    Dim derta As Matrix = Math1.Item(j)
+                    Dim derta As Matrix = Math1(j)
                     For j = 0 To rl
                         lc(ii, j, 0) = derta.K1(0, 0)
                         lc(ii, j, 1) = derta.K1(0, 1)
@@ -186,7 +186,7 @@ Partial Public Class FormNumber
                 Else
                     ' A multi-row matrix has exactly rl + 1 rows, because the first pass matched
                     ' its row count, so row j maps straight to row j.
-                    Dim derta As Matrix = Math1.Item(j)
+                    Dim derta As Matrix = Math1(j)
                     For j = 0 To rl
                         lc(ii, j, 0) = derta.K1(j, 0)
                     Next
@@ -3180,10 +3180,10 @@ Partial Public Class FormNumber
         rl += 1
         ' The row count is stored before K1 so that m and K1 describe the same shape once both
         ' lines have run.
-        Math1.Item(j).m = rl
+        Math1(j).m = rl
         ' K1 is replaced by the rows×2 result, so afterwards the target always has two columns,
         ' even when only real values were produced.
-        Math1.Item(j).K1 = ka
+        Math1(j).K1 = ka
         ' The display uses the row count, not the upper bound, together with the index of the
         ' target variable.
         Me.显示矩阵(ka, rl, j)

@@ -64,7 +64,7 @@ Partial Public Class FormNumber
         End If
     End Sub
 
-    Private Sub RichTextBox_math1_KeyUp(sender As Object, e As KeyEventArgs)
+    Private Sub RichTextBox_math1_KeyUp(sender As Object, e As KeyEventArgs) Handles RichTextBox_math1.KeyUp
         ' Releasing Ctrl while the left button is still held restores the move cursor.
         If CtrlDown And MouseLeftDown Then
             Me.Cursor = MoveCursor

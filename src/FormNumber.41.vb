@@ -162,7 +162,7 @@ Partial Public Class FormNumber
             Command1(0) = "x"
             ' Function y-limits are defined in x only. Their definitions are appended after the
             ' template.
-            a = SymFunction(fa0, Command1)
+            a = SymFunction(fa0, Command1, "")
             FXY_a = FXY_a & a & vbNewLine
             fa0 = Run_Function.GetShortFunctionExpress(fa0)
         End If
@@ -184,7 +184,7 @@ Partial Public Class FormNumber
             i = GetSymIndex(fb0)
             If i <> -1 Then fb0 = SymsMath(1, i)
             Command1(0) = "x"
-            a = SymFunction(fb0, Command1)
+            a = SymFunction(fb0, Command1, "")
             FXY_a = FXY_a & a & vbNewLine
             fb0 = Run_Function.GetShortFunctionExpress(fb0)
         End If
@@ -338,7 +338,7 @@ Partial Public Class FormNumber
 
         ReDim Command1(1)
         Command1(0) = "x" : Command1(1) = "y"
-        a = SymFunction(f0, Command1)
+        a = SymFunction(f0, Command1, "")
         FXY_a = FXY_a & a & vbNewLine
 
         f0 = Run_Function.GetShortFunctionExpress(f0)
@@ -373,7 +373,7 @@ Partial Public Class FormNumber
         FileName = FileName & vbNewLine & FXY_a
 
         ' RunCode returns the path of the result file, or "" on failure.
-        FileName = RunCode(FileName)
+        FileName = RunCode(FileName, False)
         If FileName = "" Then
             DispContant("函数执行出错,请检查参数是否有误") : Exit Sub
         End If
@@ -565,12 +565,12 @@ Partial Public Class FormNumber
 		For i = 0 To i0
 			' Limits and integrand are defined as functions of all the variables, so a limit may
 			' use any of them.
-			Fab = Fab & SymFunction(B(i), x) & vbNewLine
+			Fab = Fab & SymFunction(B(i), x, "") & vbNewLine
 			B(i) = Run_Function.GetShortFunctionExpress(B(i))
-			Fab = Fab & SymFunction(A(i), x) & vbNewLine
+			Fab = Fab & SymFunction(A(i), x, "") & vbNewLine
 			A(i) = Run_Function.GetShortFunctionExpress(A(i))
 		Next 
-		Fab = Fab & SymFunction(_FXY, x)
+		Fab = Fab & SymFunction(_FXY, x, "")
 		_FXY = Run_Function.GetShortFunctionExpress(_FXY)
 		' Variable names are rewritten in two steps, first to "@(i)" and then to "x(i)". A direct
 		' rewrite would let a later variable named x match inside an already written "x(0)". With
@@ -621,7 +621,7 @@ Partial Public Class FormNumber
 		FileName = RegReplace(FileName, "(?i)@F", _FXY)
 		
 		FileName = FileName & vbNewLine & Fab
-		FileName = RunCode(FileName)
+		FileName = RunCode(FileName, False)
 		If FileName = "" Then
             DispContant("函数执行出错,请检查参数是否有误") : Exit Sub
 		End If

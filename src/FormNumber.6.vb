@@ -802,23 +802,23 @@ Partial Public Class FormNumber
         End If
     End Sub
 
-    Private Sub 粘贴ToolStripMenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 粘贴ToolStripMenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 粘贴ToolStripMenuItem10.Click
         Paste_Rixh(RichTextBox_math1, Clipboard.GetText, True)
     End Sub
 
-    Private Sub 复制ToolStripMenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 复制ToolStripMenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 复制ToolStripMenuItem10.Click
         RichTextBox_math1.Copy()
     End Sub
 
-    Private Sub 剪切ToolStripMenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 剪切ToolStripMenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 剪切ToolStripMenuItem10.Click
         RichTextBox_math1.Cut()
     End Sub
 
-    Private Sub 清空ToolStripMenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 清空ToolStripMenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 清空ToolStripMenuItem10.Click
         RichTextBox_math1.Clear()
     End Sub
 
-    Private Sub 全选ToolStripMenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 全选ToolStripMenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 全选ToolStripMenuItem10.Click
         RichTextBox_math1.SelectAll()
     End Sub
 

@@ -5,7 +5,7 @@ Partial Public Class FormNumber
 
 
 
-    Public Sub RichTextBox_math1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Public Sub RichTextBox_math1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles RichTextBox_math1.KeyDown
         Dim i As Integer
         Dim j As Integer
         Dim Str1 As String

@@ -3,7 +3,7 @@ Partial Public Class FormNumber
 
 
 
-    Private Sub 显示全部变量ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 显示全部变量ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 显示全部变量ToolStripMenuItem.Click
         Dim i As Integer, j As Integer, k As Integer
         Dim flag As Boolean
         IsDispConstant = True
@@ -68,7 +68,7 @@ Partial Public Class FormNumber
         IsHighlightF = flag
     End Sub
 
-    Private Sub 导出ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 导出ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 导出ToolStripMenuItem.Click
         Dim str(0) As String
         ' "all" is not an existing file and has no "\", so SaveData opens the dialog and keeps
         ' "all" as the selector.
@@ -77,7 +77,7 @@ Partial Public Class FormNumber
         RichTextBox_math1.AppendText(vbNewLine)
     End Sub
 
-    Private Sub 清空变量ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 清空变量ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 清空变量ToolStripMenuItem.Click
         ' A single entry is zeroed in place and keeps its name; otherwise the list shrinks to one
         ' fresh entry named "ans".
         If PluralRunData.Length = 1 Then
@@ -94,7 +94,7 @@ Partial Public Class FormNumber
         PopIsTrue = False
     End Sub
 
-    Private Sub 显示全部变量ToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 显示全部变量ToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 显示全部变量ToolStripMenuItem1.Click
         Dim i As Integer
         Dim stra As String
         ' Entries are listed from last to first, and at least one entry must exist. A value of 2 -
@@ -139,7 +139,7 @@ Partial Public Class FormNumber
         PopIsTrue = False
     End Sub
 
-    Private Sub 导出ToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 导出ToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 导出ToolStripMenuItem1.Click
         Dim str(0) As String
         str(0) = "plural"
         SaveData(str)
@@ -204,7 +204,7 @@ Partial Public Class FormNumber
         Me.DispContant("数据已经保存到:" + strName)
     End Sub
 
-    Private Sub ToolStripMenuItem11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem11.Click
         FormFind.findTxe = Me.RichTextBox_express.SelectedText
         FormFind.rich = RichTextBox_express
         ' An open find window is restored from minimized and given this form's TopMost before
@@ -600,7 +600,7 @@ Partial Public Class FormNumber
         End If
     End Sub
 
-    Private Sub ToolStripMenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem2.Click
         Dim Obj As New FormHelp
         Dim str As String
         str = StrConvSK(RichTextBox_express.SelectedText.ToLower.Replace(" ", ""))
@@ -625,7 +625,7 @@ Partial Public Class FormNumber
 
     End Sub
 
-    Private Sub 添加ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 添加ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 添加ToolStripMenuItem.Click
         Dim f As New OpenFileDialog
         Dim i As Integer
         If f.ShowDialog() = Windows.Forms.DialogResult.OK Then

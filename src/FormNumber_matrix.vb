@@ -375,14 +375,14 @@ Partial Public Class FormNumber
         If CodePath <> "" Then DispContant("设置代码文件路径成功[本设置只生效一次]:" & CodePath)
     End Sub
 
-    Private Sub ToolStripMenuItem15_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub ToolStripMenuItem15_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripMenuItem15.Click
         Dim openFileDialog1 As New OpenFileDialog
         openFileDialog1.Filter = "*.txt|*.txt|*.*|*.*"
         If openFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
             RunProgromCode(openFileDialog1.FileName, Nothing)
         End If
     End Sub
-    Private Sub ToolStripMenuItem4_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub ToolStripMenuItem4_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripMenuItem4.Click
         Dim openFileDialog1 As New OpenFileDialog
         openFileDialog1.Filter = "*.txt|*.txt|*.*|*.*"
         If openFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
@@ -419,10 +419,10 @@ Partial Public Class FormNumber
             For i = 1 To m
                 B = B * A(i, j)
             Next i
-            ColMul(0, j) = B
+            DirectCast(ColMul, Double(,))(0, j) = B
         Next j
     End Function
-    Private Sub ToolStripMenuItem18_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub ToolStripMenuItem18_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripMenuItem18.Click
         Dim saveFileDialog1 As New SaveFileDialog
         saveFileDialog1.Filter = "*.rtf|*.rtf|*.txt|*.txt|*.html|*.html"
         saveFileDialog1.FileName = "Data" & Now.Year.ToString & "_" & Now.Month.ToString & "_" & Now.Day.ToString & "_" & Environment.TickCount.ToString
@@ -535,7 +535,7 @@ Partial Public Class FormNumber
         If i = 11 Then Return 36
         Return 42
     End Function
-    Private Sub ToolStripMenuItem19_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub ToolStripMenuItem19_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripMenuItem19.Click
         Dim openFileDialog1 As New OpenFileDialog
         openFileDialog1.Filter = "*.txt;*.rtf;*.html;*.htm|*.txt;*.rtf;*.html;*.htm|*.*|*.*"
         ' When the selection is an existing path, no dialog is shown. An extension not found in

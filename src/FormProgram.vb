@@ -948,6 +948,15 @@ MyNext:
         End If
     End Sub
 
+    '命令帮助：打开所选命令的帮助页
+    Private Sub ToolStripMenuItem8_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem8.Click
+        Dim FH As New FormHelp
+        FH.BackColor = Me.BackColor
+        FH.TopMost = Me.TopMost
+        FH.SetText = "矩阵运算\" & RichTextBox_Code.SelectedText.Replace(" ", "").ToLower
+        FH.Show()
+    End Sub
+
     Sub VBNETToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles VBNETToolStripMenuItem.Click
         ToolStripMenuItem8.Visible = False
         生成EXEToolStripMenuItem.Visible = True

@@ -50,6 +50,11 @@ Public Class FormSet
         Me.WindowState = FormWindowState.Minimized
     End Sub
 
+    '关闭窗体
+    Private Sub Button_Close_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_Close.Click
+        Me.Close()
+    End Sub
+
     ''' <summary>
     ''' Gives the dialog's controls the font family of FormNumber.ContextMenuStrip11. Most of them
     ''' take Label2's size; GroupBox1, Label1 and the tab control keep their own sizes.
