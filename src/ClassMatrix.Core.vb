@@ -220,6 +220,8 @@ Partial Public Class ClassMatrix
             Return r
         Catch ex As FormatException
             Return Nothing
+        Catch ex As OverflowException
+            Return Nothing
         End Try
     End Function
 

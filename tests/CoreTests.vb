@@ -71,6 +71,7 @@ Public Class CoreTests
         Assert.Null(Eval("(1+2"))
         Assert.Null(Eval("2*"))
         Assert.Null(Eval("3 4"))
+        Assert.Null(Eval("1e999+1"))
         Assert.Null(Eval("foo(a)", a))       ' unknown function
         Assert.Null(Eval("a/s", a, s))       ' singular divisor
         Assert.Null(Eval("s^-1", s))
