@@ -449,21 +449,17 @@ Partial Public Class Plural
             Case 2 : x = d / (d + s)
             Case Else : x = 0.88622692545275801 * p
         End Select
-        Dim df As Plural = Nothing
-        Dim f As Plural = InverseResidual(type, x, p, d, s, df)
-        For it As Integer = 1 To 300
-            If f.Real = 0 And f.Imag = 0 Then Return x
-            Dim st As Plural = f / df, lam As Double = 1, xn As Plural = x, fn As Plural = f, dn As Plural = df
-            Do
-                xn = x - lam * st
-                fn = InverseResidual(type, xn, p, d, s, dn)
-                If Abs(fn) < Abs(f) Or lam < 0.000001 Then Exit Do
-                lam /= 2
-            Loop
-            x = xn : f = fn : df = dn
-            If Abs(lam * st) <= 1.0E-15 * Math.Max(1, Abs(x)) Then Return x
+        '从 F(x0) 到 p 分步延拓，每步 Newton 迭代
+        Dim df As Plural = Nothing, f0 As Plural = InverseResidual(type, x, p, d, s, df)
+        For k As Integer = 1 To 16
+            Dim g As Plural = f0 * (1 - k / 16)
+            For it As Integer = 1 To 50
+                Dim st As Plural = (InverseResidual(type, x, p, d, s, df) - g) / df
+                x = x - st
+                If Not Abs(st) > 1.0E-14 * Math.Max(1, Abs(x)) Then Exit For
+            Next
         Next
-        If Abs(f) < 0.000000000001 Then Return x
+        If Abs(InverseResidual(type, x, p, d, s, df)) <= 0.0000000001 * Math.Max(1, Abs(p)) Then Return x
         Return New Plural(Double.NaN, Double.NaN)
     End Function
 
