@@ -223,6 +223,26 @@ Partial Public Class ClassMatrix
                 Dim kinds() As String = {"laguerre", "legendre", "euler", "bernoulli", "chebyshevt", "chebyshevu",
                     "hermite", "lucas", "pell", "rook", "spread", "touchard"}
                 If two Then Return t.PluralPolyGetValue(p, q, Array.IndexOf(kinds, name.Substring(4)) + 1)
+            Case "elliptick" : If one Then Return t.PluralEllipticIntegralK(p)
+            Case "elliptice"
+                If one Then Return t.PluralEllipticIntegralE(p)
+                If two Then Return t.PluralEllipticE(p, q)
+            Case "ellipticf" : If two Then Return t.PluralIncompleteEllipticIntegralF(p, q)
+            Case "ellipticpi"
+                If two Then Return t.PluralEllipticIntegralPi(p, 1.5707963267949, q)
+                If n = 3 Then Return t.PluralEllipticIntegralPi(p, q, r)
+            Case "ellipticrc" : If two Then Return t.PluralEllipticRC(p, q)
+            Case "ellipticrd" : If n = 3 Then Return t.PluralEllipticRJ(p, q, r, r)
+            Case "ellipticrf" : If n = 3 Then Return t.PluralEllipticRF(p, q, r)
+            Case "ellipticrg" : If n = 3 Then Return t.PluralEllipticRG(p, q, r)
+            Case "ellipticrj" : If n = 4 Then Return t.PluralEllipticRJ(p, q, r, a(3))
+            Case "jacobisn" : If two Then Return t.PluralJacobiSnCnDn(p, q, 1)
+            Case "jacobicn" : If two Then Return t.PluralJacobiSnCnDn(p, q, 2)
+            Case "jacobidn" : If two Then Return t.PluralJacobiSnCnDn(p, q, 3)
+            Case "jacobiamplitude", "jacobiamplitude2"
+                If two Then Return t.PluralAsin(t.PluralJacobiSnCnDn(p, q, 1), name = "jacobiamplitude")
+            Case "jacobizeta" : If two Then Return t.PluralJacobiZeta(p, q)
+            Case "heumanlambda" : If two Then Return t.PluralHeumanLambda(p, q)
         End Select
         Throw New FormatException
     End Function
