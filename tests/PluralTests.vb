@@ -149,4 +149,68 @@ Public Class PluralTests
         Next
         Assert.Equal(9.0, re)
     End Sub
+
+    <Fact>
+    Public Sub CarlsonFormsMatchTestValuesIncludingComplexAndPrincipalValue()
+        Near(Math.PI, 0, t.PluralEllipticRC(0, 0.25))
+        Near(Math.Log(2), 0, t.PluralEllipticRC(2.25, 2))
+        Near(Math.Log(2) / 3, 0, t.PluralEllipticRC(0.25, -2))
+        Near(1.1107207345395915, -1.1107207345395915, t.PluralEllipticRC(0, C(0, 1)))
+        Near(1.3110287771460598, 0, t.PluralEllipticRF(1, 2, 0))
+        Near(1.8540746773013719, 0, t.PluralEllipticRF(C(0, 1), C(0, -1), 0))
+        Near(1.7972103521033884, 0, t.PluralEllipticRJ(0, 2, 1, 1))
+        Near(0.14297579667156753, 0, t.PluralEllipticRJ(2, 3, 4, 5))
+        Near(1.6490011662710884, 0, t.PluralEllipticRJ(C(0, 1), C(0, -1), 0, 2))
+        Near(Math.PI, 0, t.PluralEllipticRG(0, 16, 16))
+        Near(1.7255030280692277, 0, t.PluralEllipticRG(2, 3, 4))
+        Assert.True(Double.IsPositiveInfinity(t.PluralEllipticRF(0, 0, 1).Real))
+    End Sub
+
+    <Fact>
+    Public Sub LegendreIntegralsUseParameterMAndReduceTheAmplitude()
+        Near(1.8540746773013719, 0, t.PluralEllipticIntegralK(0.5))
+        Near(1.3506438810476755, 0, t.PluralEllipticIntegralE(0.5))
+        Near(1.3110287771460598, -1.3110287771460598, t.PluralEllipticIntegralK(2))
+        Near(1.2261911708835171, 0, t.PluralIncompleteEllipticIntegralF(1, 1))
+        Near(Math.Sin(1), 0, t.PluralEllipticE(1, 1))
+        Near(3 * 1.8540746773013719, 0, t.PluralIncompleteEllipticIntegralF(1.5 * Math.PI, 0.5))
+        Near(3.2005953291755436, 0.50713916519906865, t.PluralIncompleteEllipticIntegralF(C(2, 0.3), 0.8))
+        Near(1.3667140473870789, 0.17275479866968246, t.PluralEllipticE(C(2, 0.3), 0.8))
+        Near(Math.PI / (2 * Math.Sqrt(0.5)), 0, t.PluralEllipticIntegralPi(0.5, Math.PI / 2, 0))
+        Near(1.4579027958975526, 0, t.PluralEllipticIntegralPi(0.4, 1.1, 0.6))
+        Near(0.72504168114665468, 0.25363373139422435, t.PluralEllipticIntegralPi(C(0.2, 0.3), C(0.7, 0.2), C(0.5, -0.3)))
+    End Sub
+
+    <Fact>
+    Public Sub JacobiFunctionsSelectByTypeAndHandleComplexAndLargeParameter()
+        Dim k = t.PluralEllipticIntegralK(0.5)
+        Near(1, 0, t.PluralJacobiSnCnDn(k, 0.5, 1))
+        Near(0, 0, t.PluralJacobiSnCnDn(k, 0.5, 2))
+        Near(Math.Sqrt(0.5), 0, t.PluralJacobiSnCnDn(k, 0.5, 3))
+        Near(Math.Tanh(0.7), 0, t.PluralJacobiSnCnDn(0.7, 1, 1))
+        Dim u = C(0.4, 0.9)
+        Near(0.632400109455138, 0.932983314007071, t.PluralJacobiSnCnDn(u, 0.3, 1))
+        Near(1.3760330316194129, -0.49391882742728954, t.PluralJacobiSnCnDn(u, C(0.3, 0.4), 2))
+        Near(1.3197407336028462, -0.056065835777830537, t.PluralJacobiSnCnDn(u, C(0.3, 0.4), 3))
+        Near(0.39672183774725356, 0, t.PluralJacobiSnCnDn(3.7, 2.5, 3))
+        ' period 2iK(1-m) of sn
+        Dim sn = t.PluralJacobiSnCnDn(u, 0.3, 1)
+        Dim sn2 = t.PluralJacobiSnCnDn(u + C(0, 2) * t.PluralEllipticIntegralK(0.7), 0.3, 1)
+        Near(sn.Real, sn.Imag, sn2)
+    End Sub
+
+    <Fact>
+    Public Sub ZetaAndHeumanLambdaIncludingTheirLimits()
+        Near(0.074934737412984, 0, t.PluralJacobiZeta(0.6, 0.3))
+        Near(0, 0, t.PluralJacobiZeta(Math.PI / 2, 0.5))
+        Near(Math.Sin(1), 0, t.PluralJacobiZeta(1, 1))
+        Near(0.521065512661563, 0, t.PluralHeumanLambda(0.6, 0.3))
+        Near(1, 0, t.PluralHeumanLambda(Math.PI / 2, 0.5))
+        Near(Math.Sin(1), 0, t.PluralHeumanLambda(1, 0))
+        Dim cm As New ClassMatrix
+        cm.PluralData = New Plural(0) {}
+        Near(1.8540746773013719, 0, Eval(cm, "elliptick(0.5)"))
+        Near(t.PluralEllipticIntegralPi(0.3, 1.5707963267949, 0.5).Real, 0, Eval(cm, "ellipticpi(0.3,0.5)"))
+        Near(1.7972103521033884, 0, Eval(cm, "ellipticrd(0,2,1)"))
+    End Sub
 End Class
