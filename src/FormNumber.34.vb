@@ -930,7 +930,7 @@ Partial Public Class FormNumber
                         For j = 0 To rl
                             p.Real = lc(0, j, 0)
                             p.Imag = lc(0, j, 1)
-                            tt = tt.PluralTan(1 / p)
+                            tt = 1 / tt.PluralTan(p)
                             ka(j, 0) = tt.Real
                             ka(j, 1) = tt.Imag
                         Next
@@ -944,7 +944,7 @@ Partial Public Class FormNumber
                         For j = 0 To rl
                             p.Real = lc(0, j, 0)
                             p.Imag = lc(0, j, 1)
-                            tt = tt.PluralTanh(1 / p)
+                            tt = 1 / tt.PluralTanh(p)
                             ka(j, 0) = tt.Real
                             ka(j, 1) = tt.Imag
                         Next
