@@ -983,7 +983,7 @@ Partial Public Class ClassMatrix
     ''' <summary>修正 Gram-Schmidt 的 QR 分解 (Q 为 m×n, R 为 n×n); 列线性相关时返回 False</summary>
     Public Function Math_Matrix_QR(ByVal A(,) As Double, ByRef Q(,) As Double, ByRef R(,) As Double) As Boolean
         Dim m As Integer = A.GetLength(0), n As Integer = A.GetLength(1)
-        If m < n Then Return False
+        If m <> n Then Return False
         Dim W(,) As Double = A.Clone, Rr(n - 1, n - 1) As Double
         Dim tol As Double = MaxAbs(A) * Math.Max(m, n) * Eps * 10
         For k As Integer = 0 To n - 1
