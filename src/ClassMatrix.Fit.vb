@@ -1,0 +1,480 @@
+Imports System.CodeDom.Compiler
+Imports System.Reflection
+
+''' <summary>Fitting, root finding, nonlinear systems, optimisation and linear programming.</summary>
+Partial Public Class ClassMatrix
+    Private Shared ReadOnly C4Rnd As New Random()
+
+#Region "共用工具"
+    ''' <summary>Compiles each formula as VB code in the named variables; Nothing when it does not compile.</summary>
+    Private Function C4Compile(ByVal formulas() As String, ByVal names() As String) As Func(Of Double(), Double)()
+        Dim src As New System.Text.StringBuilder
+        src.AppendLine("Imports System" & vbCrLf & "Imports System.Math" & vbCrLf & "Imports Microsoft.VisualBasic")
+        src.AppendLine("Public Module FitCode")
+        For k As Integer = 0 To formulas.Length - 1
+            Dim f As String = formulas(k).Replace("--", "+").Replace("+-", "-")
+            f = System.Text.RegularExpressions.Regex.Replace(f, "(?i)\binf\b", "Double.PositiveInfinity")
+            src.AppendLine("Public Function F" & k & "(ByVal v__() As Double) As Double")
+            For j As Integer = 0 To names.Length - 1
+                If names(j).Trim <> "" Then src.AppendLine("Dim " & names(j).Trim & " As Double = v__(" & j & ")")
+            Next
+            src.AppendLine("Return " & f & vbCrLf & "End Function")
+        Next
+        src.AppendLine("End Module")
+        Try
+            Dim pars As New CompilerParameters With {.GenerateExecutable = False, .GenerateInMemory = True}
+            pars.ReferencedAssemblies.Add("System.dll")
+            Dim res = New VBCodeProvider().CompileAssemblyFromSource(pars, src.ToString)
+            If res.Errors.HasErrors Then Return Nothing
+            Dim t As Type = res.CompiledAssembly.GetType("FitCode")
+            Dim fs(formulas.Length - 1) As Func(Of Double(), Double)
+            For k As Integer = 0 To formulas.Length - 1
+                fs(k) = CType([Delegate].CreateDelegate(GetType(Func(Of Double(), Double)), t.GetMethod("F" & k)), Func(Of Double(), Double))
+            Next
+            Return fs
+        Catch ex As Exception
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>Reads a number from text; False when it is not one.</summary>
+    Private Function C4Num(ByVal s As String, ByRef v As Double) As Boolean
+        Return Double.TryParse(s, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, v) OrElse
+            Double.TryParse(s, v)
+    End Function
+
+    ''' <summary>Joins values and a trailing extra value with commas.</summary>
+    Private Function C4Join(ByVal x() As Double, ByVal extra As Double) As String
+        Dim s As New List(Of String)
+        For Each v As Double In x
+            s.Add(CStr(v))
+        Next
+        s.Add(CStr(extra))
+        Return String.Join(",", s)
+    End Function
+
+    Private Function C4Bad(ByVal v As Double) As Boolean
+        Return Double.IsNaN(v) OrElse Double.IsInfinity(v)
+    End Function
+
+    ''' <summary>Solves A·x = b by Gaussian elimination with partial pivoting; Nothing when singular.</summary>
+    Private Function C4Solve(ByVal A(,) As Double, ByVal b() As Double) As Double()
+        Dim n As Integer = b.Length, M(n - 1, n) As Double
+        For i As Integer = 0 To n - 1
+            For j As Integer = 0 To n - 1
+                M(i, j) = A(i, j)
+            Next
+            M(i, n) = b(i)
+        Next
+        For k As Integer = 0 To n - 1
+            Dim p As Integer = k
+            For i As Integer = k + 1 To n - 1
+                If Math.Abs(M(i, k)) > Math.Abs(M(p, k)) Then p = i
+            Next
+            If Math.Abs(M(p, k)) < 1.0E-300 OrElse C4Bad(M(p, k)) Then Return Nothing
+            For j As Integer = k To n
+                Dim t As Double = M(k, j) : M(k, j) = M(p, j) : M(p, j) = t
+            Next
+            For i As Integer = k + 1 To n - 1
+                Dim r As Double = M(i, k) / M(k, k)
+                If r <> 0 Then
+                    For j As Integer = k To n
+                        M(i, j) -= r * M(k, j)
+                    Next
+                End If
+            Next
+        Next
+        Dim x(n - 1) As Double
+        For i As Integer = n - 1 To 0 Step -1
+            Dim s As Double = M(i, n)
+            For j As Integer = i + 1 To n - 1
+                s -= M(i, j) * x(j)
+            Next
+            x(i) = s / M(i, i)
+        Next
+        Return x
+    End Function
+
+    ''' <summary>Least squares for the design matrix G (rows = samples) by the normal equations.</summary>
+    Private Function C4LinLS(ByVal G(,) As Double, ByVal y() As Double) As Double()
+        Dim n As Integer = G.GetLength(0), k As Integer = G.GetLength(1)
+        Dim N_(k - 1, k - 1), r(k - 1) As Double
+        For i As Integer = 0 To n - 1
+            For a As Integer = 0 To k - 1
+                r(a) += G(i, a) * y(i)
+                For b As Integer = a To k - 1
+                    N_(a, b) += G(i, a) * G(i, b)
+                Next
+            Next
+        Next
+        For a As Integer = 0 To k - 1
+            For b As Integer = 0 To a - 1
+                N_(a, b) = N_(b, a)
+            Next
+        Next
+        Return C4Solve(N_, r)
+    End Function
+
+    ''' <summary>Forward-difference Jacobian of Rf at p (r0 = Rf(p)); step h(j) when given and positive.</summary>
+    Private Function C4Jac(ByVal Rf As Func(Of Double(), Double()), ByVal p() As Double, ByVal r0() As Double, Optional ByVal h() As Double = Nothing) As Double(,)
+        Dim J(r0.Length - 1, p.Length - 1) As Double
+        For c As Integer = 0 To p.Length - 1
+            Dim q() As Double = CType(p.Clone, Double())
+            Dim d As Double = 0.0000001 * Math.Max(1, Math.Abs(p(c)))
+            If h IsNot Nothing AndAlso h(c) > 0 Then d = h(c)
+            q(c) += d
+            Dim r1() As Double = Rf(q)
+            For i As Integer = 0 To r0.Length - 1
+                J(i, c) = (r1(i) - r0(i)) / d
+            Next
+        Next
+        Return J
+    End Function
+
+    Private Function C4SSE(ByVal r() As Double) As Double
+        Dim s As Double = 0
+        For Each v As Double In r
+            s += v * v
+        Next
+        Return s
+    End Function
+
+    ''' <summary>
+    ''' Levenberg–Marquardt on Σr²: damping lam·D (D = diag(JᵀJ) when W is Nothing, else W); nu
+    ''' scales lam (nu &lt;= 1 keeps it fixed and takes every step); lam &lt; 0 starts at 1e-3·max diag.
+    ''' Stops on SSE &lt;= sseTol, or all |Δp| &lt;= stepTol. Returns the SSE, NaN on failure.
+    ''' </summary>
+    Private Function C4LM(ByVal Rf As Func(Of Double(), Double()), ByRef p() As Double, ByVal maxIter As Integer, ByVal sseTol As Double,
+                          ByVal stepTol() As Double, ByVal lam As Double, ByVal nu As Double, ByVal W() As Double,
+                          Optional ByVal lo() As Double = Nothing, Optional ByVal hi() As Double = Nothing,
+                          Optional ByVal trace As Boolean = False, Optional ByRef used As Integer = 0) As Double
+        Dim n As Integer = p.Length, r() As Double = Rf(p), sse As Double = C4SSE(r)
+        If C4Bad(sse) Then Return Double.NaN
+        used = 0
+        For it As Integer = 1 To maxIter
+            used = it
+            If sse <= sseTol Then Exit For
+            Dim J(,) As Double = C4Jac(Rf, p, r), JtJ(n - 1, n - 1), g(n - 1) As Double
+            For a As Integer = 0 To n - 1
+                For i As Integer = 0 To r.Length - 1
+                    g(a) -= J(i, a) * r(i)
+                Next
+                For b As Integer = 0 To n - 1
+                    Dim s As Double = 0
+                    For i As Integer = 0 To r.Length - 1
+                        s += J(i, a) * J(i, b)
+                    Next
+                    JtJ(a, b) = s
+                Next
+            Next
+            If lam < 0 Then
+                lam = 0
+                For a As Integer = 0 To n - 1
+                    lam = Math.Max(lam, JtJ(a, a))
+                Next
+                lam = Math.Max(lam * 0.001, 1.0E-12)
+            End If
+            Dim improved As Boolean = False, dp() As Double = Nothing
+            For tries As Integer = 0 To 40
+                Dim Bm(n - 1, n - 1) As Double
+                For a As Integer = 0 To n - 1
+                    For b As Integer = 0 To n - 1
+                        Bm(a, b) = JtJ(a, b)
+                    Next
+                    Dim d As Double = If(W Is Nothing, Math.Max(JtJ(a, a), 1.0E-12), W(a))
+                    Bm(a, a) += lam * d
+                Next
+                dp = C4Solve(Bm, g)
+                Dim q(n - 1) As Double
+                If dp IsNot Nothing Then
+                    For a As Integer = 0 To n - 1
+                        q(a) = p(a) + dp(a)
+                        If lo IsNot Nothing AndAlso lo(a) < hi(a) Then q(a) = Math.Min(hi(a), Math.Max(lo(a), q(a)))
+                        dp(a) = q(a) - p(a)
+                    Next
+                    Dim rq() As Double = Rf(q), sq As Double = C4SSE(rq)
+                    If nu <= 1 Then
+                        If C4Bad(sq) Then Return Double.NaN
+                        p = q : r = rq : sse = sq : improved = True : Exit For
+                    End If
+                    If Not C4Bad(sq) AndAlso sq <= sse Then
+                        p = q : r = rq : sse = sq : improved = True
+                        lam = Math.Max(lam / nu, 1.0E-15)
+                        Exit For
+                    End If
+                ElseIf nu <= 1 Then
+                    Return Double.NaN
+                End If
+                lam *= nu
+            Next
+            If trace Then Debug.WriteLine("LM " & it & ": " & sse)
+            If Not improved Then Exit For
+            If stepTol IsNot Nothing Then
+                Dim small As Boolean = True
+                For a As Integer = 0 To n - 1
+                    If Math.Abs(dp(a)) > stepTol(a) Then small = False
+                Next
+                If small Then Exit For
+            End If
+        Next
+        Return sse
+    End Function
+
+    ''' <summary>Residuals of the equation formulas at x; NaN entries when evaluation fails.</summary>
+    Private Function C4System(ByVal eqs() As String, ByVal vars() As String) As Func(Of Double(), Double())
+        Dim list As New List(Of String)
+        For Each s As String In eqs
+            If s.Trim <> "" Then list.Add(s)
+        Next
+        Dim fs = C4Compile(list.ToArray, vars)
+        If fs Is Nothing Then Return Nothing
+        Return Function(x() As Double)
+                   Dim r(fs.Length - 1) As Double
+                   For i As Integer = 0 To fs.Length - 1
+                       Try
+                           r(i) = fs(i)(x)
+                       Catch ex As Exception
+                           r(i) = Double.NaN
+                       End Try
+                   Next
+                   Return r
+               End Function
+    End Function
+#End Region
+
+#Region "一元方程求根"
+    ''' <summary>Newton's method for f(x)=0 with a Richardson-extrapolated derivative of loopk levels; "root,|f|" or "".</summary>
+    Public Function SolveRootNewton(ByVal f As String, ByVal x As String, ByVal x0 As String, ByVal error_ As String, ByVal loopn As String, ByVal loopk As String) As String
+        Dim v, e, nd, kd As Double
+        If Not (C4Num(x0, v) And C4Num(error_, e) And C4Num(loopn, nd) And C4Num(loopk, kd)) Then Return ""
+        Dim fs = C4Compile(New String() {f}, New String() {x})
+        If fs Is Nothing Then Return ""
+        Dim Fx As Func(Of Double, Double) = Function(t) fs(0)(New Double() {t})
+        Dim levels As Integer = Math.Max(1, CInt(kd))
+        Try
+            For it As Integer = 1 To CInt(nd)
+                Dim fv As Double = Fx(v)
+                If C4Bad(fv) Then Return ""
+                If Math.Abs(fv) = 0 Then Return C4Join(New Double() {v}, 0)
+                Dim h As Double = 0.01 * Math.Max(1, Math.Abs(v)), Td(levels - 1) As Double
+                For i As Integer = 0 To levels - 1
+                    Td(i) = (Fx(v + h) - Fx(v - h)) / (2 * h)
+                    Dim p As Double = 4
+                    For k As Integer = i - 1 To 0 Step -1
+                        Td(k) = Td(k + 1) + (Td(k + 1) - Td(k)) / (p - 1)
+                        p *= 4
+                    Next
+                    h /= 2
+                Next
+                Dim d As Double = Td(0)
+                If d = 0 OrElse C4Bad(d) Then Return ""
+                Dim nx As Double = v - fv / d
+                If C4Bad(nx) Then Return ""
+                Dim dx As Double = Math.Abs(nx - v)
+                v = nx
+                If dx <= e Then Return C4Join(New Double() {v}, Math.Abs(Fx(v)))
+            Next
+        Catch ex As Exception
+        End Try
+        Return ""
+    End Function
+
+    ''' <summary>Steffensen's method for f(x)=0; "root,|f|" or "".</summary>
+    Public Function SolveRootSteffensen(ByVal f As String, ByVal x As String, ByVal x0 As String, ByVal Error_ As String, ByVal loopn As String) As String
+        Dim v, e, nd As Double
+        If Not (C4Num(x0, v) And C4Num(Error_, e) And C4Num(loopn, nd)) Then Return ""
+        Dim fs = C4Compile(New String() {f}, New String() {x})
+        If fs Is Nothing Then Return ""
+        Try
+            For it As Integer = 1 To CInt(nd)
+                Dim fv As Double = fs(0)(New Double() {v})
+                If C4Bad(fv) Then Return ""
+                If fv = 0 Then Return C4Join(New Double() {v}, 0)
+                Dim d As Double = fs(0)(New Double() {v + fv}) - fv
+                If d = 0 OrElse C4Bad(d) Then Return ""
+                Dim nx As Double = v - fv * fv / d
+                If C4Bad(nx) Then Return ""
+                Dim dx As Double = Math.Abs(nx - v)
+                v = nx
+                If dx <= e Then Return C4Join(New Double() {v}, Math.Abs(fs(0)(New Double() {v})))
+            Next
+        Catch ex As Exception
+        End Try
+        Return ""
+    End Function
+#End Region
+
+#Region "非线性方程组"
+    ''' <summary>Newton iteration with a difference Jacobian (least-squares step, so fewer equations than unknowns work); 1×n row or Nothing.</summary>
+    Public Function NonLinerSolve(ByVal eqs() As String, ByVal vars() As String, ByVal x0() As String, ByVal tol As String, ByVal step_ As String, ByVal loops As Integer) As Double(,)
+        Dim t, h As Double
+        If Not (C4Num(tol, t) And C4Num(step_, h)) Then Return Nothing
+        Dim x(vars.Length - 1), hs(vars.Length - 1) As Double
+        For i As Integer = 0 To vars.Length - 1
+            If Not C4Num(x0(i), x(i)) Then Return Nothing
+            hs(i) = h
+        Next
+        Dim Rf = C4System(eqs, vars)
+        If Rf Is Nothing Then Return Nothing
+        For it As Integer = 1 To loops
+            Dim r0() As Double = Rf(x)
+            If C4Bad(C4SSE(r0)) Then Return Nothing
+            If Math.Sqrt(C4SSE(r0)) <= t Then Exit For
+            Dim J(,) As Double = C4Jac(Rf, x, r0, hs), m As Integer = r0.Length, n As Integer = x.Length
+            ' 最小范数步: dx = -Jᵀ(JJᵀ + εI)⁻¹ r
+            Dim JJ(m - 1, m - 1) As Double
+            For a As Integer = 0 To m - 1
+                For b As Integer = 0 To m - 1
+                    For c As Integer = 0 To n - 1
+                        JJ(a, b) += J(a, c) * J(b, c)
+                    Next
+                Next
+                JJ(a, a) += 1.0E-12
+            Next
+            Dim y() As Double = C4Solve(JJ, r0)
+            If y Is Nothing Then Return Nothing
+            Dim dmax As Double = 0
+            For c As Integer = 0 To n - 1
+                Dim d As Double = 0
+                For a As Integer = 0 To m - 1
+                    d += J(a, c) * y(a)
+                Next
+                x(c) -= d : dmax = Math.Max(dmax, Math.Abs(d))
+            Next
+            If dmax <= t * 0.001 Then Exit For
+        Next
+        Dim rr() As Double = Rf(x)
+        If C4Bad(C4SSE(rr)) OrElse Math.Sqrt(C4SSE(rr)) > Math.Max(t, 1.0E-12) * 1000 Then Return Nothing
+        Dim res(0, x.Length - 1) As Double
+        For i As Integer = 0 To x.Length - 1
+            res(0, i) = x(i)
+        Next
+        Return res
+    End Function
+
+    ''' <summary>Levenberg–Marquardt with automatic damping; stops when every |Δx_j| &lt;= d(j) or ‖F‖ &lt;= tol; "x…,‖F‖" or "".</summary>
+    Public Function nonlin_LM(ByVal eqs() As String, ByVal vars() As String, ByVal x0() As Double, ByVal d() As Double, ByVal tol As Double, ByVal loops As Integer) As String
+        Dim Rf = C4System(eqs, vars)
+        If Rf Is Nothing Then Return ""
+        Dim x() As Double = CType(x0.Clone, Double())
+        Dim sse As Double = C4LM(Rf, x, loops, tol * tol, d, -1, 2, Nothing)
+        If C4Bad(sse) Then Return ""
+        Return C4Join(x, Math.Sqrt(sse))
+    End Function
+
+    ''' <summary>Levenberg–Marquardt with damping d(j)·lam, lam scaled by v (v &gt; 1); trace writes each step to Debug; "x…,‖F‖" or "".</summary>
+    Public Function NonLinerSolve_LM(ByVal eqs() As String, ByVal vars() As String, ByVal d() As Double, ByVal x0() As Double, ByVal v As Double, ByVal tol As Double, ByVal loops As Integer, ByVal trace As Boolean) As String
+        Dim Rf = C4System(eqs, vars)
+        If Rf Is Nothing Then Return ""
+        Dim x() As Double = CType(x0.Clone, Double()), W(x0.Length - 1) As Double
+        For i As Integer = 0 To W.Length - 1
+            W(i) = If(d(i) > 0, d(i), 1)
+        Next
+        Dim sse As Double = C4LM(Rf, x, loops, tol * tol, Nothing, 1, If(v > 1, v, 2.5), W, Nothing, Nothing, trace)
+        If C4Bad(sse) Then Return ""
+        Return C4Join(x, Math.Sqrt(sse))
+    End Function
+
+    ''' <summary>
+    ''' Quasi-Newton on F(x)=0: type 0 BFGS and type -1 DFP on ½‖F‖² with backtracking, type 1
+    ''' Broyden's update of the Jacobian; "x…,‖F‖" or "".
+    ''' </summary>
+    Public Function nonlin_BFS_BSM(ByVal eqs() As String, ByVal vars() As String, ByVal x0() As Double, ByVal tol As Double, ByVal loops As Integer, ByVal type_ As Integer) As String
+        Dim Rf = C4System(eqs, vars)
+        If Rf Is Nothing Then Return ""
+        Dim n As Integer = x0.Length, x() As Double = CType(x0.Clone, Double()), r() As Double = Rf(x)
+        If C4Bad(C4SSE(r)) Then Return ""
+        Dim J(,) As Double = C4Jac(Rf, x, r), m As Integer = r.Length
+        Dim H(n - 1, n - 1) As Double
+        For i As Integer = 0 To n - 1
+            H(i, i) = 1
+        Next
+        Dim grad As Func(Of Double(,), Double(), Double()) = Function(Jm, rv)
+                                                               Dim g(n - 1) As Double
+                                                               For c As Integer = 0 To n - 1
+                                                                   For a As Integer = 0 To m - 1
+                                                                       g(c) += Jm(a, c) * rv(a)
+                                                                   Next
+                                                               Next
+                                                               Return g
+                                                           End Function
+        Dim gv() As Double = grad(J, r)
+        For it As Integer = 1 To loops
+            If Math.Sqrt(C4SSE(r)) <= tol Then Exit For
+            Dim dx(n - 1) As Double
+            If type_ = 1 Then
+                If m <> n Then Return ""
+                Dim neg(m - 1) As Double
+                For a As Integer = 0 To m - 1
+                    neg(a) = -r(a)
+                Next
+                dx = C4Solve(J, neg)
+                If dx Is Nothing Then J = C4Jac(Rf, x, r) : dx = C4Solve(J, neg)
+                If dx Is Nothing Then Return ""
+            Else
+                For a As Integer = 0 To n - 1
+                    For b As Integer = 0 To n - 1
+                        dx(a) -= H(a, b) * gv(b)
+                    Next
+                Next
+            End If
+            ' 回溯线搜索
+            Dim t As Double = 1, xn(n - 1) As Double, rn() As Double = Nothing, f0 As Double = C4SSE(r)
+            For k As Integer = 0 To 50
+                For a As Integer = 0 To n - 1
+                    xn(a) = x(a) + t * dx(a)
+                Next
+                rn = Rf(xn)
+                If Not C4Bad(C4SSE(rn)) AndAlso C4SSE(rn) < f0 Then Exit For
+                t /= 2
+            Next
+            If C4Bad(C4SSE(rn)) OrElse C4SSE(rn) >= f0 Then Exit For
+            Dim s(n - 1) As Double
+            For a As Integer = 0 To n - 1
+                s(a) = xn(a) - x(a)
+            Next
+            If type_ = 1 Then
+                ' Broyden: J += (Δr - J s) sᵀ / sᵀs
+                Dim ss As Double = 0
+                For a As Integer = 0 To n - 1
+                    ss += s(a) * s(a)
+                Next
+                For a As Integer = 0 To m - 1
+                    Dim u As Double = rn(a) - r(a)
+                    For c As Integer = 0 To n - 1
+                        u -= J(a, c) * s(c)
+                    Next
+                    For c As Integer = 0 To n - 1
+                        J(a, c) += u * s(c) / ss
+                    Next
+                Next
+                x = xn : r = rn
+            Else
+                Dim Jn(,) As Double = C4Jac(Rf, xn, rn), gn() As Double = grad(Jn, rn), y(n - 1), Hy(n - 1) As Double, sy, yHy As Double
+                For a As Integer = 0 To n - 1
+                    y(a) = gn(a) - gv(a) : sy += s(a) * y(a)
+                Next
+                For a As Integer = 0 To n - 1
+                    For b As Integer = 0 To n - 1
+                        Hy(a) += H(a, b) * y(b)
+                    Next
+                    yHy += y(a) * Hy(a)
+                Next
+                If sy > 1.0E-300 Then
+                    For a As Integer = 0 To n - 1
+                        For b As Integer = 0 To n - 1
+                            If type_ = -1 Then
+                                H(a, b) += s(a) * s(b) / sy - Hy(a) * Hy(b) / yHy
+                            Else
+                                H(a, b) += (sy + yHy) * s(a) * s(b) / (sy * sy) - (Hy(a) * s(b) + s(a) * Hy(b)) / sy
+                            End If
+                        Next
+                    Next
+                End If
+                x = xn : r = rn : J = Jn : gv = gn
+            End If
+        Next
+        Return C4Join(x, Math.Sqrt(C4SSE(r)))
+    End Function
+#End Region
+End Class
