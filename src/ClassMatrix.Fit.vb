@@ -477,4 +477,302 @@ Partial Public Class ClassMatrix
         Return C4Join(x, Math.Sqrt(C4SSE(r)))
     End Function
 #End Region
+#Region "直接搜索与罚函数"
+    ''' <summary>Rosenbrock's rotating-direction search minimising F from x (steps grow by a, shrink by b in (-1,0)); the minimum value.</summary>
+    Private Function C4Rosen(ByVal F As Func(Of Double(), Double), ByVal x() As Double, ByVal a As Double, ByVal b As Double, ByVal tol As Double, ByVal loops As Integer) As Double
+        Dim n As Integer = x.Length, D(n - 1, n - 1), st(n - 1), moved(n - 1) As Double
+        Dim ok(n - 1), fail(n - 1) As Boolean
+        For i As Integer = 0 To n - 1
+            D(i, i) = 1 : st(i) = 0.1 * Math.Max(1, Math.Abs(x(i)))
+        Next
+        Dim fx As Double = F(x)
+        If C4Bad(fx) Then Return Double.NaN
+        For it As Integer = 1 To loops
+            For i As Integer = 0 To n - 1
+                Dim y(n - 1) As Double
+                For k As Integer = 0 To n - 1
+                    y(k) = x(k) + st(i) * D(i, k)
+                Next
+                Dim fy As Double = F(y)
+                If Not C4Bad(fy) AndAlso fy < fx Then
+                    Array.Copy(y, x, n) : fx = fy : moved(i) += st(i) : st(i) *= a : ok(i) = True
+                Else
+                    st(i) *= b : fail(i) = True
+                End If
+            Next
+            Dim done As Boolean = True
+            For i As Integer = 0 To n - 1
+                If Math.Abs(st(i)) > tol Then done = False
+            Next
+            If done Then Exit For
+            If ok.All(Function(q) q) AndAlso fail.All(Function(q) q) Then
+                ' 旋转坐标: Gram-Schmidt 正交化累计移动方向
+                Dim Av(n - 1, n - 1) As Double
+                For i As Integer = 0 To n - 1
+                    For j As Integer = i To n - 1
+                        For k As Integer = 0 To n - 1
+                            Av(i, k) += moved(j) * D(j, k)
+                        Next
+                    Next
+                Next
+                Dim Dn(n - 1, n - 1) As Double, good As Boolean = True
+                For i As Integer = 0 To n - 1
+                    For j As Integer = 0 To i - 1
+                        Dim pr As Double = 0
+                        For k As Integer = 0 To n - 1
+                            pr += Av(i, k) * Dn(j, k)
+                        Next
+                        For k As Integer = 0 To n - 1
+                            Av(i, k) -= pr * Dn(j, k)
+                        Next
+                    Next
+                    Dim nr As Double = 0
+                    For k As Integer = 0 To n - 1
+                        nr += Av(i, k) * Av(i, k)
+                    Next
+                    nr = Math.Sqrt(nr)
+                    If nr < 1.0E-12 Then good = False : Exit For
+                    For k As Integer = 0 To n - 1
+                        Dn(i, k) = Av(i, k) / nr
+                    Next
+                Next
+                If good Then D = Dn
+                For i As Integer = 0 To n - 1
+                    moved(i) = 0 : ok(i) = False : fail(i) = False
+                    st(i) = Math.Max(Math.Abs(st(i)), tol * 10)
+                Next
+            End If
+        Next
+        Return fx
+    End Function
+
+    ''' <summary>Rosenbrock search minimising the formula f; the unknowns' values joined by commas, or "".</summary>
+    Public Function Rosenbrock(ByVal f As String, ByVal vars() As String, ByVal x0() As Double, ByVal a As Double, ByVal b As Double, ByVal erro As Double, ByVal loops As Integer) As String
+        Dim fs = C4Compile(New String() {f}, vars)
+        If fs Is Nothing Then Return ""
+        Dim x() As Double = CType(x0.Clone, Double())
+        Dim fmin As Double
+        Try
+            fmin = C4Rosen(fs(0), x, a, b, erro, loops)
+        Catch ex As Exception
+            Return ""
+        End Try
+        If C4Bad(fmin) Then Return ""
+        Return String.Join(",", x.Select(Function(v) CStr(v)))
+    End Function
+
+    ''' <summary>
+    ''' Exterior penalty: minimises f + M·Σviolation² by Rosenbrock (a, b, tol2, loops2); M grows by
+    ''' c until M·Σviolation² &lt;= tol1 or loops1 rounds. Constraints "g&lt;=h", "g&gt;=h", "g=h", or "g" for g &lt;= 0.
+    ''' "x…,f" or "".
+    ''' </summary>
+    Public Function PenaltyFunction(ByVal f As String, ByVal vars() As String, ByVal x0() As Double, ByVal a As Double, ByVal b As Double, ByVal tol2 As Double, ByVal loops2 As Integer,
+                                    ByVal M As Double, ByVal c As Double, ByVal loops1 As Integer, ByVal tol1 As Double, ByVal cons() As String) As String
+        Dim forms As New List(Of String) From {f}, kinds As New List(Of Integer)
+        For Each g As String In cons
+            If g.Trim = "" Then Continue For
+            Dim mt = System.Text.RegularExpressions.Regex.Match(g, "<=|>=|=<|=>|<|>|=")
+            If mt.Success Then
+                Dim l As String = g.Substring(0, mt.Index), rs As String = g.Substring(mt.Index + mt.Length)
+                If mt.Value.Contains("<") Then
+                    forms.Add("(" & l & ")-(" & rs & ")") : kinds.Add(0)
+                ElseIf mt.Value.Contains(">") Then
+                    forms.Add("(" & rs & ")-(" & l & ")") : kinds.Add(0)
+                Else
+                    forms.Add("(" & l & ")-(" & rs & ")") : kinds.Add(1)
+                End If
+            Else
+                forms.Add(g) : kinds.Add(0)
+            End If
+        Next
+        Dim fs = C4Compile(forms.ToArray, vars)
+        If fs Is Nothing Then Return ""
+        Dim viol As Func(Of Double(), Double) = Function(x)
+                                                   Dim s As Double = 0
+                                                   For k As Integer = 1 To fs.Length - 1
+                                                       Dim g As Double = fs(k)(x)
+                                                       If kinds(k - 1) = 1 OrElse g > 0 Then s += g * g
+                                                   Next
+                                                   Return s
+                                               End Function
+        Dim xv() As Double = CType(x0.Clone, Double())
+        Try
+            For it As Integer = 1 To Math.Max(1, loops1)
+                Dim Mk As Double = M
+                If C4Bad(C4Rosen(Function(x) fs(0)(x) + Mk * viol(x), xv, a, b, tol2, loops2)) Then Return ""
+                If M * viol(xv) <= tol1 Then Exit For
+                M *= c
+            Next
+            Dim fv As Double = fs(0)(xv)
+            If C4Bad(fv) Then Return ""
+            Return C4Join(xv, fv)
+        Catch ex As Exception
+            Return ""
+        End Try
+    End Function
+#End Region
+
+#Region "非线性拟合"
+    ''' <summary>Residuals yᵢ - f(v) of a compiled model, v = parameters then the data row (y Nothing: -f).</summary>
+    Private Function C4Resid(ByVal fm As Func(Of Double(), Double), ByVal np As Integer, ByVal X(,) As Double, ByVal y() As Double) As Func(Of Double(), Double())
+        Dim n As Integer = X.GetLength(0), nx As Integer = X.GetLength(1)
+        Return Function(p() As Double)
+                   Dim r(n - 1), v(np + nx - 1) As Double
+                   Array.Copy(p, v, np)
+                   For i As Integer = 0 To n - 1
+                       For j As Integer = 0 To nx - 1
+                           v(np + j) = X(i, j)
+                       Next
+                       Try
+                           r(i) = If(y Is Nothing, 0, y(i)) - fm(v)
+                       Catch ex As Exception
+                           r(i) = Double.NaN
+                       End Try
+                   Next
+                   Return r
+               End Function
+    End Function
+
+    ''' <summary>Damped Newton–Raphson (Gauss–Newton) fit of y = f(x; b), damping d(j) per parameter; "b…,SSE" or "".</summary>
+    Public Function NewtonRapsonFit(ByVal f As String, ByVal xs() As String, ByVal X(,) As Double, ByVal y() As Double, ByVal bs() As String, ByVal b0() As Double,
+                                    ByVal erro As Double, ByVal loops As Integer, ByVal d() As Double) As String
+        Dim fs = C4Compile(New String() {f}, bs.Concat(xs).ToArray)
+        If fs Is Nothing Then Return ""
+        Dim p() As Double = CType(b0.Clone, Double()), st(p.Length - 1) As Double
+        For i As Integer = 0 To st.Length - 1
+            st(i) = erro
+        Next
+        Dim sse As Double = C4LM(C4Resid(fs(0), p.Length, X, y), p, loops, 0, st, 1, 1, d)
+        If C4Bad(sse) Then Return ""
+        Return C4Join(p, sse)
+    End Function
+
+    ''' <summary>LM fit minimising Σ f(row; p)² over the data rows (columns named xs); d = step tolerance per parameter, v the damping multiplier; "p…,SSE" or "".</summary>
+    Public Function nlinFitLM(ByVal f As String, ByVal xs() As String, ByVal data(,) As Double, ByVal ps() As String, ByVal p0() As Double, ByVal d() As Double,
+                              ByVal err As Double, ByVal loops As Integer, ByVal v As Double) As String
+        Dim fs = C4Compile(New String() {f}, ps.Concat(xs).ToArray)
+        If fs Is Nothing Then Return ""
+        Dim p() As Double = CType(p0.Clone, Double())
+        Dim sse As Double = C4LM(C4Resid(fs(0), p.Length, data, Nothing), p, loops, err, d, -1, Math.Max(v, 1.5), Nothing)
+        If C4Bad(sse) Then Return ""
+        Return C4Join(p, sse)
+    End Function
+
+    ''' <summary>Differential evolution (rand/1/bin, factor F, CR 0.9) within [lo, hi]; returns the best SSE, p holds the best.</summary>
+    Private Function C4DE(ByVal Rf As Func(Of Double(), Double()), ByRef p() As Double, ByVal lo() As Double, ByVal hi() As Double, ByVal NP As Integer,
+                          ByVal loops As Integer, ByVal tol As Double, ByVal F As Double) As Double
+        Dim n As Integer = p.Length
+        NP = Math.Max(NP, 4)
+        Dim pop(NP - 1)() As Double, cost(NP - 1) As Double
+        Dim cst As Func(Of Double(), Double) = Function(q)
+                                                  Dim s As Double = C4SSE(Rf(q))
+                                                  Return If(C4Bad(s), Double.MaxValue, s)
+                                              End Function
+        For k As Integer = 0 To NP - 1
+            pop(k) = New Double(n - 1) {}
+            For j As Integer = 0 To n - 1
+                pop(k)(j) = If(k = 0, Math.Min(hi(j), Math.Max(lo(j), p(j))), lo(j) + C4Rnd.NextDouble * (hi(j) - lo(j)))
+            Next
+            cost(k) = cst(pop(k))
+        Next
+        Dim best As Integer = Array.IndexOf(cost, cost.Min)
+        For it As Integer = 1 To loops
+            If cost(best) <= tol Then Exit For
+            For k As Integer = 0 To NP - 1
+                Dim r1, r2, r3 As Integer
+                Do : r1 = C4Rnd.Next(NP) : Loop While r1 = k
+                Do : r2 = C4Rnd.Next(NP) : Loop While r2 = k Or r2 = r1
+                Do : r3 = C4Rnd.Next(NP) : Loop While r3 = k Or r3 = r1 Or r3 = r2
+                Dim jr As Integer = C4Rnd.Next(n), tr(n - 1) As Double
+                For j As Integer = 0 To n - 1
+                    If j = jr OrElse C4Rnd.NextDouble < 0.9 Then
+                        tr(j) = pop(r1)(j) + F * (pop(r2)(j) - pop(r3)(j))
+                        If tr(j) < lo(j) OrElse tr(j) > hi(j) Then tr(j) = lo(j) + C4Rnd.NextDouble * (hi(j) - lo(j))
+                    Else
+                        tr(j) = pop(k)(j)
+                    End If
+                Next
+                Dim c As Double = cst(tr)
+                If c <= cost(k) Then
+                    pop(k) = tr : cost(k) = c
+                    If c < cost(best) Then best = k
+                End If
+            Next
+        Next
+        p = CType(pop(best).Clone, Double())
+        Return cost(best)
+    End Function
+
+    ''' <summary>Differential-evolution fit of y = f(x; a) with a in [aMin, aMax]; "a…,SSE" or "".</summary>
+    Public Function nlinFitDE(ByVal f As String, ByVal xs() As String, ByVal ps() As String, ByVal a0() As Double, ByVal X(,) As Double, ByVal y() As Double,
+                              ByVal zoom As Double, ByVal loops As Integer, ByVal err As Double, ByVal NP As Integer, ByVal aMax() As Double, ByVal aMin() As Double) As String
+        Dim fs = C4Compile(New String() {f}, ps.Concat(xs).ToArray)
+        If fs Is Nothing Then Return ""
+        Dim lo(aMax.Length - 1), hi(aMax.Length - 1) As Double
+        For j As Integer = 0 To lo.Length - 1
+            lo(j) = Math.Min(aMin(j), aMax(j)) : hi(j) = Math.Max(aMin(j), aMax(j))
+        Next
+        Dim p() As Double = CType(a0.Clone, Double())
+        Dim sse As Double = C4DE(C4Resid(fs(0), p.Length, X, y), p, lo, hi, NP, loops, err, zoom)
+        If sse = Double.MaxValue Then Return ""
+        Return C4Join(p, sse)
+    End Function
+
+    ''' <summary>
+    ''' Fits standard model forms to y against x (LM from loopn starts each), ranks them by AIC,
+    ''' copies the ranking to the clipboard and shows it.
+    ''' </summary>
+    Public Sub nlinFitAutoFind(ByVal y As Matrix, ByVal x As Matrix, ByVal loopn As Integer, ByRef e As KeyEventArgs)
+        Dim n As Integer = y.m, nc As Integer = x.K1.Length \ x.m, yv(n - 1), X1(n - 1, 0) As Double
+        For i As Integer = 0 To n - 1
+            yv(i) = y.K1(i, 0) : X1(i, 0) = x.K1(i, 0)
+        Next
+        Dim models As New List(Of Tuple(Of String, Integer, Func(Of Double(), Double)))
+        Dim add = Sub(t As String, k As Integer, g As Func(Of Double(), Double)) models.Add(Tuple.Create(t, k, g))
+        If nc > 1 Then
+            add("y=a0+Σai*xi", nc + 1, Function(v)
+                                           Dim s As Double = v(0)
+                                           For j As Integer = 1 To nc
+                                               s += v(j) * v(nc + j)
+                                           Next
+                                           Return s
+                                       End Function)
+        End If
+        add("y=a+b*x", 2, Function(v) v(0) + v(1) * v(2))
+        add("y=a+b*x+c*x^2", 3, Function(v) v(0) + v(1) * v(3) + v(2) * v(3) * v(3))
+        add("y=a+b*x+c*x^2+d*x^3", 4, Function(v) v(0) + v(4) * (v(1) + v(4) * (v(2) + v(4) * v(3))))
+        add("y=a*exp(b*x)", 2, Function(v) v(0) * Math.Exp(v(1) * v(2)))
+        add("y=a*exp(b*x)+c", 3, Function(v) v(0) * Math.Exp(v(1) * v(3)) + v(2))
+        add("y=a*x^b", 2, Function(v) v(0) * Math.Pow(v(2), v(1)))
+        add("y=a+b*log(x)", 2, Function(v) v(0) + v(1) * Math.Log(v(2)))
+        add("y=a+b/x", 2, Function(v) v(0) + v(1) / v(2))
+        add("y=1/(a+b*x)", 2, Function(v) 1 / (v(0) + v(1) * v(2)))
+        add("y=a/(1+b*exp(-c*x))", 3, Function(v) v(0) / (1 + v(1) * Math.Exp(-v(2) * v(3))))
+        add("y=a*exp(-(x-b)^2/(2*c^2))", 3, Function(v) v(0) * Math.Exp(-(v(3) - v(1)) ^ 2 / (2 * v(2) * v(2))))
+        add("y=a*sin(b*x+c)+d", 4, Function(v) v(0) * Math.Sin(v(1) * v(4) + v(2)) + v(3))
+        Dim found As New List(Of Tuple(Of Double, String))
+        For Each md In models
+            Dim bestP() As Double = Nothing, bestS As Double = Double.MaxValue
+            Dim Xd(,) As Double = If(md.Item1.Contains("Σ"), x.K1, X1)
+            For t As Integer = 0 To Math.Max(1, loopn) - 1
+                Dim p(md.Item2 - 1) As Double
+                For j As Integer = 0 To p.Length - 1
+                    p(j) = If(t = 0, 1, C4Rnd.NextDouble * 4 - 2)
+                Next
+                Dim s As Double = C4LM(C4Resid(md.Item3, p.Length, Xd, yv), p, 500, 0, Nothing, -1, 3, Nothing)
+                If Not C4Bad(s) AndAlso s < bestS Then bestS = s : bestP = p
+            Next
+            If bestP IsNot Nothing Then
+                Dim aic As Double = n * Math.Log(Math.Max(bestS, 1.0E-300) / n) + 2 * md.Item2
+                found.Add(Tuple.Create(aic, md.Item1 & "  [" & String.Join(",", bestP.Select(Function(q) q.ToString("G10"))) & "]  SSE=" & bestS.ToString("G6")))
+            End If
+        Next
+        Dim report As String = String.Join(vbCrLf, found.OrderBy(Function(q) q.Item1).Select(Function(q) q.Item2))
+        If report = "" Then report = "没有找到合适的拟合函数"
+        e.SuppressKeyPress = True
+        Clipboard.SetText(report)
+        MessageBox.Show(report, "nlinFitAutoMatch")
+    End Sub
+#End Region
+
 End Class
