@@ -775,4 +775,576 @@ Partial Public Class ClassMatrix
     End Sub
 #End Region
 
+#Region "曲线拟合"
+    ''' <summary>Least squares on the columns of G; SSE of y - G·c, coefficients in c (NaN when singular).</summary>
+    Private Function C4Proj(ByVal G(,) As Double, ByVal y() As Double, ByRef c() As Double) As Double
+        c = C4LinLS(G, y)
+        If c Is Nothing Then Return Double.NaN
+        Dim s As Double = 0
+        For i As Integer = 0 To y.Length - 1
+            Dim r As Double = y(i)
+            For j As Integer = 0 To c.Length - 1
+                r -= G(i, j) * c(j)
+            Next
+            s += r * r
+        Next
+        Return s
+    End Function
+
+    Private Function C4Flat(ByVal K(,) As Double) As Double()
+        Dim v(K.Length - 1) As Double, t As Integer = 0
+        For i As Integer = 0 To K.GetLength(0) - 1
+            For j As Integer = 0 To K.GetLength(1) - 1
+                v(t) = K(i, j) : t += 1
+            Next
+        Next
+        Return v
+    End Function
+
+    ''' <summary>
+    ''' Gaussian fit: type 1 y = a·exp(-(x-b)²/(2c²)) from the log-parabola start, type 2
+    ''' y = y0 + a·exp(-(x-b)²/(2c²)) within the bounds hi/lo (rows y0,a,b,c; all zero = free).
+    ''' A_ gets the parameters and the SSE; 0 on success, 1 on failure.
+    ''' </summary>
+    Public Function GaussionFit(ByVal y(,) As Double, ByVal x(,) As Double, ByRef A_(,) As Double, ByVal hi(,) As Double, ByVal lo(,) As Double, ByVal type_ As Integer) As Integer
+        Dim xv() As Double = C4Flat(x), yv() As Double = C4Flat(y), n As Integer = xv.Length
+        Dim np As Integer = If(type_ = 1, 3, 4)
+        If n < np Then Return 1
+        Dim im As Integer = Array.IndexOf(yv, yv.Max), p(np - 1) As Double
+        Dim b As Double = xv(im), c As Double = (xv.Max - xv.Min) / 4, a As Double = yv.Max - If(type_ = 1, 0, yv.Min)
+        If type_ = 1 Then
+            ' ln y = A + Bx + Cx²  (仅用正值)
+            Dim pos = Enumerable.Range(0, n).Where(Function(i) yv(i) > 0).ToArray
+            If pos.Length >= 3 Then
+                Dim G(pos.Length - 1, 2), ly(pos.Length - 1) As Double
+                For k As Integer = 0 To pos.Length - 1
+                    G(k, 0) = 1 : G(k, 1) = xv(pos(k)) : G(k, 2) = xv(pos(k)) ^ 2 : ly(k) = Math.Log(yv(pos(k)))
+                Next
+                Dim q() As Double = C4LinLS(G, ly)
+                If q IsNot Nothing AndAlso q(2) < 0 Then
+                    b = -q(1) / (2 * q(2)) : c = Math.Sqrt(-1 / (2 * q(2))) : a = Math.Exp(q(0) - q(1) ^ 2 / (4 * q(2)))
+                End If
+            End If
+            p = New Double() {a, b, c}
+        Else
+            p = New Double() {yv.Min, a, b, c}
+        End If
+        Dim lov(), hiv() As Double
+        If type_ <> 1 AndAlso hi IsNot Nothing AndAlso (C4Flat(hi).Any(Function(v) v <> 0) OrElse C4Flat(lo).Any(Function(v) v <> 0)) Then
+            hiv = C4Flat(hi) : lov = C4Flat(lo)
+            For j As Integer = 0 To 3
+                p(j) = Math.Min(hiv(j), Math.Max(lov(j), p(j)))
+            Next
+        Else
+            lov = Nothing : hiv = Nothing
+        End If
+        Dim X1(n - 1, 0) As Double
+        For i As Integer = 0 To n - 1
+            X1(i, 0) = xv(i)
+        Next
+        Dim fm As Func(Of Double(), Double)
+        If type_ = 1 Then
+            fm = Function(v) v(0) * Math.Exp(-(v(3) - v(1)) ^ 2 / (2 * v(2) * v(2)))
+        Else
+            fm = Function(v) v(0) + v(1) * Math.Exp(-(v(4) - v(2)) ^ 2 / (2 * v(3) * v(3)))
+        End If
+        Dim sse As Double = C4LM(C4Resid(fm, np, X1, yv), p, 1000, 0, Nothing, -1, 3, Nothing, lov, hiv)
+        If C4Bad(sse) Then Return 1
+        p(np - 1) = Math.Abs(p(np - 1))
+        ReDim A_(0, np)
+        For j As Integer = 0 To np - 1
+            A_(0, j) = p(j)
+        Next
+        A_(0, np) = sse
+        Return 0
+    End Function
+
+    ''' <summary>Least-squares Fourier series of period T with n terms: [a0, a1, b1, …, an, bn, SSE] for a0 + Σ ak·cos(2πkx/T) + bk·sin(2πkx/T).</summary>
+    Public Function FourierSeriesFit(ByVal x(,) As Double, ByVal y(,) As Double, ByVal T As Double, ByVal n As Integer) As Double(,)
+        Dim xv() As Double = C4Flat(x), yv() As Double = C4Flat(y), G(xv.Length - 1, 2 * n) As Double
+        For i As Integer = 0 To xv.Length - 1
+            G(i, 0) = 1
+            For k As Integer = 1 To n
+                G(i, 2 * k - 1) = Math.Cos(2 * Math.PI * k * xv(i) / T)
+                G(i, 2 * k) = Math.Sin(2 * Math.PI * k * xv(i) / T)
+            Next
+        Next
+        Dim c() As Double = Nothing, sse As Double = C4Proj(G, yv, c), res(0, 2 * n + 1) As Double
+        For j As Integer = 0 To 2 * n
+            res(0, j) = If(c Is Nothing, Double.NaN, c(j))
+        Next
+        res(0, 2 * n + 1) = sse
+        Return res
+    End Function
+
+    ''' <summary>Rational fit y = Σaᵢxⁱ / (1 + Σbⱼxʲ) (ascending powers, sizes from a0 and b0) by reweighted linearisation; returns the SSE.</summary>
+    Public Function RationalFit(ByVal y(,) As Double, ByVal x(,) As Double, ByRef a0(,) As Double, ByRef b0(,) As Double) As Double
+        Dim xv() As Double = C4Flat(x), yv() As Double = C4Flat(y), N As Integer = xv.Length
+        Dim m As Integer = a0.GetLength(1) - 1, nd As Integer = b0.GetLength(1) - 1
+        Dim w(N - 1) As Double, c() As Double = Nothing
+        For i As Integer = 0 To N - 1
+            w(i) = 1
+        Next
+        For it As Integer = 1 To 20
+            Dim G(N - 1, m + nd), wy(N - 1) As Double
+            For i As Integer = 0 To N - 1
+                For j As Integer = 0 To m
+                    G(i, j) = w(i) * xv(i) ^ j
+                Next
+                For j As Integer = 1 To nd
+                    G(i, m + j) = -w(i) * yv(i) * xv(i) ^ j
+                Next
+                wy(i) = w(i) * yv(i)
+            Next
+            Dim cn() As Double = C4LinLS(G, wy)
+            If cn Is Nothing Then Exit For
+            c = cn
+            If nd = 0 Then Exit For
+            For i As Integer = 0 To N - 1
+                Dim q As Double = 1
+                For j As Integer = 1 To nd
+                    q += c(m + j) * xv(i) ^ j
+                Next
+                w(i) = If(Math.Abs(q) > 1.0E-12, 1 / q, 1)
+            Next
+        Next
+        If c Is Nothing Then Return Double.NaN
+        Dim sse As Double = 0
+        For j As Integer = 0 To m
+            a0(0, j) = c(j)
+        Next
+        b0(0, 0) = 1
+        For j As Integer = 1 To nd
+            b0(0, j) = c(m + j)
+        Next
+        For i As Integer = 0 To N - 1
+            Dim P As Double = 0, q As Double = 0
+            For j As Integer = 0 To m
+                P += a0(0, j) * xv(i) ^ j
+            Next
+            For j As Integer = 0 To nd
+                q += b0(0, j) * xv(i) ^ j
+            Next
+            sse += (yv(i) - P / q) ^ 2
+        Next
+        Return sse
+    End Function
+
+    ''' <summary>Jacobi eigen-decomposition of a symmetric matrix; eigenvalues returned, eigenvectors in the columns of V.</summary>
+    Private Function C4Eig(ByVal S(,) As Double, ByRef V(,) As Double) As Double()
+        Dim n As Integer = S.GetLength(0), A(,) As Double = CType(S.Clone, Double(,))
+        ReDim V(n - 1, n - 1)
+        For i As Integer = 0 To n - 1
+            V(i, i) = 1
+        Next
+        For sweep As Integer = 1 To 100
+            Dim off As Double = 0
+            For p As Integer = 0 To n - 1
+                For q As Integer = p + 1 To n - 1
+                    off += A(p, q) ^ 2
+                Next
+            Next
+            If off < 1.0E-30 Then Exit For
+            For p As Integer = 0 To n - 1
+                For q As Integer = p + 1 To n - 1
+                    If Math.Abs(A(p, q)) < 1.0E-300 Then Continue For
+                    Dim th As Double = 0.5 * Math.Atan2(2 * A(p, q), A(q, q) - A(p, p))
+                    Dim cs As Double = Math.Cos(th), sn As Double = Math.Sin(th)
+                    For k As Integer = 0 To n - 1
+                        Dim akp As Double = A(k, p), akq As Double = A(k, q)
+                        A(k, p) = cs * akp - sn * akq : A(k, q) = sn * akp + cs * akq
+                    Next
+                    For k As Integer = 0 To n - 1
+                        Dim apk As Double = A(p, k), aqk As Double = A(q, k)
+                        A(p, k) = cs * apk - sn * aqk : A(q, k) = sn * apk + cs * aqk
+                    Next
+                    For k As Integer = 0 To n - 1
+                        Dim vkp As Double = V(k, p), vkq As Double = V(k, q)
+                        V(k, p) = cs * vkp - sn * vkq : V(k, q) = sn * vkp + cs * vkq
+                    Next
+                Next
+            Next
+        Next
+        Dim ev(n - 1) As Double
+        For i As Integer = 0 To n - 1
+            ev(i) = A(i, i)
+        Next
+        Return ev
+    End Function
+
+    ''' <summary>
+    ''' Conic (Z Nothing) or quadric least-squares fit with trace normalisation. Result is
+    ''' [xc, yc, major, minor, angle] for an ellipse, [xc, yc, zc, r1 ≥ r2 ≥ r3] for an ellipsoid;
+    ''' returns Σ(q(p)/q0 - 1)² over the points.
+    ''' </summary>
+    Public Function EllipseFit(ByVal X() As Double, ByVal Y() As Double, ByVal Z() As Double, ByRef Result(,) As Double) As Double
+        Dim n As Integer = X.Length, d As Integer = If(Z Is Nothing, 2, 3)
+        Dim pts(n - 1, d - 1) As Double
+        For i As Integer = 0 To n - 1
+            pts(i, 0) = X(i) : pts(i, 1) = Y(i)
+            If d = 3 Then pts(i, 2) = Z(i)
+        Next
+        ' 未知数: 对角项(最后一个由迹=1给出)、交叉项、一次项、常数
+        Dim nq As Integer = d * (d + 1) \ 2, nu As Integer = nq - 1 + d + 1
+        Dim G(n - 1, nu - 1), rhs(n - 1) As Double
+        For i As Integer = 0 To n - 1
+            Dim c As Integer = 0, last As Double = pts(i, d - 1) ^ 2
+            For k As Integer = 0 To d - 2
+                G(i, c) = pts(i, k) ^ 2 - last : c += 1
+            Next
+            For k As Integer = 0 To d - 1
+                For l As Integer = k + 1 To d - 1
+                    G(i, c) = pts(i, k) * pts(i, l) : c += 1
+                Next
+            Next
+            For k As Integer = 0 To d - 1
+                G(i, c) = pts(i, k) : c += 1
+            Next
+            G(i, c) = 1 : rhs(i) = -last
+        Next
+        Dim u() As Double = C4LinLS(G, rhs)
+        If u Is Nothing Then Result = New Double(0, d + 2) {} : Return Double.NaN
+        Dim M(d - 1, d - 1), lin(d - 1) As Double, ci As Integer = 0, tr As Double = 0
+        For k As Integer = 0 To d - 2
+            M(k, k) = u(ci) : tr += u(ci) : ci += 1
+        Next
+        M(d - 1, d - 1) = 1 - tr
+        For k As Integer = 0 To d - 1
+            For l As Integer = k + 1 To d - 1
+                M(k, l) = u(ci) / 2 : M(l, k) = u(ci) / 2 : ci += 1
+            Next
+        Next
+        Dim M2(d - 1, d - 1), nl(d - 1) As Double
+        For k As Integer = 0 To d - 1
+            lin(k) = u(ci) : ci += 1 : nl(k) = -lin(k)
+            For l As Integer = 0 To d - 1
+                M2(k, l) = 2 * M(k, l)
+            Next
+        Next
+        Dim cen() As Double = C4Solve(M2, nl)
+        If cen Is Nothing Then Result = New Double(0, d + 2) {} : Return Double.NaN
+        Dim q0 As Double = u(ci)
+        For k As Integer = 0 To d - 1
+            q0 += lin(k) * cen(k) / 2
+        Next
+        q0 = -q0
+        Dim V(,) As Double = Nothing, ev() As Double = C4Eig(M, V)
+        Dim rad(d - 1) As Double
+        For k As Integer = 0 To d - 1
+            rad(k) = Math.Sqrt(q0 / ev(k))
+        Next
+        Dim err As Double = 0
+        For i As Integer = 0 To n - 1
+            Dim q As Double = 0
+            For k As Integer = 0 To d - 1
+                For l As Integer = 0 To d - 1
+                    q += (pts(i, k) - cen(k)) * M(k, l) * (pts(i, l) - cen(l))
+                Next
+            Next
+            err += (q / q0 - 1) ^ 2
+        Next
+        If d = 2 Then
+            Dim mj As Integer = If(rad(0) >= rad(1) OrElse Double.IsNaN(rad(1)), 0, 1)
+            Result = New Double(,) {{cen(0), cen(1), rad(mj), rad(1 - mj), Math.Atan2(V(1, mj), V(0, mj))}}
+        Else
+            Dim r() As Double = rad.OrderByDescending(Function(rr) rr).ToArray
+            Result = New Double(,) {{cen(0), cen(1), cen(2), r(0), r(1), r(2)}}
+        End If
+        Return err
+    End Function
+
+    ''' <summary>Cylinder fit: axis x = a·z + b, y = c·z + d, radius r; cyl = [a, b, c, d, r], returns Σ(distance - r)².</summary>
+    Public Function CylindricalSurfaceFit(ByVal x() As Double, ByVal y() As Double, ByVal z() As Double, ByRef cyl(,) As Double) As Double
+        Dim n As Integer = x.Length, mx As Double = x.Average, my As Double = y.Average
+        Dim Rf As Func(Of Double(), Double()) = Function(p)
+                                                   Dim r(n - 1) As Double, nn As Double = Math.Sqrt(p(0) * p(0) + p(2) * p(2) + 1)
+                                                   For i As Integer = 0 To n - 1
+                                                       Dim dx As Double = x(i) - p(1), dy As Double = y(i) - p(3), dz As Double = z(i)
+                                                       Dim cx As Double = dy * 1 - dz * p(2), cy As Double = dz * p(0) - dx * 1, cz As Double = dx * p(2) - dy * p(0)
+                                                       r(i) = Math.Sqrt(cx * cx + cy * cy + cz * cz) / nn - p(4)
+                                                   Next
+                                                   Return r
+                                               End Function
+        Dim p0() As Double = {0, mx, 0, my, 0}
+        p0(4) = Enumerable.Range(0, n).Average(Function(i) Math.Sqrt((x(i) - mx) ^ 2 + (y(i) - my) ^ 2))
+        Dim sse As Double = C4LM(Rf, p0, 2000, 0, Nothing, -1, 3, Nothing)
+        p0(4) = Math.Abs(p0(4))
+        cyl = New Double(,) {{p0(0), p0(1), p0(2), p0(3), p0(4)}}
+        Return sse
+    End Function
+
+    ''' <summary>GM(1,1) grey model: the fitted sequence followed by the next forecast value.</summary>
+    Public Function GrayForecast(ByVal data(,) As Double) As Double(,)
+        Dim x0() As Double = C4Flat(data), n As Integer = x0.Length, res(0, n) As Double
+        Dim x1(n - 1) As Double
+        For i As Integer = 0 To n - 1
+            x1(i) = If(i = 0, 0, x1(i - 1)) + x0(i)
+        Next
+        Dim G(Math.Max(n - 2, 0), 1), Y(Math.Max(n - 2, 0)) As Double
+        For i As Integer = 1 To n - 1
+            G(i - 1, 0) = -(x1(i) + x1(i - 1)) / 2 : G(i - 1, 1) = 1 : Y(i - 1) = x0(i)
+        Next
+        Dim ab() As Double = If(n >= 3, C4LinLS(G, Y), Nothing)
+        For k As Integer = 0 To n
+            If ab Is Nothing OrElse ab(0) = 0 Then
+                res(0, k) = Double.NaN
+            ElseIf k = 0 Then
+                res(0, k) = x0(0)
+            Else
+                Dim c As Double = x0(0) - ab(1) / ab(0)
+                res(0, k) = c * (Math.Exp(-ab(0) * k) - Math.Exp(-ab(0) * (k - 1)))
+            End If
+        Next
+        Return res
+    End Function
+#End Region
+
+#Region "群体智能拟合"
+    ''' <summary>Real-coded genetic algorithm (tournament, blend crossover, shrinking Gaussian mutation, elitism) minimising cost in [lo, hi].</summary>
+    Private Function C4GA(ByVal cost As Func(Of Double(), Double), ByRef p() As Double, ByVal lo() As Double, ByVal hi() As Double, ByVal NP As Integer,
+                          ByVal loops As Integer, ByVal tol As Double, ByRef used As Integer) As Double
+        Dim n As Integer = p.Length
+        NP = Math.Max(NP, 4)
+        Dim cst As Func(Of Double(), Double) = Function(q)
+                                                  Dim s As Double
+                                                  Try
+                                                      s = cost(q)
+                                                  Catch ex As Exception
+                                                      s = Double.NaN
+                                                  End Try
+                                                  Return If(C4Bad(s), Double.MaxValue, s)
+                                              End Function
+        Dim pop(NP - 1)() As Double, fit(NP - 1) As Double
+        For k As Integer = 0 To NP - 1
+            pop(k) = New Double(n - 1) {}
+            For j As Integer = 0 To n - 1
+                pop(k)(j) = If(k = 0, Math.Min(hi(j), Math.Max(lo(j), p(j))), lo(j) + C4Rnd.NextDouble * (hi(j) - lo(j)))
+            Next
+            fit(k) = cst(pop(k))
+        Next
+        used = 0
+        Dim best As Integer = Array.IndexOf(fit, fit.Min)
+        For it As Integer = 1 To loops
+            If fit(best) <= tol Then Exit For
+            used = it
+            Dim np_(NP - 1)() As Double, nf(NP - 1) As Double
+            np_(0) = pop(best) : nf(0) = fit(best)
+            Dim sig As Double = 0.1 * (1 - it / (loops + 1)) + 0.001
+            For k As Integer = 1 To NP - 1
+                Dim pa() As Double = pop(C4Tour(fit)), pb() As Double = pop(C4Tour(fit)), ch(n - 1) As Double
+                For j As Integer = 0 To n - 1
+                    Dim u As Double = C4Rnd.NextDouble * 1.5 - 0.25
+                    ch(j) = pa(j) + u * (pb(j) - pa(j))
+                    If C4Rnd.NextDouble < 0.2 Then ch(j) += C4Gauss() * sig * (hi(j) - lo(j))
+                    ch(j) = Math.Min(hi(j), Math.Max(lo(j), ch(j)))
+                Next
+                np_(k) = ch : nf(k) = cst(ch)
+            Next
+            pop = np_ : fit = nf
+            best = Array.IndexOf(fit, fit.Min)
+        Next
+        p = CType(pop(best).Clone, Double())
+        Return fit(best)
+    End Function
+
+    Private Function C4Tour(ByVal fit() As Double) As Integer
+        Dim a As Integer = C4Rnd.Next(fit.Length), b As Integer = C4Rnd.Next(fit.Length)
+        Return If(fit(a) <= fit(b), a, b)
+    End Function
+
+    Private Function C4Gauss() As Double
+        Return Math.Sqrt(-2 * Math.Log(1 - C4Rnd.NextDouble)) * Math.Cos(2 * Math.PI * C4Rnd.NextDouble)
+    End Function
+
+    ''' <summary>Particle swarm (inertia 0.9→0.4, c1 = c2 = 2) minimising cost in [lo, hi].</summary>
+    Private Function C4PSO(ByVal cost As Func(Of Double(), Double), ByRef p() As Double, ByVal lo() As Double, ByVal hi() As Double, ByVal NB As Integer,
+                           ByVal loops As Integer, ByVal tol As Double, ByRef used As Integer) As Double
+        Dim n As Integer = p.Length
+        NB = Math.Max(NB, 2)
+        Dim cst As Func(Of Double(), Double) = Function(q)
+                                                  Dim s As Double = cost(q)
+                                                  Return If(C4Bad(s), Double.MaxValue, s)
+                                              End Function
+        Dim pos(NB - 1)(), vel(NB - 1)(), pb(NB - 1)() As Double, pf(NB - 1) As Double
+        For k As Integer = 0 To NB - 1
+            pos(k) = New Double(n - 1) {} : vel(k) = New Double(n - 1) {}
+            For j As Integer = 0 To n - 1
+                pos(k)(j) = If(k = 0, Math.Min(hi(j), Math.Max(lo(j), p(j))), lo(j) + C4Rnd.NextDouble * (hi(j) - lo(j)))
+            Next
+            pb(k) = CType(pos(k).Clone, Double()) : pf(k) = cst(pos(k))
+        Next
+        Dim g As Integer = Array.IndexOf(pf, pf.Min), gb() As Double = CType(pb(g).Clone, Double()), gf As Double = pf(g)
+        used = 0
+        For it As Integer = 1 To loops
+            If gf <= tol Then Exit For
+            used = it
+            Dim w As Double = 0.9 - 0.5 * it / loops
+            For k As Integer = 0 To NB - 1
+                For j As Integer = 0 To n - 1
+                    Dim vmax As Double = 0.2 * (hi(j) - lo(j))
+                    vel(k)(j) = w * vel(k)(j) + 2 * C4Rnd.NextDouble * (pb(k)(j) - pos(k)(j)) + 2 * C4Rnd.NextDouble * (gb(j) - pos(k)(j))
+                    vel(k)(j) = Math.Max(-vmax, Math.Min(vmax, vel(k)(j)))
+                    pos(k)(j) = Math.Min(hi(j), Math.Max(lo(j), pos(k)(j) + vel(k)(j)))
+                Next
+                Dim f As Double = cst(pos(k))
+                If f < pf(k) Then
+                    pf(k) = f : pb(k) = CType(pos(k).Clone, Double())
+                    If f < gf Then gf = f : gb = CType(pos(k).Clone, Double())
+                End If
+            Next
+        Next
+        p = gb
+        Return gf
+    End Function
+
+    ''' <summary>
+    ''' GA over the frequency w in [Min_w, Max_w] of y = K9 + Σ A0(k)·sin(kwx) + B0(k)·cos(kwx), the
+    ''' coefficients by least squares. Outputs: err (SSE), loops used, w, K9, A0, B0.
+    ''' </summary>
+    Public Sub FourierFitGA(ByVal x() As Double, ByVal y(,) As Double, ByRef err As Double, ByRef loops As Integer, ByVal NP As Integer, ByRef w As Double,
+                            ByVal Max_w As Double, ByVal Min_w As Double, ByRef K9 As Double, ByRef A0() As Double, ByRef B0() As Double)
+        Dim yv() As Double = C4Flat(y), n As Integer = A0.Length, N_ As Integer = x.Length
+        Dim design As Func(Of Double, Double(,)) = Function(wv)
+                                                      Dim G(N_ - 1, 2 * n) As Double
+                                                      For i As Integer = 0 To N_ - 1
+                                                          G(i, 0) = 1
+                                                          For k As Integer = 1 To n
+                                                              G(i, 2 * k - 1) = Math.Sin(k * wv * x(i)) : G(i, 2 * k) = Math.Cos(k * wv * x(i))
+                                                          Next
+                                                      Next
+                                                      Return G
+                                                  End Function
+        Dim c() As Double = Nothing, p() As Double = {w}, used As Integer
+        err = C4GA(Function(q) C4Proj(design(q(0)), yv, c), p, New Double() {Min_w}, New Double() {Max_w}, NP, loops, err, used)
+        w = p(0) : loops = used
+        err = C4Proj(design(w), yv, c)
+        If c Is Nothing Then Return
+        K9 = c(0)
+        For k As Integer = 1 To n
+            A0(k - 1) = c(2 * k - 1) : B0(k - 1) = c(2 * k)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' GA fit of y = Σ exp(b_i·x + c_i) + d with b, c in their bounds and d by least squares (each
+    ''' d_i = d/n). Outputs: loops used, err (SSE), fit (R²), b, c, d.
+    ''' </summary>
+    Public Sub ExpFitGA(ByVal x() As Double, ByVal y(,) As Double, ByRef loops As Integer, ByRef err As Double, ByVal NP As Integer, ByRef b() As Double, ByVal bMax() As Double, ByVal bMin() As Double,
+                        ByRef c() As Double, ByVal cMax() As Double, ByVal cMin() As Double, ByRef fit As Double, ByRef d() As Double)
+        Dim yv() As Double = C4Flat(y), n As Integer = b.Length, N_ As Integer = x.Length
+        Dim sse As Func(Of Double(), Double) = Function(q)
+                                                  Dim r(N_ - 1), mean As Double
+                                                  For i As Integer = 0 To N_ - 1
+                                                      r(i) = yv(i)
+                                                      For j As Integer = 0 To n - 1
+                                                          r(i) -= Math.Exp(q(j) * x(i) + q(n + j))
+                                                      Next
+                                                      mean += r(i) / N_
+                                                  Next
+                                                  Return r.Sum(Function(v) (v - mean) ^ 2)
+                                              End Function
+        Dim lo(2 * n - 1), hi(2 * n - 1), p(2 * n - 1) As Double
+        For j As Integer = 0 To n - 1
+            lo(j) = Math.Min(bMin(j), bMax(j)) : hi(j) = Math.Max(bMin(j), bMax(j)) : p(j) = b(j)
+            lo(n + j) = Math.Min(cMin(j), cMax(j)) : hi(n + j) = Math.Max(cMin(j), cMax(j)) : p(n + j) = c(j)
+        Next
+        Dim used As Integer
+        err = C4GA(sse, p, lo, hi, NP, loops, err, used)
+        loops = used
+        Dim D_ As Double = 0
+        For i As Integer = 0 To N_ - 1
+            Dim s As Double = yv(i)
+            For j As Integer = 0 To n - 1
+                s -= Math.Exp(p(j) * x(i) + p(n + j))
+            Next
+            D_ += s / N_
+        Next
+        For j As Integer = 0 To n - 1
+            b(j) = p(j) : c(j) = p(n + j) : d(j) = D_ / n
+        Next
+        Dim ym As Double = yv.Average, sst As Double = yv.Sum(Function(v) (v - ym) ^ 2)
+        fit = If(sst > 0, 1 - err / sst, Double.NaN)
+    End Sub
+
+    ''' <summary>
+    ''' PSO fit of y = values + Σ b0_j·exp(-(x-b_j)²/(2e_j²)) + Σ e0_j/(1+((x-v_j)/h_j)²): positions and widths
+    ''' searched in their bounds, heights and offset by least squares. Returns the SSE; LoopSum gets the loops used.
+    ''' </summary>
+    Public Function MultiPeakFit(ByVal X() As Double, ByVal Y(,) As Double, ByVal N As Integer, ByVal m As Integer, ByRef LoopSum As Integer, ByVal Error0 As Double, ByVal Nbird As Integer,
+                                 ByRef b() As Double, ByVal c() As Double, ByVal d() As Double, ByRef e() As Double, ByVal f() As Double, ByVal g() As Double,
+                                 ByRef v() As Double, ByVal emax() As Double, ByVal emin() As Double, ByRef h() As Double, ByVal gmax() As Double, ByVal gmin() As Double,
+                                 ByRef b0() As Double, ByRef e0() As Double, ByRef values As Double) As Double
+        Dim yv() As Double = C4Flat(Y), nn As Integer = X.Length, np As Integer = 2 * (N + m)
+        Dim lo(np - 1), hi(np - 1), p(np - 1) As Double
+        For j As Integer = 0 To N - 1
+            p(2 * j) = b(j) : lo(2 * j) = d(j) : hi(2 * j) = c(j)
+            p(2 * j + 1) = e(j) : lo(2 * j + 1) = g(j) : hi(2 * j + 1) = f(j)
+        Next
+        For j As Integer = 0 To m - 1
+            Dim k As Integer = 2 * (N + j)
+            p(k) = v(j) : lo(k) = emin(j) : hi(k) = emax(j)
+            p(k + 1) = h(j) : lo(k + 1) = gmin(j) : hi(k + 1) = gmax(j)
+        Next
+        Dim design As Func(Of Double(), Double(,)) = Function(q)
+                                                        Dim G_(nn - 1, N + m) As Double
+                                                        For i As Integer = 0 To nn - 1
+                                                            G_(i, 0) = 1
+                                                            For j As Integer = 0 To N - 1
+                                                                G_(i, 1 + j) = Math.Exp(-(X(i) - q(2 * j)) ^ 2 / (2 * q(2 * j + 1) ^ 2))
+                                                            Next
+                                                            For j As Integer = 0 To m - 1
+                                                                G_(i, 1 + N + j) = 1 / (1 + ((X(i) - q(2 * (N + j))) / q(2 * (N + j) + 1)) ^ 2)
+                                                            Next
+                                                        Next
+                                                        Return G_
+                                                    End Function
+        Dim coef() As Double = Nothing, used As Integer
+        C4PSO(Function(q) C4Proj(design(q), yv, coef), p, lo, hi, Nbird, LoopSum, Error0, used)
+        LoopSum = used
+        Dim sse As Double = C4Proj(design(p), yv, coef)
+        If coef Is Nothing Then Return Double.NaN
+        values = coef(0)
+        For j As Integer = 0 To N - 1
+            b(j) = p(2 * j) : e(j) = p(2 * j + 1) : b0(j) = coef(1 + j)
+        Next
+        For j As Integer = 0 To m - 1
+            v(j) = p(2 * (N + j)) : h(j) = p(2 * (N + j) + 1) : e0(j) = coef(1 + N + j)
+        Next
+        Return sse
+    End Function
+
+    ''' <summary>
+    ''' GA fit of y = Y0 + A·(k/r)·t^(k-1)·exp(-t^k), t = (x-X0)/r (0 for t ≤ 0), with k ≤ maxk, r ≤ maxr,
+    ''' X0 and Y0 in their bounds and A by least squares; [k, r, X0, Y0, A, SSE].
+    ''' </summary>
+    Public Function WeibullFit(ByVal x(,) As Double, ByVal y(,) As Double, ByVal maxk As Double, ByVal maxr As Double, ByVal MinX0 As Double, ByVal MaxX0 As Double,
+                               ByVal MinY0 As Double, ByVal MaxY0 As Double, ByVal NG As Integer, ByVal LoopSum As Integer, ByVal AbsError As Double) As Double(,)
+        Dim xv() As Double = C4Flat(x), yv() As Double = C4Flat(y), n As Integer = xv.Length
+        Dim shape As Func(Of Double(), Double, Double) = Function(q, xx)
+                                                            Dim t As Double = (xx - q(2)) / q(1)
+                                                            If t <= 0 Then Return 0
+                                                            Return q(0) / q(1) * t ^ (q(0) - 1) * Math.Exp(-t ^ q(0))
+                                                        End Function
+        Dim amp As Func(Of Double(), Double) = Function(q)
+                                                  Dim sw, swy As Double
+                                                  For i As Integer = 0 To n - 1
+                                                      Dim w As Double = shape(q, xv(i))
+                                                      sw += w * w : swy += w * (yv(i) - q(3))
+                                                  Next
+                                                  Return swy / sw
+                                              End Function
+        Dim sse As Func(Of Double(), Double) = Function(q)
+                                                  Dim A As Double = amp(q), s As Double = 0
+                                                  For i As Integer = 0 To n - 1
+                                                      s += (yv(i) - q(3) - A * shape(q, xv(i))) ^ 2
+                                                  Next
+                                                  Return s
+                                              End Function
+        Dim lo() As Double = {Math.Min(0.01, maxk), Math.Min(0.001, maxr), MinX0, MinY0}, hi() As Double = {maxk, maxr, MaxX0, MaxY0}
+        Dim p() As Double = {maxk / 2, maxr / 2, MinX0, MinY0}, used As Integer
+        Dim s0 As Double = C4GA(sse, p, lo, hi, NG, LoopSum, AbsError, used)
+        Return New Double(,) {{p(0), p(1), p(2), p(3), amp(p), s0}}
+    End Function
+#End Region
+
 End Class
