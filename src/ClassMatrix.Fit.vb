@@ -1347,4 +1347,237 @@ Partial Public Class ClassMatrix
     End Function
 #End Region
 
+#Region "线性规划"
+    ''' <summary>Two-phase simplex (Bland's rule) for max c·x, A·x = b, x ≥ 0; 0 solved, -1 infeasible, 1 unbounded. basis gets each row's basic column.</summary>
+    Private Function C4Simplex(ByVal A(,) As Double, ByVal b() As Double, ByVal c() As Double, ByRef x() As Double, ByRef obj As Double, ByRef basisOut() As Integer) As Integer
+        Dim m As Integer = b.Length, n As Integer = c.Length, W As Integer = n + m, eps As Double = 0.000000001
+        Dim T(m, W) As Double
+        Dim basis(m - 1) As Integer
+        For i As Integer = 0 To m - 1
+            Dim sg As Double = If(b(i) < 0, -1, 1)
+            For j As Integer = 0 To n - 1
+                T(i, j) = sg * A(i, j)
+            Next
+            T(i, n + i) = 1 : T(i, W) = sg * b(i) : basis(i) = n + i
+        Next
+        Dim cost(W - 1) As Double
+        Dim run = Function(allowed As Integer) As Integer
+                      For it As Integer = 1 To 50000
+                          ' 目标行: z_j - c_j
+                          Dim enter As Integer = -1
+                          For j As Integer = 0 To allowed - 1
+                              Dim z As Double = -cost(j)
+                              For i As Integer = 0 To m - 1
+                                  z += cost(basis(i)) * T(i, j)
+                              Next
+                              If z < -eps Then enter = j : Exit For
+                          Next
+                          If enter = -1 Then Return 0
+                          Dim leave As Integer = -1, best As Double = Double.MaxValue
+                          For i As Integer = 0 To m - 1
+                              If T(i, enter) > eps Then
+                                  Dim ratio As Double = T(i, W) / T(i, enter)
+                                  If ratio < best - eps OrElse (Math.Abs(ratio - best) <= eps AndAlso basis(i) < basis(leave)) Then best = ratio : leave = i
+                              End If
+                          Next
+                          If leave = -1 Then Return 1
+                          C4Pivot(T, leave, enter) : basis(leave) = enter
+                      Next
+                      Return 0
+                  End Function
+        For i As Integer = 0 To m - 1
+            cost(n + i) = -1
+        Next
+        run(W)
+        Dim infeas As Double = 0
+        For i As Integer = 0 To m - 1
+            If basis(i) >= n Then infeas += T(i, W)
+        Next
+        If infeas > 0.000001 Then Return -1
+        For i As Integer = 0 To m - 1
+            If basis(i) >= n Then
+                For j As Integer = 0 To n - 1
+                    If Math.Abs(T(i, j)) > eps Then C4Pivot(T, i, j) : basis(i) = j : Exit For
+                Next
+            End If
+        Next
+        For j As Integer = 0 To W - 1
+            cost(j) = If(j < n, c(j), 0)
+        Next
+        basisOut = basis
+        If run(n) = 1 Then Return 1
+        ReDim x(n - 1)
+        obj = 0
+        For i As Integer = 0 To m - 1
+            If basis(i) < n Then x(basis(i)) = T(i, W)
+        Next
+        For j As Integer = 0 To n - 1
+            obj += c(j) * x(j)
+        Next
+        Return 0
+    End Function
+
+    Private Sub C4Pivot(ByVal T(,) As Double, ByVal r As Integer, ByVal c As Integer)
+        Dim m As Integer = T.GetLength(0) - 1, W As Integer = T.GetLength(1) - 1, pv As Double = T(r, c)
+        For j As Integer = 0 To W
+            T(r, j) /= pv
+        Next
+        For i As Integer = 0 To m - 1
+            If i <> r AndAlso T(i, c) <> 0 Then
+                Dim f As Double = T(i, c)
+                For j As Integer = 0 To W
+                    T(i, j) -= f * T(r, j)
+                Next
+            End If
+        Next
+    End Sub
+
+    ''' <summary>Builds the equality system of the caller's tableau plus one row x_j + s = up_j for every bounded column and the extra (column, value, is-upper) bound rows.</summary>
+    Private Function C4LPRun(ByVal cx() As Double, ByVal A(,) As Double, ByVal b() As Double, ByVal boolInf() As Boolean, ByVal up() As Double,
+                             ByVal nRow As Integer, ByVal nCol As Integer, ByVal extra As List(Of Tuple(Of Integer, Double, Boolean)),
+                             ByRef x() As Double, ByRef obj As Double, ByRef basis() As Integer) As Integer
+        Dim bounds As New List(Of Tuple(Of Integer, Double, Boolean))
+        For j As Integer = 0 To nCol
+            If Not boolInf(j) Then bounds.Add(Tuple.Create(j, up(j), True))
+        Next
+        If extra IsNot Nothing Then bounds.AddRange(extra)
+        Dim m As Integer = nRow + 1 + bounds.Count, n As Integer = nCol + 1 + bounds.Count
+        Dim AA(m - 1, n - 1), bb(m - 1), cc(n - 1) As Double
+        For i As Integer = 0 To nRow
+            For j As Integer = 0 To nCol
+                AA(i, j) = A(i, j)
+            Next
+            bb(i) = b(i)
+        Next
+        For j As Integer = 0 To nCol
+            cc(j) = cx(j)
+        Next
+        For k As Integer = 0 To bounds.Count - 1
+            Dim r As Integer = nRow + 1 + k
+            AA(r, bounds(k).Item1) = 1 : AA(r, nCol + 1 + k) = If(bounds(k).Item3, 1, -1) : bb(r) = bounds(k).Item2
+        Next
+        Dim xs() As Double = Nothing
+        Dim st As Integer = C4Simplex(AA, bb, cc, xs, obj, basis)
+        If st = 0 Then
+            ReDim x(nCol)
+            Array.Copy(xs, x, nCol + 1)
+        End If
+        Return st
+    End Function
+
+    ''' <summary>Simplex for max c·x over the caller's equality tableau (columns with boolInf False capped at up_down); 0 solved, -1 infeasible, 1 unbounded.</summary>
+    Public Function LinProgReg(ByVal c_x() As Double, ByVal A(,) As Double, ByVal b() As Double, ByRef x() As Double, ByVal boolInf() As Boolean, ByVal up_down() As Double,
+                               ByRef index() As Integer, ByRef max0 As Double, ByVal nRow As Integer, ByVal nCol As Integer) As Integer
+        Dim xs() As Double = Nothing, bs() As Integer = Nothing
+        Dim st As Integer = C4LPRun(c_x, A, b, boolInf, up_down, nRow, nCol, Nothing, xs, max0, bs)
+        If st <> 0 Then Return st
+        Array.Copy(xs, x, Math.Min(x.Length, xs.Length))
+        For i As Integer = 0 To Math.Min(nRow, index.Length - 1)
+            index(i) = bs(i)
+        Next
+        Return 0
+    End Function
+
+    ''' <summary>Branch and bound over LinProgReg's problem for the columns flagged in isInt; only objectives ≥ max0 (in) count. 0, -1 none, 1 unbounded.</summary>
+    Public Function LinProgRegInt(ByVal c_x() As Double, ByVal A(,) As Double, ByVal b() As Double, ByRef x() As Double, ByVal isInt() As Boolean, ByVal boolInf() As Boolean,
+                                  ByVal up_down() As Double, ByRef index() As Integer, ByRef max0 As Double, ByVal nRow As Integer, ByVal nCol As Integer) As Integer
+        Dim fmin As Double = max0, bestObj As Double = Double.NegativeInfinity, bestX() As Double = Nothing, bestB() As Integer = Nothing
+        Dim stack As New Stack(Of List(Of Tuple(Of Integer, Double, Boolean)))
+        stack.Push(New List(Of Tuple(Of Integer, Double, Boolean)))
+        Dim nodes As Integer = 0, first As Boolean = True
+        While stack.Count > 0 AndAlso nodes < 20000
+            nodes += 1
+            Dim ex = stack.Pop, xs() As Double = Nothing, obj As Double, bs() As Integer = Nothing
+            Dim st As Integer = C4LPRun(c_x, A, b, boolInf, up_down, nRow, nCol, ex, xs, obj, bs)
+            If first AndAlso st = 1 Then Return 1
+            first = False
+            If st <> 0 OrElse obj < fmin - 0.000001 OrElse obj <= bestObj + 0.000001 Then Continue While
+            Dim br As Integer = -1
+            For j As Integer = 0 To nCol
+                If isInt(j) AndAlso Math.Abs(xs(j) - Math.Round(xs(j))) > 0.000001 Then br = j : Exit For
+            Next
+            If br = -1 Then
+                bestObj = obj : bestX = xs : bestB = bs
+            Else
+                Dim lo As New List(Of Tuple(Of Integer, Double, Boolean))(ex), hi As New List(Of Tuple(Of Integer, Double, Boolean))(ex)
+                lo.Add(Tuple.Create(br, Math.Floor(xs(br)), True))
+                hi.Add(Tuple.Create(br, Math.Ceiling(xs(br)), False))
+                stack.Push(lo) : stack.Push(hi)
+            End If
+        End While
+        If bestX Is Nothing Then Return -1
+        For j As Integer = 0 To Math.Min(x.Length, bestX.Length) - 1
+            x(j) = If(isInt(j), Math.Round(bestX(j)), bestX(j))
+        Next
+        For i As Integer = 0 To Math.Min(nRow, index.Length - 1)
+            index(i) = bestB(i)
+        Next
+        max0 = bestObj
+        Return 0
+    End Function
+
+    ''' <summary>Simplex for max c·x with rows A·x ≤ b (= where isEq), x ≥ 0, adding its own slacks; True when solved.</summary>
+    Public Function LinProgSK(ByVal c_x() As Double, ByVal A(,) As Double, ByVal b() As Double, ByVal isEq() As Boolean, ByRef x() As Double, ByRef max0 As Double) As Boolean
+        Dim m As Integer = b.Length, n As Integer = c_x.Length, ns As Integer = isEq.Count(Function(q) Not q)
+        Dim AA(m - 1, n + ns - 1), cc(n + ns - 1) As Double, s As Integer = n
+        Array.Copy(c_x, cc, n)
+        For i As Integer = 0 To m - 1
+            For j As Integer = 0 To n - 1
+                AA(i, j) = A(i, j)
+            Next
+            If Not isEq(i) Then AA(i, s) = 1 : s += 1
+        Next
+        Dim xs() As Double = Nothing, bs() As Integer = Nothing, obj As Double
+        If C4Simplex(AA, b, cc, xs, obj, bs) <> 0 Then Return False
+        For j As Integer = 0 To Math.Min(n, x.Length) - 1
+            x(j) = xs(j)
+        Next
+        max0 = obj
+        Return True
+    End Function
+
+    ''' <summary>Hungarian algorithm for the least-cost assignment; arry(0,i) = column (from 1) given to row i; returns the total cost.</summary>
+    Public Function LinProgAssign(ByVal C(,) As Double, ByRef arry(,) As Double) As Double
+        Dim n As Integer = C.GetLength(0)
+        Dim u(n), v(n) As Double, p(n), way(n) As Integer
+        For i As Integer = 1 To n
+            p(0) = i
+            Dim j0 As Integer = 0, minv(n) As Double, used(n) As Boolean
+            For j As Integer = 0 To n
+                minv(j) = Double.PositiveInfinity
+            Next
+            Do
+                used(j0) = True
+                Dim i0 As Integer = p(j0), delta As Double = Double.PositiveInfinity, j1 As Integer = 0
+                For j As Integer = 1 To n
+                    If Not used(j) Then
+                        Dim cur As Double = C(i0 - 1, j - 1) - u(i0) - v(j)
+                        If cur < minv(j) Then minv(j) = cur : way(j) = j0
+                        If minv(j) < delta Then delta = minv(j) : j1 = j
+                    End If
+                Next
+                For j As Integer = 0 To n
+                    If used(j) Then
+                        u(p(j)) += delta : v(j) -= delta
+                    Else
+                        minv(j) -= delta
+                    End If
+                Next
+                j0 = j1
+            Loop While p(j0) <> 0
+            Do
+                Dim j1 As Integer = way(j0)
+                p(j0) = p(j1) : j0 = j1
+            Loop While j0 <> 0
+        Next
+        ReDim arry(0, n - 1)
+        Dim total As Double = 0
+        For j As Integer = 1 To n
+            arry(0, p(j) - 1) = j
+            total += C(p(j) - 1, j - 1)
+        Next
+        Return total
+    End Function
+#End Region
+
 End Class
