@@ -460,7 +460,7 @@ Partial Public Class ClassMatrix
                     Next
                     yHy += y(a) * Hy(a)
                 Next
-                If sy > 1.0E-300 Then
+                If sy > 1.0E-300 AndAlso yHy > 1.0E-300 Then
                     For a As Integer = 0 To n - 1
                         For b As Integer = 0 To n - 1
                             If type_ = -1 Then
