@@ -163,6 +163,7 @@ Partial Public Class ClassMatrix
                 r(i + j) -= q(i) * b(j)
             Next
         Next
+        If b.Length = 1 Then Return New Double() {0}
         Dim k As Integer = q.Length
         Do While k < r.Length - 1 AndAlso Math.Abs(r(k)) <= tol
             k += 1
@@ -582,17 +583,17 @@ Partial Public Class ClassMatrix
         s.AppendLine("    Dim n As Integer = xs.Length, np As Integer = " & np.ToString & ", i As Integer = 0, s As Integer, j As Integer, k As Integer")
         s.AppendLine("    Dim eps As Double = " & eps.ToString("R", Globalization.CultureInfo.InvariantCulture) & ", sum As Double = 0, l As Double")
         s.AppendLine("    If np < 1 Then np = 2")
-        s.AppendLine("    np = Math.Min(np, n)")
+        s.AppendLine("    np = System.Math.Min(np, n)")
         s.AppendLine("    Do While i < n - 2 AndAlso xs(i + 1) <= x")
         s.AppendLine("        i += 1")
         s.AppendLine("    Loop")
         s.AppendLine("    If np = 1 Then")
         s.AppendLine("        s = If(n > 1 AndAlso x - xs(i) > xs(i + 1) - x, i + 1, i)")
         s.AppendLine("    Else")
-        s.AppendLine("        s = Math.Max(0, Math.Min(n - np, i + 1 - np \ 2))")
+        s.AppendLine("        s = System.Math.Max(0, System.Math.Min(n - np, i + 1 - np \ 2))")
         s.AppendLine("    End If")
         s.AppendLine("    For j = s To s + np - 1")
-        s.AppendLine("        If Math.Abs(x - xs(j)) <= eps Then Return ys(j)")
+        s.AppendLine("        If System.Math.Abs(x - xs(j)) <= eps Then Return ys(j)")
         s.AppendLine("        l = ys(j)")
         s.AppendLine("        For k = s To s + np - 1")
         s.AppendLine("            If k <> j Then l *= (x - xs(k)) / (xs(j) - xs(k))")
