@@ -454,7 +454,6 @@ ssq:
                         End If
                     ElseIf c = "polyfactors" Then
                         Run_Function.Math_Matrix_PolyFactor2(A, A.Length, re)
-                        Exit Sub
                     ElseIf c = "vander" Then 'Vandermonde
                         If A.Length < 2 Then DispContant("构建范德蒙(Vandermonde)矩阵时,其矩阵里的元素不能少于2个") : Exit Sub
                         m = A.Length

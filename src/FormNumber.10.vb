@@ -442,7 +442,7 @@ Partial Public Class FormNumber
                 m = _B.Length \ 3
                 Do While m > 0
                     m -= 1
-                    ans = "(x^2+" + _B(0, m).ToString + "*x+" + _B(2, m).ToString + ")^" + _B(2, m).ToString + "*" + ans
+                    ans = "(x^2+" + _B(0, m).ToString + "*x+" + _B(1, m).ToString + ")^" + _B(2, m).ToString + "*" + ans
                 Loop
             End If
             If ans = "" Then

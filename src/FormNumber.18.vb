@@ -325,7 +325,7 @@ SPl2:
                 Dim rand As New System.Random(System.Environment.TickCount)
                 WuSuo -= 1
                 For i = 0 To WuSuo
-                    x__0(i) = rand.Next(1, 1000) * 0.001
+                    x0(i) = rand.Next(1, 1000) * 0.001
                 Next
             End Try
         End If

@@ -553,7 +553,7 @@ Partial Public Class FormNumber
             显示矩阵(Math1(k1).K1, 1, k1)
             ' When Names holds more than one entry, the last element of A_ is stored on its own.
             If Names.Length > 1 Then
-                k1 = MathIndex(name_)
+                k1 = MathIndex(Names(1))
                 Math1(k1).m = 1
                 Math1(k1).K1(0, 0) = A_(0, A_.Length - 1)
                 显示矩阵(Math1(k1).K1, 1, k1)

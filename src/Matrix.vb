@@ -5,7 +5,7 @@ Public Class Matrix
     Public Name As String
     '矩阵的行数
     Public m As Integer
-    Public K1(,) As Double
+    Public K1(0, 0) As Double
 
     '取出矩阵的一份拷贝
     Public Sub GetK(ByRef A(,) As Double)
