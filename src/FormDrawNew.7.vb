@@ -550,7 +550,7 @@ Partial Public Class FormDrawNew
             OldBit.Save(SaveFileDlg1.FileName, System.Drawing.Imaging.ImageFormat.Jpeg)
         End If
         ' The saved file opens in the shell's default program for its extension.
-        Diagnostics.Process.Start(SaveFileDlg1.FileName)
+        Diagnostics.Process.Start("xdg-open", """" & SaveFileDlg1.FileName & """")
 
     End Sub
 

@@ -750,7 +750,7 @@ TempNew:        If PageCurrentIndex <> -1 Then
                 If S.EndsWith(".html") Or S.EndsWith(".htm") Then
                     Dim Path As String = FormNumber.ApplicationDirectoryName & S
                     If My.Computer.FileSystem.FileExists(Path) Then
-                        Process.Start(Path)
+                        Process.Start("xdg-open", """" & Path & """")
                         Code = My.Computer.FileSystem.ReadAllText(PageLink(PageCurrentIndex), System.Text.Encoding.Default)
                         Colorful()
                         WebBrowser_Obj.DocumentText = Code
@@ -832,7 +832,7 @@ TempNew:        If PageCurrentIndex <> -1 Then
             Dim S As String = PageLink(PageCurrentIndex)
             If S.StartsWith("http") Or S.StartsWith("www") Then
                 Try '要以默认浏览器打开
-                    Process.Start(PageLink(PageCurrentIndex))
+                    Process.Start("xdg-open", """" & PageLink(PageCurrentIndex) & """")
                 Catch ex As Exception
                 End Try
                 If PageCurrentIndex > 0 Then
@@ -1305,7 +1305,7 @@ TempNew:        If PageCurrentIndex <> -1 Then
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Process.Start("http://blog.example/author/")
+        Process.Start("xdg-open", "http://blog.example/author/")
     End Sub
 
     Private Sub TreeView_Contents_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TreeView_Contents.DoubleClick

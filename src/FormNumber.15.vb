@@ -229,7 +229,7 @@ L2:
 
     Private Sub WolframToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles WolframToolStripMenuItem.Click, MathWorldToolStripMenuItem.Click
         Try
-            System.Diagnostics.Process.Start("http://mathworld.wolfram.com/")
+            System.Diagnostics.Process.Start("xdg-open", "http://mathworld.wolfram.com/")
         Catch ex As Exception
 
         End Try

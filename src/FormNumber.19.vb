@@ -90,7 +90,7 @@ Partial Public Class FormNumber
         End If
     End Sub
     Private Sub RichTextBox_math1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkClickedEventArgs) Handles RichTextBox_math1.LinkClicked
-        System.Diagnostics.Process.Start(e.LinkText)
+        System.Diagnostics.Process.Start("xdg-open", """" & e.LinkText & """")
     End Sub
 #End Region
 #Region "四元数解析"

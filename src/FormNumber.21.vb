@@ -550,7 +550,7 @@ L0:
     Private Sub MathicsToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MathicsToolStripMenuItem.Click, MathicsToolStripMenuItem1.Click
         ' Failure to launch the browser is ignored.
         Try
-            Process.Start("http://www.mathics.net/")
+            Process.Start("xdg-open", "http://www.mathics.net/")
         Catch ex As Exception
 
         End Try

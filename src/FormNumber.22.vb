@@ -39,7 +39,7 @@ Partial Public Class FormNumber
                     If NameTemp = sender.text AndAlso Reg3.Match(Str).Value = sender.ToolTipText Then
                         Str = Reg4.Match(Str).Value
                         Try
-                            System.Diagnostics.Process.Start(Str)
+                            System.Diagnostics.Process.Start("xdg-open", """" & Str & """")
                             Return
                         Catch ex As Exception
                             Return

@@ -205,11 +205,23 @@ label:
         ' CloseTimeLength is a deadline on the Environment.TickCount scale, which counts
         ' milliseconds since boot and wraps to negative after about 24.9 days.
         If Environment.TickCount >= CloseTimeLength Then
+            CloseTimer.Enabled = False
             Me.Close()
             ' "-s -t 0" asks Windows to shut down at once. This call still runs after Close
             ' because Close does not leave this handler.
             System.Diagnostics.Process.Start("shutdown.exe", "-s -t 0")
         End If
+    End Sub
+
+    ''' <summary>
+    ''' The options hand back the shutdown time of day "h:m:s" here; the timer runs while it is valid and IsOn.
+    ''' </summary>
+    Public Sub SetCloseTimer(ByVal text As String, ByVal IsOn As Boolean)
+        Dim h As Integer, m As Integer, s As Integer, ok As Boolean
+        CloseTime = CloseTimeT(text, h, m, s, ok)
+        If CloseTimer Is Nothing Then CloseTimer = New Timer With {.Interval = 1000} : AddHandler CloseTimer.Tick, AddressOf Timer_Tick
+        CloseTimeLength = Environment.TickCount + (CLng((New TimeSpan(h, m, s) - Now.TimeOfDay).TotalMilliseconds) + 86400000) Mod 86400000
+        CloseTimer.Enabled = ok And IsOn
     End Sub
 
     Private Sub SolveSparseDiagonalLU(ByVal A As String, ByVal B As String)

@@ -192,11 +192,11 @@ Partial Public Class FormNumber
     Private Reg_Judge_IsOK, Reg_IfLoop, Reg_Judge As Regex
 
     ''' <summary>
-    ''' Returns zero on failure. SetLastError lets Marshal.GetLastWin32Error report why.
+    ''' Moves the mouse pointer to screen point (x, y); user32's SetCursorPos is missing under Mono.
     ''' </summary>
-    <DllImport("User32.dll", EntryPoint:="SetCursorPos", CharSet:=CharSet.Auto, SetLastError:=True)>
-    Public Shared Function SetCursorPos(ByVal x As Integer, ByVal y As Integer) As Integer
-    End Function
+    Public Shared Sub SetCursorPos(ByVal x As Integer, ByVal y As Integer)
+        System.Windows.Forms.Cursor.Position = New Point(x, y)
+    End Sub
 
     ''' <summary>
     ''' Controls and WithEvents fields are Nothing until InitializeComponent runs, so nothing may

@@ -545,7 +545,7 @@ Partial Public Class FormNumber
             openFileDialog1.FileName = RichTextBox_math1.SelectedText
             Dim Extension As String = My.Computer.FileSystem.GetFileInfo(openFileDialog1.FileName).Extension.ToLower
             If openFileDialog1.Filter.IndexOf(Extension) = -1 Then
-                System.Diagnostics.Process.Start(openFileDialog1.FileName)
+                System.Diagnostics.Process.Start("xdg-open", """" & openFileDialog1.FileName & """")
                 Exit Sub
             End If
         Else

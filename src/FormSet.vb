@@ -578,9 +578,10 @@ over:
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub CheckBox_CloseSystem_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox_CloseSystem.CheckedChanged
-        ' Only enables the text box; nothing here starts or stops FormNumber.CloseTimer.
+    Private Sub CheckBox_CloseSystem_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox_CloseSystem.CheckedChanged, TextBox_CloseSystem.TextChanged
         Me.TextBox_CloseSystem.Enabled = CheckBox_CloseSystem.Checked
+        ' Hands the time back once loaded, which starts or stops FormNumber.CloseTimer.
+        If IsOKLoad Then FormNumber.SetCloseTimer(TextBox_CloseSystem.Text, CheckBox_CloseSystem.Checked)
     End Sub
     ''' <summary>
     ''' 当按下Ctrl键的时候，可以移动程序
