@@ -520,7 +520,7 @@ Partial Public Class ClassMatrix
 
     '------------------------------ 正弦、余弦、指数积分 ------------------------------
 
-    '-E1(ix) 的连分式，返回 Ci(x)+i(Si(x)-π/2)，x>4
+    '-E1(ix) 的连分式，返回 Ci(x)-i(Si(x)-π/2)，x>4
     Private Shared Function SpCiSiLarge(ByVal x As Double) As System.Numerics.Complex
         Dim z As New System.Numerics.Complex(0, x)
         Dim b As System.Numerics.Complex = z + 1, tiny As Double = 1.0E-300
@@ -548,7 +548,7 @@ Partial Public Class ClassMatrix
                 If Math.Abs(t) < 1.0E-18 Then Exit For
             Next
         Else
-            s = Math.PI / 2 + SpCiSiLarge(ax).Imaginary
+            s = Math.PI / 2 - SpCiSiLarge(ax).Imaginary
         End If
         Return If(x < 0, -s, s)
     End Function
