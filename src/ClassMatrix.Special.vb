@@ -401,7 +401,7 @@ Partial Public Class ClassMatrix
         For j As Integer = 1 To 100000
             Dim e As Double = Math.Exp(-z * Math.Cosh(j * h)) * Math.Cosh(j * h / 3)
             sum += e
-            If e < 1.0E-18 * sum Then Exit For
+            If e <= 1.0E-18 * sum Then Exit For
         Next
         Return Math.Sqrt(x / 3) / Math.PI * sum * h
     End Function
@@ -416,7 +416,7 @@ Partial Public Class ClassMatrix
 
     '------------------------------ Bessel ------------------------------
 
-    '整数阶第一类 Bessel 函数 J_n(x)：小 x 用幂级数，否则用 (1/π)∫₀^π cos(nτ-x sinτ)dτ 的梯形公式
+    '整数阶第一类 Bessel 函数 J_n(x)：小 x 用幂级数，x>=max(30,n²) 用 Hankel 展开，其余用 (1/π)∫₀^π cos(nτ-x sinτ)dτ 的梯形公式
     Private Shared Function SpBesselJ(ByVal n As Integer, ByVal x As Double) As Double
         Dim sg As Double = 1
         If n < 0 Then
@@ -428,6 +428,11 @@ Partial Public Class ClassMatrix
             If n Mod 2 = 1 Then sg = -sg
         End If
         If x = 0 Then Return If(n = 0, 1.0, 0.0)
+        If x >= 30 AndAlso x >= n * n Then
+            Dim jv, yv As Double
+            SpHankel(n, x, jv, yv)
+            Return sg * jv
+        End If
         If x < 1 OrElse x * x / 4 < n + 1 Then
             Dim t As Double = Math.Exp(n * Math.Log(x / 2) - SpLnGamma(n + 1)), s As Double = t
             For m As Integer = 1 To 1000
@@ -445,6 +450,25 @@ Partial Public Class ClassMatrix
         Next
         Return sg * sum / k
     End Function
+
+    '大 x 的 Hankel 渐近展开，同时给出 J_n(x) 与 Y_n(x)
+    Private Shared Sub SpHankel(ByVal n As Integer, ByVal x As Double, ByRef jv As Double, ByRef yv As Double)
+        Dim mu As Double = 4.0 * n * n, a As Double = 1, p As Double = 1, q As Double = 0, last As Double = 1
+        For k As Integer = 1 To 1000
+            a *= (mu - (2 * k - 1) * (2 * k - 1)) / (8.0 * k * x)
+            If Math.Abs(a) > last OrElse Math.Abs(a) < 1.0E-17 Then Exit For
+            last = Math.Abs(a)
+            Select Case k Mod 4
+                Case 1 : q += a
+                Case 2 : p -= a
+                Case 3 : q -= a
+                Case 0 : p += a
+            End Select
+        Next
+        Dim chi As Double = x - (n / 2.0 + 0.25) * Math.PI, f As Double = Math.Sqrt(2 / (Math.PI * x))
+        jv = f * (p * Math.Cos(chi) - q * Math.Sin(chi))
+        yv = f * (p * Math.Sin(chi) + q * Math.Cos(chi))
+    End Sub
 
     'Y0、Y1：x<12 用级数，否则用 Hankel 渐近展开
     Private Shared Function SpBesselY01(ByVal n As Integer, ByVal x As Double) As Double
@@ -464,20 +488,9 @@ Partial Public Class ClassMatrix
             Next
             Return y - s / Math.PI
         End If
-        Dim mu As Double = 4 * n * n, a As Double = 1, p As Double = 1, q As Double = 0, last As Double = 1
-        For k As Integer = 1 To 100
-            a *= (mu - (2 * k - 1) * (2 * k - 1)) / (8.0 * k * x)
-            If Math.Abs(a) > last OrElse Math.Abs(a) < 1.0E-17 Then Exit For
-            last = Math.Abs(a)
-            Select Case k Mod 4
-                Case 1 : q += a
-                Case 2 : p -= a
-                Case 3 : q -= a
-                Case 0 : p += a
-            End Select
-        Next
-        Dim chi As Double = x - (n / 2.0 + 0.25) * Math.PI
-        Return Math.Sqrt(2 / (Math.PI * x)) * (p * Math.Sin(chi) + q * Math.Cos(chi))
+        Dim jv, yv As Double
+        SpHankel(n, x, jv, yv)
+        Return yv
     End Function
 
     '整数阶第二类 Bessel 函数 Y_n(x)，由 Y0、Y1 向上递推；x<=0 无定义
