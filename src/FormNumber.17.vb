@@ -392,11 +392,8 @@ jiemian:
 				Do While k > 2R
 					k -= 1
 					l -= 1
-					n1 += Math.Log(l)
+					n1 += Math.Log(k)
 				Loop
-				If k > 1R Then
-					k -= 1.0#
-				End If
 				n1 += Run_Function.Gammln(k)
 				ret(i, j) = n1
 			Next
