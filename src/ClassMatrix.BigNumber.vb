@@ -424,13 +424,14 @@ Partial Public Class ClassMatrix
         For i As Integer = 2 To KB
             For j As Integer = i To KB : Tn(j) = (j - i) * Tn(j - 1) + (j - i + 2) * Tn(j) : Next
         Next
-        Dim zi As BigInteger = one * one / z, zi2 As BigInteger = zi * zi / one, pw As BigInteger = zi
+        Dim S2 As Integer = W + CInt(2 * KB * (BigInteger.Log10(z) - W)) + 10, one2 As BigInteger = BgP10(S2)   'z 的负幂用更多位数, 以免下溢
+        Dim zi As BigInteger = one2 * one / z, zi2 As BigInteger = zi * zi / one2, pw As BigInteger = zi
         For i As Integer = 1 To KB   'B_2i/(2i(2i-1)z^(2i-1)), B_2i = (-1)^(i-1) 2i T_i / (4^i (4^i-1))
             Dim q As BigInteger = BigInteger.Pow(4, i)
-            Dim term As BigInteger = pw * Tn(i) / (q * (q - 1) * (2 * i - 1))
+            Dim term As BigInteger = pw * Tn(i) / (q * (q - 1) * (2 * i - 1) * BgP10(S2 - W))
             If term.IsZero Then Exit For
             lg += If(i Mod 2 = 1, term, -term)
-            pw = pw * zi2 / one
+            pw = pw * zi2 / one2
         Next
         lg -= BgLnInt(mant, W) + (e10 - CLng(W) * N) * ln10
         Return BgFmt(sg * BgExpF(lg, W), W, BgDigits)
