@@ -93,20 +93,21 @@ Partial Public Class ClassMatrix
         Loop
     End Function
 
-    'e^x 定点: x = n ln2 + r, r/256 用泰勒级数后平方 8 次
+    'e^x 定点: x = n ln2 + r, r/2^h 用泰勒级数后平方 h 次
     Private Shared Function BgExpF(ByVal x As BigInteger, ByVal W As Integer) As BigInteger
-        Dim g As Integer = W + 12, one As BigInteger = BgP10(g), L2 As BigInteger = BgLn2F(g + 8)
-        x *= BgP10(20)
+        Dim h As Integer = Math.Max(8, CInt(Math.Sqrt(W))), e As Integer = 12 + h \ 3
+        Dim g As Integer = W + e, one As BigInteger = BgP10(g), L2 As BigInteger = BgLn2F(g + 8)
+        x *= BgP10(e + 8)
         Dim n As BigInteger = (x + x.Sign * L2 / 2) / L2
-        Dim r As BigInteger = (x - n * L2) / BgP10(8) / 256, s As BigInteger = one, t As BigInteger = one, k As Integer = 1
+        Dim r As BigInteger = (x - n * L2) / BgP10(8) / (BigInteger.One << h), s As BigInteger = one, t As BigInteger = one, k As Integer = 1
         Do
             t = t * r / (one * k)
             If t.IsZero Then Exit Do
             s += t : k += 1
         Loop
-        For k = 1 To 8 : s = s * s / one : Next
+        For k = 1 To h : s = s * s / one : Next
         s = If(n.Sign >= 0, s << CInt(n), s >> CInt(-n))
-        Return s / BgP10(12)
+        Return s / BgP10(e)
     End Function
 
     'ln x 定点 (x > 0): x = 2^k y, y 开平方 8 次后用 artanh 级数
@@ -305,11 +306,11 @@ Partial Public Class ClassMatrix
         Return BgFmt(BgLnInt(m, W) - sc * BgLnInt(10, W), W, BgDigits)
     End Function
 
-    '解析 s 并估计 e^|x| 的整数位数; 超过 10000 位时返回 False
+    '解析 s 并估计 e^|x| 的整数位数; 超过 1000 位时返回 False
     Private Function BgExpArg(ByVal s As String, ByRef m As BigInteger, ByRef sc As Integer, ByRef digs As Integer) As Boolean
         If Not BgParse(s, m, sc) Then Return False
         Dim xd As Double = Math.Abs(CDbl(BgDec(m, sc)))
-        If Double.IsInfinity(xd) Or xd > 23000 Then Return False
+        If Double.IsInfinity(xd) Or xd > 2300 Then Return False
         digs = CInt(Math.Ceiling(xd / Math.Log(10)))
         Return True
     End Function
@@ -469,7 +470,7 @@ Partial Public Class ClassMatrix
         Dim m As BigInteger, sc As Integer, p As BigInteger = 1
         If Not BgParse(a, m, sc) Then Return ""
         For k As Integer = 0 To n - 1
-            p *= m + k * stp * BgP10(sc)
+            p *= m + New BigInteger(stp) * k * BgP10(sc)
         Next
         Return BgDec(p, sc * n)
     End Function

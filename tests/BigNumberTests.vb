@@ -108,7 +108,7 @@ Public Class BigNumberTests
         Near(Fn.BigNumberExp(Fn.BigNumberLog("2")), "2", 295)
         Assert.StartsWith("26881171418161354484126255515800135873611118.7737419224", Fn.BigNumberExp("100"))
         Assert.Equal("0", Fn.BigNumberExp("-1000"))
-        Assert.Equal("", Fn.BigNumberExp("100000"))
+        Assert.Equal("", Fn.BigNumberExp("2400"))
         Assert.StartsWith("0.84147098480789650665250232163029899962256306079837", Fn.BigNumberTriCal("1", 0))
         Assert.StartsWith("1.55740772465490223050697480745836017308725077238152", Fn.BigNumberTriCal("1", 2))
         Assert.StartsWith("-0.85220084976718880177", Fn.BigNumberTriCal("10000000000000000000000", 0))
