@@ -130,7 +130,7 @@ Partial Public Class ClassMatrix
                     Next
                 Case Else
                     For Each mm As Match In Regex.Matches(body, "(?m)^([^=\n]+)=(.+?)([+-](?:[\d.]+(?:[eE][+-]?\d+)?|Infinity|NaN))i$")
-                        Plus.Add(New Plural(Double.Parse(mm.Groups(2).Value, Globalization.NumberStyles.Float, Inv), Double.Parse(mm.Groups(3).Value, Globalization.NumberStyles.Float, Inv)) With {.Name = mm.Groups(1).Value})
+                        Plus.Add(New Plural(Double.Parse(mm.Groups(2).Value, Globalization.NumberStyles.Float, Inv), Double.Parse(mm.Groups(3).Value.TrimStart("+"c), Globalization.NumberStyles.Float, Inv)) With {.Name = mm.Groups(1).Value})
                     Next
             End Select
         Next
