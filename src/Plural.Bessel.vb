@@ -210,7 +210,7 @@ Partial Public Class Plural
         Dim r As Double = Abs(z), c As Double = Math.Abs(nu.Real), pm As Double = 0, s As Double = 0
         Do While s < 60
             s += 0.1
-            Dim e As Double = c * s - r * Math.Sinh(s)
+            Dim e As Double = c * s - r * (Math.Cosh(s) - 1)
             If e > pm Then pm = e
             If e < pm - 45 Then Exit Do
         Loop
