@@ -384,6 +384,10 @@ Partial Public Class Plural
 
     'Struve H/L：|z|≤30 用级数，否则 H = Y + 渐近部分，L = I + 渐近部分或经 H 转换
     Private Function BsStruve(ByVal nu As Plural, ByVal z As Plural, ByVal n As Integer, ByVal isL As Boolean) As Plural
+        If BsNonPosInt(nu + 1.5) Then
+            If isL Then Return BsI(-nu, z, n)
+            Return If(CInt(nu.Real + 0.5) Mod 2 = 0, 1, -1) * BsJ(-nu, z, n)
+        End If
         If z.Imag < 0 Then Return BsConj(BsStruve(BsConj(nu), BsConj(z), n, isL))
         If Abs(z) <= 30 Then
             Dim ratio As Double
@@ -455,7 +459,7 @@ Partial Public Class Plural
         Return BsSeries(New Plural() {a}, New Plural() {b}, z, n, ratio)
     End Function
 
-    'Tricomi U：沿 arg t = -arg z 的射线积分 (1/Γ(a))∫ e^(-zt) t^(a-1) (1+t)^(b-a-1) dt，
+    'Tricomi U：沿 arg t = -arg z（限制在 ±3π/4 内）的射线积分 (1/Γ(a))∫ e^(-zt) t^(a-1) (1+t)^(b-a-1) dt，
     '起点一段 [0,T] 逐项积分（对 a 解析延拓），其余在对数尺度上用 n 段求积
     Private Function BsU(ByVal a As Plural, ByVal b As Plural, ByVal z As Plural, ByVal n As Integer) As Plural
         If BsNonPosInt(a) Then
@@ -467,8 +471,9 @@ Partial Public Class Plural
             Return pc * BsSeries(New Plural() {a}, New Plural() {b}, z, m + 2, ratio)
         End If
         Dim r As Double = Abs(z), al As Double = Math.Atan2(z.Imag, z.Real)
+        Dim phi As Double = Math.Max(-0.75 * Math.PI, Math.Min(0.75 * Math.PI, -al)), rr As Double = r * Math.Cos(al + phi)
         Dim tau As Double = Math.Min(0.5, 1 / r)
-        Dim c As Plural = b - a - 1, e As Plural = BsPolar(1, -al), tt As Plural = tau * e
+        Dim c As Plural = b - a - 1, e As Plural = BsPolar(1, phi), tt As Plural = tau * e
         Dim g0 As Plural = New Plural(1, 0), g1 As Plural = c - z, tk As Plural = tt
         Dim sum As Plural = 1 / a + g1 * tt / (a + 1)
         For k As Integer = 1 To 500
@@ -479,12 +484,12 @@ Partial Public Class Plural
             g0 = g1 : g1 = g2
             If k > 5 And Abs(term) < 1.0E-17 * Abs(sum) Then Exit For
         Next
-        Dim head As Plural = PluralExp(a * New Plural(Math.Log(tau), -al)) * sum
-        Dim ca As Double = Math.Max(0, c.Real), pm As Double = -1.0E+300, x As Double = 0, lx As Double = 0
+        Dim head As Plural = PluralExp(a * New Plural(Math.Log(tau), phi)) * sum
+        Dim ca As Double = Math.Max(0, c.Real), pm As Double = -1.0E+300, x As Double = 0
         Do While x < 200
             x += 0.1
             Dim rho As Double = tau * Math.Exp(x)
-            Dim lm As Double = -r * rho + a.Real * Math.Log(rho) + ca * Math.Log(1 + rho)
+            Dim lm As Double = -rr * rho + a.Real * Math.Log(rho) + ca * Math.Log(1 + rho)
             If lm > pm Then pm = lm
             If lm < pm - 45 Then Exit Do
         Loop
@@ -492,7 +497,7 @@ Partial Public Class Plural
         Dim tail As Plural = BsQuad(Function(y)
                                         Dim rho As Double = tau * Math.Exp(y)
                                         Dim t As Plural = rho * e
-                                        Return PluralExp(-r * rho + am1 * New Plural(Math.Log(rho), -al)) * ((1 + t) ^ c) * t
+                                        Return PluralExp(am1 * New Plural(Math.Log(rho), phi) - z * t) * ((1 + t) ^ c) * t
                                     End Function, 0, x, n)
         Return BsRGamma(a) * (head + tail)
     End Function

@@ -129,6 +129,9 @@ Public Class PluralBesselTests
             Near(2 / x * Z(P.PluralStruveH(C(1), Q(x), Nothing)) + t, Q(Z(P.PluralStruveH(C(0), Q(x), Nothing)) + Z(P.PluralStruveH(C(2), Q(x), Nothing))))
             Near(2 / x * Z(P.PluralStruveL(C(1), Q(x), Nothing)) + t, Q(Z(P.PluralStruveL(C(0), Q(x), Nothing)) - Z(P.PluralStruveL(C(2), Q(x), Nothing))))
         Next
+        ' half-integer orders where the series has a pole: H(-3/2) = -J(3/2), L(-3/2) = I(3/2)
+        Near(-Z(P.PluralBesselJ(C(1.5), C(2, 1), C(2000))), P.PluralStruveH(C(-1.5), C(2, 1), Nothing))
+        Near(Z(P.PluralBesselI(C(1.5), C(2, 1), C(2000))), P.PluralStruveL(C(-1.5), C(2, 1), Nothing))
         ' L0(x) = -i H0(ix) across the two large-|z| routes of L
         Near(-I * Z(P.PluralStruveH(C(0), C(0, 40), Nothing)), P.PluralStruveL(C(0), C(40), Nothing))
     End Sub
@@ -169,7 +172,7 @@ Public Class PluralBesselTests
         Next
         Near(1 - 2 * 3.0 / 1.5 + 9 / (1.5 * 2.5), P.PluralConfluentHypergeometricM(C(-2), C(1.5), C(3), C(100)))
         Dim a As New Complex(0.3, 0.2)
-        For Each x In New Complex() {New Complex(2, -1), 0.2, New Complex(-3, 0.5), 30}
+        For Each x In New Complex() {New Complex(2, -1), 0.2, New Complex(-3, 0.5), -3, 30}
             Near(Complex.Pow(x, -a), P.PluralConfluentHypergeometricU(Q(a), Q(a + 1), Q(x), Nothing))
         Next
         Near(Complex.Pow(1.7, 0.7), P.PluralConfluentHypergeometricU(C(-0.7), C(0.3), C(1.7), C(2000)))
