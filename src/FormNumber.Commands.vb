@@ -157,4 +157,19 @@ Partial Public Class FormNumber
         Next
         Return True
     End Function
+
+    ''' <summary>
+    ''' Quadratic form x'Ax of a symmetric A to its standard form by an orthogonal change x = Q y: re
+    ''' gets Q, and the standard form is shown.
+    ''' </summary>
+    Private Function Quadratic(ByVal A(,) As Double, ByVal m As Integer, ByRef re(,) As Double) As Boolean
+        Dim d(,) As Double = Nothing
+        If Not Run_Function.Math_Matrix_EigSym(A, m, 14, d, re) Then DispContant("二次型的矩阵必须是对称方阵") : Return False
+        Dim f As String = ""
+        For i As Integer = 0 To m - 1
+            f &= If(i > 0 And d(i, 0) >= 0, "+", "") & d(i, 0).ToString & "*y" & (i + 1).ToString & "^2"
+        Next
+        DispContant("标准形: f=" & f)
+        Return True
+    End Function
 End Class
