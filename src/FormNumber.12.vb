@@ -659,7 +659,7 @@ SetSelection:
         ' hidden RichTextBox_HighlightFunction. Only the lines from the old selection start to the
         ' new caret are recoloured there, and then the Rtf is copied back.
         If IsHighlightF = True AndAlso s.Length <= 10000 Then
-            Me.RichTextBox_HighlightFunction.Rtf = RichObj.Rtf
+            CopyRtf(RichObj, Me.RichTextBox_HighlightFunction)
             Me.RichTextBox_HighlightFunction.SelectionStart = RichObj.SelectionStart
             Me.RichTextBox_HighlightFunction.SelectionLength = RichObj.SelectionLength
             Me.RichTextBox_HighlightFunction.SelectedText = s
@@ -724,7 +724,7 @@ SetSelection:
             PopIsTrue = True
             IsHighlightF = False
             Application.DoEvents()
-            objTo.Rtf = obj.Rtf
+            CopyRtf(obj, objTo)
             Application.DoEvents()
             IsHighlightF = True
             PopIsTrue = False

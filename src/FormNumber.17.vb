@@ -501,7 +501,7 @@ jiemian:
                     If zc_ct = "(" Then
                         ' The line is rebuilt in RichTextBox_HighlightFunction from a copy of the
                         ' RTF, so the balance test works on line text without touching the editor.
-                        RichTextBox_HighlightFunction.Rtf = RichTextBox_obj.Rtf
+                        CopyRtf(RichTextBox_obj, RichTextBox_HighlightFunction)
                         zc_start = RichTextBox_HighlightFunction.GetLineFromCharIndex(RichTextBox_obj.SelectionStart)
                         If zc_start < 0 Or zc_start >= RichTextBox_HighlightFunction.Lines.Count Then
                             Exit Sub

@@ -405,7 +405,7 @@ L7:
             Dim selectionIndex As Integer, currentIndex As Integer, lineCount As Integer, line As String, lineIndex As Integer
             ' Colouring is done on a copy and the result is written back as RTF. Replacing Rtf
             ' resets the caret, so its position is saved first and restored below.
-            RichTextBox_HighlightFunction.Rtf = obj.Rtf
+            CopyRtf(obj, RichTextBox_HighlightFunction)
             lineIndex = RichTextBox_HighlightFunction.GetLineFromCharIndex(obj.SelectionStart)
             lineCount = RichTextBox_HighlightFunction.Lines.Count
             If lineIndex >= 0 And lineIndex < lineCount Then
@@ -433,7 +433,7 @@ L7:
                         RichTextBox_HighlightFunction.SelectionColor = HighlightF
                     End If
                 Next
-                obj.Rtf = RichTextBox_HighlightFunction.Rtf
+                CopyRtf(RichTextBox_HighlightFunction, obj)
                 ListBox1.Focus()
                 obj.SelectionStart = selectionIndex
                 obj.SelectionLength = 0

@@ -110,7 +110,7 @@ Partial Public Class FormNumber
             ' color. Highlighting works on a copy in the hidden box, over lines FS to the new last
             ' line.
             If IsHighlightF AndAlso Contant.Length <= 10000 Then '字符大于1万个高亮行就行了
-                RichTextBox_HighlightFunction.Rtf = RichTextBox_math1.Rtf '复制富文本
+                CopyRtf(RichTextBox_math1, RichTextBox_HighlightFunction) '复制富文本
                 Dim FS As Integer = RichTextBox_HighlightFunction.GetLineFromCharIndex(RichTextBox_math1.SelectionStart)
                 RichTextBox_HighlightFunction.AppendText(Contant)
                 HighlitRichTextBox(RichTextBox_HighlightFunction, RichTextBox_math1, FS, RichTextBox_HighlightFunction.GetLineFromCharIndex(RichTextBox_HighlightFunction.SelectionStart))

@@ -578,7 +578,7 @@ Partial Public Class FormNumber
 
                 fp.VBNETToolStripMenuItem_Click(Nothing, Nothing)
                 fp.ColorFunction(0, RichTextBox_HighlightFunction.Lines.Count - 1)
-                fp.RichTextBox_Code.Rtf = RichTextBox_HighlightFunction.Rtf
+                CopyRtf(RichTextBox_HighlightFunction, fp.RichTextBox_Code)
                 fp.IsPop = 0
                 fp.Visible = True
                 fp.Show()

@@ -402,8 +402,8 @@ Partial Public Class FormNumber
                         DispContant("表达式有误")
                     Else
                         ' With display off, Enter is swallowed and a line break appended by hand,
-                        ' unless IsRunMulComment is set.
-                        If IsRunMulComment = False Then
+                        ' unless IsRunMulComment is set or no key event came with the line.
+                        If IsRunMulComment = False AndAlso e IsNot Nothing Then
                             e.SuppressKeyPress = True
                             RichTextBox_math1.AppendText(vbCrLf)
                         End If

@@ -2,6 +2,18 @@ Partial Public Class FormNumber
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
+    ''' Copies source's formatted text into target. Mono's RichTextBox writes a paragraph mark after
+    ''' the last line, which reads back as one more newline than the text had; it is dropped here.
+    ''' </summary>
+    Public Shared Sub CopyRtf(ByVal source As RichTextBox, ByVal target As RichTextBox)
+        target.Rtf = source.Rtf
+        If target.TextLength > source.TextLength Then
+            target.Select(source.TextLength, target.TextLength - source.TextLength)
+            target.SelectedText = ""
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Sum of the alternating series a0 - a1 + a2 - ... whose terms A holds row by row, by Euler's
     ''' transform: the sum of (-1)^n * (forward difference n of a at 0) / 2^(n+1).
     ''' </summary>

@@ -60,7 +60,7 @@ Partial Public Class FormNumber
         ' restored.
         flag = Me.IsHighlightF
         IsHighlightF = False
-        RichTextBox_math1.Rtf = Me.RichTextBox_HighlightFunction.Rtf
+        CopyRtf(Me.RichTextBox_HighlightFunction, RichTextBox_math1)
         For i = j To Math1.Length - 1
             Me.显示矩阵(Math1(i).K1, Math1(i).m, i)
         Next

@@ -563,10 +563,10 @@ Partial Public Class FormNumber
                 ' anything reading it during the assignment sees it off.
                 If IsHighlightF = True Then
                     IsHighlightF = False
-                    RichTextBox_math1.Rtf = RichTextBox_HighlightFunction.Rtf
+                    CopyRtf(RichTextBox_HighlightFunction, RichTextBox_math1)
                     IsHighlightF = True
                 Else
-                    RichTextBox_math1.Rtf = RichTextBox_HighlightFunction.Rtf
+                    CopyRtf(RichTextBox_HighlightFunction, RichTextBox_math1)
                 End If
             Else
                 If Extension = ".html" Or Extension = ".htm" Then

@@ -130,7 +130,7 @@ Public Class FormProgram
             RichTextBox_Code.SelectedText = s
             IsPop = 0
         Else
-            RichTextBox_HighlightFunction.Rtf = RichTextBox_Code.Rtf
+            FormNumber.CopyRtf(RichTextBox_Code, RichTextBox_HighlightFunction)
             RichTextBox_HighlightFunction.SelectionStart = RichTextBox_Code.SelectionStart
             RichTextBox_HighlightFunction.SelectionLength = RichTextBox_Code.SelectionLength
             RichTextBox_HighlightFunction.SelectedText = s
@@ -150,7 +150,7 @@ Public Class FormProgram
             ColorFunction(Rrtb1, Rrtb2)
 
             IsPop = -1
-            RichTextBox_Code.Rtf = RichTextBox_HighlightFunction.Rtf
+            FormNumber.CopyRtf(RichTextBox_HighlightFunction, RichTextBox_Code)
             IsPop = 0
         End If
     End Sub
@@ -379,7 +379,7 @@ MyNext:
             ' The hidden box is a scratch copy. Only the caret line is recoloured there and the
             ' RTF is then copied back. Writing Rtf replaces the whole content and resets the
             ' caret, which is restored from Starts.
-            RichTextBox_HighlightFunction.Rtf = RichTextBox_Code.Rtf
+            FormNumber.CopyRtf(RichTextBox_Code, RichTextBox_HighlightFunction)
 
             Rrtb1 = RichTextBox_HighlightFunction.GetLineFromCharIndex(RichTextBox_Code.SelectionStart)     '当前选择所在的行数
             Dim RMx As Integer = RichTextBox_HighlightFunction.Lines.Count
@@ -435,7 +435,7 @@ MyNext:
                 System.Windows.Forms.Application.DoEvents()
                 ' -1 keeps the Rtf write from re-entering this handler.
                 IsPop = -1
-                RichTextBox_Code.Rtf = RichTextBox_HighlightFunction.Rtf
+                FormNumber.CopyRtf(RichTextBox_HighlightFunction, RichTextBox_Code)
                 IsPop = 0
                 RichTextBox_Code.SelectionStart = Starts
                 System.Windows.Forms.Application.DoEvents()
@@ -486,7 +486,7 @@ MyNext:
             If RichTextBox_Code.SelectionStart > 0 Then
                 S = Mid(RichTextBox_Code.Text, RichTextBox_Code.SelectionStart, 1)
                 If S = "(" Then
-                    RichTextBox_HighlightFunction.Rtf = RichTextBox_Code.Rtf
+                    FormNumber.CopyRtf(RichTextBox_Code, RichTextBox_HighlightFunction)
                     Rrtb1 = RichTextBox_HighlightFunction.GetLineFromCharIndex(RichTextBox_Code.SelectionStart)     '当前选择所在的行数
                     If Rrtb1 < 0 Or Rrtb1 >= RichTextBox_HighlightFunction.Lines.Count Then
                         Exit Sub
@@ -942,7 +942,7 @@ MyNext:
         Else
             ColorFunction(0, RichTextBox_HighlightFunction.Lines.Count - 1)
             IsPop = -1
-            RichTextBox_Code.Rtf = RichTextBox_HighlightFunction.Rtf
+            FormNumber.CopyRtf(RichTextBox_HighlightFunction, RichTextBox_Code)
             IsPop = 0
             RichTextBox_Code.SelectionStart = RichTextBox_Code.TextLength
         End If

@@ -200,7 +200,7 @@ Public Class PluralBesselTests
         Next
         ' F_L(eta, rho) ~ C_L(eta) rho^(L+1) for small rho: C0(1) = sqrt(2 pi/(e^(2 pi)-1)), C2(1) = 4 e^(-pi/2) |G(3+i)|/5!, next term eta rho/(L+1)
         Dim c0 = Math.Sqrt(2 * Math.PI / (Math.Exp(2 * Math.PI) - 1))
-        Near(c0 * 0.00000001, P.PluralCoulombWaveF(C(0), C(1), C(0.00000001), Nothing), 0.00000001)
+        Near(c0 * 0.00000001 * (1 + 0.00000001), P.PluralCoulombWaveF(C(0), C(1), C(0.00000001), Nothing), 0.00000001)
         Dim c2 = 4 * Math.Exp(-Math.PI / 2) * Math.Sqrt(10 * Math.PI / Math.Sinh(Math.PI)) / 120
         Near(c2 * 0.000000000001 * (1 + 0.0001 / 3), P.PluralCoulombWaveF(C(2), C(1), C(0.0001), Nothing), 0.0000001)
     End Sub
