@@ -1,0 +1,57 @@
+Imports System.Windows.Forms
+
+''' <summary>
+''' Job tests go through the program as a user does: FormNumber, its default instance, runs as
+''' the main form of its own UI thread, and lines are typed into its consoles through their
+''' KeyDown handlers on that thread.
+''' </summary>
+Public Module ConsoleInput
+    Private Main As FormNumber
+    Private ReadOnly Shown As New Threading.ManualResetEvent(False)
+
+    Public Function Calculator() As FormNumber
+        SyncLock Shown
+            If Main Is Nothing Then
+                Dim t As New Threading.Thread(Sub()
+                                                  Main = plugin.My.MyProject.Forms.FormNumber
+                                                  AddHandler Main.Shown, Sub() Shown.Set()
+                                                  Application.Run(Main)
+                                              End Sub)
+                t.SetApartmentState(Threading.ApartmentState.STA)
+                t.IsBackground = True
+                t.Start()
+                Shown.WaitOne()
+            End If
+        End SyncLock
+        Return Main
+    End Function
+
+    '在程序的界面线程上执行
+    Public Function OnUi(Of T)(ByVal f As Func(Of T)) As T
+        Return CType(Calculator().Invoke(f), T)
+    End Function
+
+    '在框的最后一行输入line并按回车，返回这一行之后新出现的文本
+    Private Function Type(ByVal box As RichTextBox, ByVal line As String, ByVal handler As Action(Of Object, KeyEventArgs)) As String
+        Return OnUi(Function()
+                        If box.TextLength > 0 And Not box.Text.EndsWith(vbLf) Then box.AppendText(vbLf)
+                        box.AppendText(line)
+                        Dim start As Integer = box.TextLength
+                        handler(box, New KeyEventArgs(Keys.Enter))
+                        Application.DoEvents()
+                        Return box.Text.Substring(Math.Min(start, box.TextLength)).Trim()
+                    End Function)
+    End Function
+
+    '矩阵控制台
+    Public Function TypeMatrix(ByVal line As String) As String
+        Dim f As FormNumber = Calculator()
+        Return Type(f.RichTextBox_math1, line, AddressOf f.RichTextBox_math1_KeyDown)
+    End Function
+
+    '复数控制台
+    Public Function TypeComplex(ByVal line As String) As String
+        Dim f As FormNumber = Calculator()
+        Return Type(f.RichTextBox_express, line, AddressOf f.RichTextBox_express_KeyDown)
+    End Function
+End Module

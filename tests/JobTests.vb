@@ -1,0 +1,43 @@
+Imports System.Windows.Forms
+
+Public Class JobTests
+    <Fact>
+    Public Sub MatrixConsoleBuildsEvaluatesAndRunsNamedCommands()
+        Assert.Contains("[ 1.00000000000000    2.00000000000000", TypeMatrix("a=[1,2;3,4]"))
+        Dim b As String = TypeMatrix("b=a*2+1")
+        Assert.StartsWith("b =", b)
+        Assert.Matches("3\.0+\s+5\.0+\s+7\.0+\s+9\.0+", b)
+        Assert.Matches("ans =\s+\[-2\.0+ \]", TypeMatrix("det(a)"))
+    End Sub
+
+    <Fact>
+    Public Sub ComplexConsoleKeepsVariables()
+        Assert.Equal("z = 3 + 4i", TypeComplex("z=3+4*i"))
+        Assert.Equal("ans = 5", TypeComplex("abs(z)"))
+    End Sub
+End Class
+
+Public Class MenuTests
+    <Fact>
+    Public Sub MenusOpenEveryWindowWithItsResources()
+        Dim f = Calculator()
+        OnUi(Function()
+                 For Each item In {f.ToolStripMenuItem1, f.ToolStripMenuItem20, f.选项ToolStripMenuItem, f.关于本程序ToolStripMenuItem}
+                     item.PerformClick()
+                 Next
+                 Return True
+             End Function)
+        Threading.Thread.Sleep(1500)
+        Dim names = OnUi(Function() Application.OpenForms.Cast(Of Form).Select(Function(w) w.Name).ToArray())
+        For Each n In {"FormProgram", "FormPlotData", "FormSet", "FormDescription"}
+            Assert.Contains(n, names)
+        Next
+        Assert.Equal("科学计算器V8.0", OnUi(Function() Application.OpenForms("FormDescription").Controls("Label_Name").Text))
+        OnUi(Function()
+                 For Each w In Application.OpenForms.Cast(Of Form).Where(Function(x) x IsNot f).ToArray()
+                     w.Close()
+                 Next
+                 Return True
+             End Function)
+    End Sub
+End Class
