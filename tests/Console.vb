@@ -1,5 +1,7 @@
 Imports System.Windows.Forms
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Job tests go through the program as a user does: FormNumber, its default instance, runs as
 ''' the main form of its own UI thread, and lines are typed into its consoles through their
