@@ -2,6 +2,18 @@ Partial Public Class FormNumber
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
+    ''' Copies source's formatted text into target. Mono's RichTextBox writes a paragraph mark after
+    ''' the last line, which reads back as one more newline than the text had; it is dropped here.
+    ''' </summary>
+    Public Shared Sub CopyRtf(ByVal source As RichTextBox, ByVal target As RichTextBox)
+        target.Rtf = source.Rtf
+        If target.TextLength > source.TextLength Then
+            target.Select(source.TextLength, target.TextLength - source.TextLength)
+            target.SelectedText = ""
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Sum of the alternating series a0 - a1 + a2 - ... whose terms A holds row by row, by Euler's
     ''' transform: the sum of (-1)^n * (forward difference n of a at 0) / 2^(n+1).
     ''' </summary>
@@ -155,6 +167,21 @@ Partial Public Class FormNumber
         For i = 0 To m - 1
             re(i, 0) = x(i)
         Next
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Quadratic form x'Ax of a symmetric A to its standard form by an orthogonal change x = Q y: re
+    ''' gets Q, and the standard form is shown.
+    ''' </summary>
+    Private Function Quadratic(ByVal A(,) As Double, ByVal m As Integer, ByRef re(,) As Double) As Boolean
+        Dim d(,) As Double = Nothing
+        If Not Run_Function.Math_Matrix_EigSym(A, m, 14, d, re) Then DispContant("二次型的矩阵必须是对称方阵") : Return False
+        Dim f As String = ""
+        For i As Integer = 0 To m - 1
+            f &= If(i > 0 And d(i, 0) >= 0, "+", "") & d(i, 0).ToString & "*y" & (i + 1).ToString & "^2"
+        Next
+        DispContant("标准形: f=" & f)
         Return True
     End Function
 End Class
