@@ -2,15 +2,13 @@ Partial Public Class FormNumber
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Copies source's formatted text into target. Mono's RichTextBox writes a paragraph mark after
-    ''' the last line, which reads back as one more newline than the text had; it is dropped here.
+    ''' Copies source's formatted text into target. Mono's RichTextBox writes rich text that does not
+    ''' read back the same (a paragraph mark after the last line, broken escapes for non-ASCII
+    ''' characters); the plain text is copied then.
     ''' </summary>
     Public Shared Sub CopyRtf(ByVal source As RichTextBox, ByVal target As RichTextBox)
         target.Rtf = source.Rtf
-        If target.TextLength > source.TextLength Then
-            target.Select(source.TextLength, target.TextLength - source.TextLength)
-            target.SelectedText = ""
-        End If
+        If target.Text <> source.Text Then target.Text = source.Text
     End Sub
 
     ''' <summary>
