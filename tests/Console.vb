@@ -33,10 +33,10 @@ Public Module ConsoleInput
         Return CType(Calculator().Invoke(f), T)
     End Function
 
-    '在框的最后一行输入line并按回车，返回这一行之后新出现的文本
+    '清空框后输入line并按回车，返回这一行之后新出现的文本；变量留在程序里，只有显示清空
     Private Function Type(ByVal box As RichTextBox, ByVal line As String, ByVal handler As Action(Of Object, KeyEventArgs)) As String
         Return OnUi(Function()
-                        If box.TextLength > 0 And Not box.Text.EndsWith(vbLf) Then box.AppendText(vbLf)
+                        box.Clear()
                         box.AppendText(line)
                         Dim start As Integer = box.TextLength
                         handler(box, New KeyEventArgs(Keys.Enter))
