@@ -10,7 +10,7 @@ Partial Public Class ClassMatrix
     '计算复数表达式；表达式有误时返回 False
     Public Function PluralRunMain(ByVal express As String, ByRef real As Double, ByRef imag As Double) As Boolean
         If express Is Nothing Then Return False
-        PluralText = express.Replace(" ", "")
+        PluralText = Regex.Replace(express, "\s", "")
         PluralPos = 0
         Try
             Dim z As Plural = PluralSum()
