@@ -366,7 +366,7 @@ Partial Public Class FormNumber
 
         'ans=函数或表达式
         If value.StartsWith("pluralrun(") Then  '执行计划任务
-            Strtemp = Mid(value, "pluralrun(".Length + 1, value.Length - "pluralrun(".Length)
+            Strtemp = Mid(value, "pluralrun(".Length + 1, value.Length - "pluralrun(".Length - 1)
             PluralRun(Strtemp, name_)
             Exit Sub
         End If

@@ -11,6 +11,21 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub PluralRunGivesGamma()
+        Assert.Matches("^g =\s+\[ 24\.0+    0\.0+ \]$", TypeMatrix("g=pluralrun(gamma(5))"))
+    End Sub
+
+    <Fact>
+    Public Sub PluralRunGivesBessel()
+        Assert.Contains("[ 0.76519768655796", TypeMatrix("j=pluralrun(besselj(0,1))"))
+    End Sub
+
+    <Fact>
+    Public Sub PluralRunGivesEllipticIntegral()
+        Assert.Contains("[ 1.85407467730137", TypeMatrix("k=pluralrun(elliptick(0.5))"))
+    End Sub
+
+    <Fact>
     Public Sub ComplexConsoleKeepsVariables()
         Assert.Equal("z = 3 + 4i", TypeComplex("z=3+4*i"))
         Assert.Equal("ans = 5", TypeComplex("abs(z)"))
