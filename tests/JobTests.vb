@@ -37,16 +37,21 @@ Public Class MenuTests
     Public Sub MenusOpenEveryWindowWithItsResources()
         Dim f = Calculator()
         OnUi(Function()
-                 For Each item In {f.ToolStripMenuItem1, f.ToolStripMenuItem20, f.选项ToolStripMenuItem, f.关于本程序ToolStripMenuItem}
+                 For Each item In {f.ToolStripMenuItem1, f.ToolStripMenuItem20, f.选项ToolStripMenuItem, f.关于本程序ToolStripMenuItem, f.ToolStripMenuItem9}
                      item.PerformClick()
                  Next
                  Return True
              End Function)
         Threading.Thread.Sleep(1500)
         Dim names = OnUi(Function() Application.OpenForms.Cast(Of Form).Select(Function(w) w.Name).ToArray())
-        For Each n In {"FormProgram", "FormPlotData", "FormSet", "FormDescription"}
+        For Each n In {"FormProgram", "FormPlotData", "FormSet", "FormDescription", "FormFind"}
             Assert.Contains(n, names)
         Next
+        TypeMatrix("px=[1,2,3]")
+        TypeMatrix("py=[4,5,6]")
+        TypeMatrix("fplot(px,py)")
+        Threading.Thread.Sleep(500)
+        Assert.Equal(3, OnUi(Function() Application.OpenForms.OfType(Of FormFPlot).Single().Curves()(0)(0).Length))
         Assert.Equal("科学计算器V8.0", OnUi(Function() Application.OpenForms("FormDescription").Controls("Label_Name").Text))
         OnUi(Function()
                  For Each w In Application.OpenForms.Cast(Of Form).Where(Function(x) x IsNot f).ToArray()
