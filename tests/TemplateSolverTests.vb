@@ -106,14 +106,15 @@ Public Class TemplateSolverTests
     <Fact>
     Public Sub NewtonSwarmAndGeneticMinimisersOfTheSolveFamily()
         Dim r As Double = Math.Sqrt(2)
-        'types 0 swarm, 1 Newton, 4 damped Newton on a system; 2 genetic and 3 swarm minimise Rosenbrock
+        'types 0 swarm, 1 Newton, 4 damped Newton on a system; 2 genetic and 3 swarm minimise a quadratic whose least value 3 lies at (1, 2)
         For Each t As Short In New Short() {1, 4, 0}
             Run("ns,ne", "nlinSolvePSO3", "x^2+y^2-4,x-y", "x,y", "1", "40", "3000", "1e-20", "1.5", "1.5", "0.7", "1", "1", "-1", "5", "0", t, "ns")
             Near({r, r}, Values("ns"), If(t = 0, 0.000001, 0.000000001))
         Next
         For Each t As Short In New Short() {2, 3}
-            Run("ns,ne", "nlinSolvePSO3", "(x-1)^2+100*(y-x^2)^2", "x,y", "0", "60", "3000", "0", "1.5", "1.5", "0.7", "1", "1", "-1", "5", "-5", t, "ns")
-            Near({1, 1}, Values("ns"), 0.001)
+            Run("ns,ne", "nlinSolvePSO3", "(x-1)^2+10*(y-2)^2+(x-1)*(y-2)+3", "x,y", "0", "60", "3000", "0", "1.5", "1.5", "0.7", "1", "1", "-1", "5", "-5", t, "ns")
+            Near({1, 2}, Values("ns"), 0.001)
+            Near({3}, Values("ne"), 0.000001)
         Next
         TypeMatrix("n3=[1,2,3]")
         Assert.Contains("第2、3个参数不对应", Run("ns", "nlinSolvePSO3", "x^2+y^2-4,x-y", "x,y", "n3", "40", "3000", "1e-20", "1.5", "1.5", "0.7", "1", "1", "-1", "5", "0", 1S, "ns"))
