@@ -131,8 +131,8 @@ Partial Public Class FormNumber
             c2_ = 2
         End Try
         If Accelerate_A = "" Then '常量因子 
-            V1 = c1 + c2
-            If V1 >= 4 Then
+            V1 = c1_ + c2_
+            If V1 <= 4 Then
                 V1 = 1
             Else
                 V1 = 2 - V1 - Math.Sqrt(V1 * (V1 - 4))
