@@ -18,7 +18,7 @@ Partial Public Class FormNumber
         Dim rest = Function(i As Integer) String.Join(",", a, i, a.Length - i)
 
         Select Case c
-            ' F01 elementwise functions, rounding, addition, bit operations
+            ' F01 elementwise functions, rounding, bit operations
             Case "abs", "acos", "asin", "atan", "ceiling", "cos", "cosh", "exp", "floor", "rounding", "log", "ln",
                  "log10", "round", "sign", "sin", "sinh", "sqrt", "tan", "tanh", "truncate", "cot", "acot", "coth",
                  "acoth", "csc", "sec", "asinh", "acosh", "atanh", "asec", "acsc", "asech", "acsch", "sech", "csch"
@@ -28,8 +28,6 @@ Partial Public Class FormNumber
                 ElseIf n(1, 1, c & "(a)") Then
                     If Not MathCalculate(c, a(0), ans) Then DispContant("无法识别的变量:" & a(0))
                 End If
-            Case "add"
-                If n(2, 2, "add(a,b)") Then Matrix_AddSubMulDiv(a(0), a(1), ans, 1)
             Case "bitxor", "bitand", "bitor"
                 If n(2, 2, c & "(a,b)") Then BitRun(a(0), a(1), Array.IndexOf({"bitxor", "bitand", "bitor"}, c), ans)
             Case "bitnot"
@@ -162,9 +160,9 @@ Partial Public Class FormNumber
                 If n(2, 3, "beta(x,y) 或 beta(a,b,x)") Then
                     If a.Length = 2 Then Beta(a(0), a(1), ans) Else Beta(a(0), a(1), a(2), ans, 1)
                 End If
-            Case "fdis", "logisticdis", "nordis", "nordisp", "x2disp", "tdisp", "fdisp", "rdis", "binomial", "inversebeta"
+            Case "fdis", "logisticdis", "nordis", "nordisp", "x2disp", "tdisp", "fdisp", "betadis", "binomial", "inversebeta"
                 ' Typed as (x, a, b), as the handler's messages number them.
-                If n(1, 3, c & "(x,a,b)") Then Beta(p(1, "0"), p(2, "0"), a(0), ans, Array.IndexOf({"", "", "fdis", "logisticdis", "nordis", "nordisp", "x2disp", "tdisp", "fdisp", "rdis", "binomial", "inversebeta"}, c))
+                If n(1, 3, c & "(x,a,b)") Then Beta(p(1, "0"), p(2, "0"), a(0), ans, Array.IndexOf({"", "", "fdis", "logisticdis", "nordis", "nordisp", "x2disp", "tdisp", "fdisp", "betadis", "binomial", "inversebeta"}, c))
             Case "sinint", "cosint", "expint"
                 If n(1, 2, c & "(x,下限)") Then SinIntOrCosInt(a(0), If(a.Length = 2, a(1), Nothing), ans, Array.IndexOf({"", "sinint", "cosint", "expint"}, c))
             Case "gamma"
