@@ -1,13 +1,17 @@
 ' 命令2补充1 through the matrix console: each family once, a good line and a mistake its handler checks.
 Public Class Dispatch1Tests
     ' Types a line and returns what followed it. Highlighting is off so that messages reach the box
-    ' as plain text (Mono's RichTextBox drops text appended to the hidden highlight box).
+    ' as plain text (Mono's RichTextBox drops text appended to the hidden highlight box); the box
+    ' is cleared afterwards, as clc does, so its CRLFs do not shift the offsets of later tests.
     Private Shared Function Run(ByVal line As String) As String
         Dim f As FormNumber = Calculator()
         OnUi(Function() Highlight(f, False))
         TypeMatrix(line)
         Dim t As String = OnUi(Function() f.RichTextBox_math1.Text)
-        OnUi(Function() Highlight(f, True))
+        OnUi(Function()
+                 f.RichTextBox_math1.Clear()
+                 Return Highlight(f, True)
+             End Function)
         Return t.Substring(t.LastIndexOf(line) + line.Length).Trim()
     End Function
 
@@ -18,9 +22,9 @@ Public Class Dispatch1Tests
 
     <Fact>
     Public Sub ElementwiseRoundAndBitsRouteByName()
-        Run("a=[1.2345 -0.5]")
-        Assert.Matches("s =\s+\[ 0\.943983323944\d*\s+-0\.479425538604\d* \]", Run("s=sin(a)"))
-        Assert.Matches("\[ 1\.23000+\s+-0\.50000+ \]", Run("r=round(a,2)"))
+        Run("d1a=[1.2345 -0.5]")
+        Assert.Matches("d1s =\s+\[ 0\.943983323944\d*\s+-0\.479425538604\d* \]", Run("d1s=sin(d1a)"))
+        Assert.Matches("\[ 1\.23000+\s+-0\.50000+ \]", Run("d1r=round(d1a,2)"))
         Assert.Matches("\[ 6\.0+ \]", Run("bitxor(12,10)"))
         Assert.Matches("\[-1\.0+ \]", Run("bitnot(0)"))
         Assert.Equal("acos函数不能接收2这个参数,因为acos运算对象只能在[-1,1]之间.", Run("acos(2)"))
@@ -30,21 +34,21 @@ Public Class Dispatch1Tests
 
     <Fact>
     Public Sub VariablesAreCheckedDuplicatedAndDeleted()
-        Run("b=[1 2;3 4]")
-        Assert.Matches("\[ 1\.0+\s+0\.0+ \]", Run("variableisexist(b,zz)"))
-        Assert.Matches("d =\s+\[ 1\.0+\s+2\.0+\s+3\.0+\s+4\.0+\s+1\.0+\s+2\.0+\s+3\.0+\s+4\.0+ \]", Run("d=duplicate(b,2)"))
-        Assert.Equal("d:变量已经清除", Run("die(d)"))
-        Assert.Equal("无法识别的变量名称:d", Run("die(d)"))
-        Assert.Equal("duplicate函数的参数个数有误,用法:duplicate(变量,次数)", Run("duplicate(b)"))
+        Run("d1b=[1 2;3 4]")
+        Assert.Matches("\[ 1\.0+\s+0\.0+ \]", Run("variableisexist(d1b,zz)"))
+        Assert.Matches("d1d =\s+\[ 1\.0+\s+2\.0+\s+3\.0+\s+4\.0+\s+1\.0+\s+2\.0+\s+3\.0+\s+4\.0+ \]", Run("d1d=duplicate(d1b,2)"))
+        Assert.Equal("d1d:变量已经清除", Run("die(d1d)"))
+        Assert.Equal("无法识别的变量名称:d1d", Run("die(d1d)"))
+        Assert.Equal("duplicate函数的参数个数有误,用法:duplicate(变量,次数)", Run("duplicate(d1b)"))
     End Sub
 
     <Fact>
     Public Sub SymbolicTextIsCutSubstitutedAndEncoded()
-        Assert.Equal("f = ""bcd""", Run("f=symmid(""abcdef"",2,3)"))
+        Assert.Equal("d1f = ""bcd""", Run("d1f=symmid(""abcdef"",2,3)"))
         Assert.Matches("\[ 5\.0+ \]", Run("symvalue(""x^2+y"",x,y,2,1)"))
         Assert.Equal("symvalue参数个数有问题", Run("symvalue(""x^2+y"",x,y,2)"))
-        Assert.Equal("t = " & vbCrLf & """61,62""", Run("t=stringtoascii(""ab"")"))
-        Assert.Equal("u = " & vbCrLf & """ab""", Run("u=asciitostring(61,62)"))
+        Assert.Equal("d1t = " & vbCrLf & """61,62""", Run("d1t=stringtoascii(""ab"")"))
+        Assert.Equal("d1u = " & vbCrLf & """ab""", Run("d1u=asciitostring(61,62)"))
     End Sub
 
     <Fact>
@@ -56,24 +60,24 @@ Public Class Dispatch1Tests
 
     <Fact>
     Public Sub MatricesAreBuiltSearchedAndEdited()
-        Run("x1=[1 2 3]")
-        Run("y1=[1 4 5]")
-        Assert.Matches("t =\s+\[ 1\.0+\s+4\.0+\s+5\.0+\s+2\.0+\s+1\.0+\s+4\.0+\s+3\.0+\s+2\.0+\s+1\.0+ \]", Run("t=toeplitz(x1,y1)"))
-        Run("b=[1 2;3 4]")
-        Assert.Matches("\[ 3\.0+\s+4\.0+ \]", Run("find(b,>,2)"))
-        Assert.Equal("第2个参数有误", Run("find(b,<>,2)"))
-        Assert.Matches("v =\s+\[ 4\.0+ \]\s+ij =\s+\[ 2\.0+\s+2\.0+ \]", Run("[v,ij]=max(b)"))
-        Assert.Matches("\[ 3\.0+ \]", Run("getarrydata(b,2,1)"))
-        Assert.Equal("toeplitz函数的参数个数有误,用法:toeplitz(x,y)", Run("toeplitz(x1)"))
+        Run("d1x1=[1 2 3]")
+        Run("d1y1=[1 4 5]")
+        Assert.Matches("d1t =\s+\[ 1\.0+\s+4\.0+\s+5\.0+\s+2\.0+\s+1\.0+\s+4\.0+\s+3\.0+\s+2\.0+\s+1\.0+ \]", Run("d1t=toeplitz(d1x1,d1y1)"))
+        Run("d1b=[1 2;3 4]")
+        Assert.Matches("\[ 3\.0+\s+4\.0+ \]", Run("find(d1b,>,2)"))
+        Assert.Equal("第2个参数有误", Run("find(d1b,<>,2)"))
+        Assert.Matches("d1v =\s+\[ 4\.0+ \]\s+d1ij =\s+\[ 2\.0+\s+2\.0+ \]", Run("[d1v,d1ij]=max(d1b)"))
+        Assert.Matches("\[ 3\.0+ \]", Run("getarrydata(d1b,2,1)"))
+        Assert.Equal("toeplitz函数的参数个数有误,用法:toeplitz(x,y)", Run("toeplitz(d1x1)"))
     End Sub
 
     <Fact>
     Public Sub SorSolvesASmallSystemAndChecksItsWeight()
-        Run("m=[4 1;1 3]")
-        Run("v=[1;2]")
+        Run("d1m=[4 1;1 3]")
+        Run("d1w=[1;2]")
         ' 4x+y=1, x+3y=2 gives x=1/11, y=7/11.
-        Assert.Matches("x =\s+\[ 0\.090909090909\d*\s+0\.636363636363\d* \]", Run("x=solvesor(m,v,1)"))
-        Assert.Equal("第三个加权系数的参数的范围只能在0与2之间", Run("solvesor(m,v,3)"))
+        Assert.Matches("d1x =\s+\[ 0\.090909090909\d*\s+0\.636363636363\d* \]", Run("d1x=solvesor(d1m,d1w,1)"))
+        Assert.Equal("第三个加权系数的参数的范围只能在0与2之间", Run("solvesor(d1m,d1w,3)"))
     End Sub
 
     <Fact>
@@ -93,14 +97,14 @@ Public Class Dispatch1Tests
 
     <Fact>
     Public Sub PolynomialsAreFactoredFittedAndEvaluated()
-        Run("q=[1 -3 2]")
-        Assert.Equal("ans = ""(x-2)*(x-1)""", Run("polyroots(q)"))
-        Run("xs=[1 2 3]")
-        Run("ys=[3 5 7]")
-        Assert.Matches("p =\s+\[ 2\.0+\s+1\.0+ \]", Run("p=polyfit(xs,ys,1)"))
-        Assert.Matches("\[ 5\.0+ \]", Run("polyvalue(p,2)"))
-        Run("f=""x^2-1""")
-        Assert.Matches("\[ 1\.0+\s+0\.0+\s+-1\.0+ \]", Run("polysymtomatrix(f,x)"))
+        Run("d1q=[1 -3 2]")
+        Assert.Equal("ans = ""(x-2)*(x-1)""", Run("polyroots(d1q)"))
+        Run("d1xs=[1 2 3]")
+        Run("d1ys=[3 5 7]")
+        Assert.Matches("d1p =\s+\[ 2\.0+\s+1\.0+ \]", Run("d1p=polyfit(d1xs,d1ys,1)"))
+        Assert.Matches("\[ 5\.0+ \]", Run("polyvalue(d1p,2)"))
+        Run("d1g=""x^2-1""")
+        Assert.Matches("\[ 1\.0+\s+0\.0+\s+-1\.0+ \]", Run("polysymtomatrix(d1g,x)"))
         Assert.Equal("无法识别的句柄:zz", Run("polyvalue(zz,2)"))
     End Sub
 End Class
