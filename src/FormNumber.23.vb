@@ -554,7 +554,7 @@ RandomStart:
         ' With three or more arguments, the last one may be a tolerance instead of a matrix. With
         ' exactly two arguments, e stays 0.
         If i > 1 Then
-            m1 = MathIndex(a(i))
+            m1 = GetMathIndex(a(i))
             If m1 = -1 Then
                 Try
                     e = CDbl(a(i))

@@ -98,6 +98,7 @@ Partial Public Class FormNumber
                 Return
             End Try
             Matr = New Matrix
+            Matr.m = 1
             ReDim Matr.K1(0, cols)
             For index = 0 To cols
                 Matr.K1(0, index) = a
