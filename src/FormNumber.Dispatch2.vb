@@ -62,7 +62,7 @@ Partial Public Class FormNumber
                     nlinProgGA(a(0), a(1), a(2), a(3), a(4), a(5), a(6), a(7), a(8), CShort(If(c = "nlinprogga", 0, 1)))
                 End If
             Case "nlinprogintga", "nlinprogintpso"
-                If 参数个数2(c, a, "f,condition,x,x0,xmin,xmax,xtype,ks,nbird,n") Then
+                If 参数个数2(c, a, "f,condition,x[,x0,xmin,xmax,xtype,ks,nbird,n]") Then
                     nlinProgInt(a(0), a(1), a(2), a(3), a(4), a(5), a(6), a(7), a(8), a(9), CShort(If(c = "nlinprogintga", 1, 0)))
                 End If
             ' F13 拟合与预测
@@ -112,13 +112,13 @@ Partial Public Class FormNumber
                     MultiPeakFit(a(0), a(1), a(2), a(3), a(4), a(5), a(6), a(7), a(8), a(9), a(10), a(11), a(12), a(13), a(14), a(15), a(16), a(17), a(18))
                 End If
             Case "expfitga"
-                If 参数个数2(c, a, "x,y,n,b0,c0,bmax,bmin,cmax,cmin,nbird,loop,error") Then
+                If 参数个数2(c, a, "x,y[,n,b0,c0,bmax,bmin,cmax,cmin,nbird,loop,error]") Then
                     ExpFitGA(a(0), a(1), a(2), a(3), a(4), a(5), a(6), a(7), a(8), a(9), a(10), a(11))
                 End If
             Case "spherefit"
-                If 参数个数2(c, a, "x,y,z") Then SphereFit(a(0), a(1), a(2))
+                If 参数个数2(c, a, "x,y[,z]") Then SphereFit(a(0), a(1), a(2))
             Case "ellipsefit"
-                If 参数个数2(c, a, "x,y,z") Then EllipseFit(a(0), a(1), a(2))
+                If 参数个数2(c, a, "x,y[,z]") Then EllipseFit(a(0), a(1), a(2))
             Case "cylindfit"
                 If 参数个数2(c, a, "x,y,z") Then CylindFit(a(0), a(1), a(2))
             Case "rationalfit"
@@ -143,7 +143,7 @@ Partial Public Class FormNumber
             Case "intergalmultiple2"
                 IntergalMultiple2(a)
             Case "integraldata"
-                If 参数个数2(c, a, "t,y,y1") Then IntegralData(a(0), a(1), a(2), ans)
+                If 参数个数2(c, a, "t,y[,y1]") Then IntegralData(a(0), a(1), a(2), ans)
             Case "difffirstorder"
                 If 参数个数2(c, a, "f,x0,h,error,m") Then DiffFirstOrder(a(0), a(1), a(2), a(3), a(4), ans)
             Case "difffirstorder2", "diffsecondorder"
@@ -200,7 +200,7 @@ Partial Public Class FormNumber
             Case "randnumber"
                 If 参数个数2(c, a, "a,b,m,x0,u,r,n,type") Then RandNumber(a(0), a(1), a(2), a(3), a(4), a(5), a(6), ans, CInt(Val(a(7))))
             Case "randint"
-                If 参数个数2(c, a, "n,a,b,loop,seed") Then RandInt(a(0), a(1), a(2), a(3), a(4))
+                If 参数个数2(c, a, "n,a,b,loop[,seed]") Then RandInt(a(0), a(1), a(2), a(3), a(4))
             Case "randshuffle"
                 If 参数个数2(c, a, "a,t,con,limit,type") Then RandShuffle(a(0), a(1), a(2), a(3), Val(a(4)) <> 0)
             Case "chaos"
