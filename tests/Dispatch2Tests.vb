@@ -57,6 +57,14 @@ Public Class Dispatch2Tests
     Public Sub SequencesAndIntegrals()
         Assert.Matches("s =\s+\[ 2\.0+\s+6\.0+\s+18\.0+\s+54\.0+ \]", TypeMatrix("s=sequence(2,3,4)"))
         Assert.Contains("除数不能为0:0", Msg("s=sequence(2,0,3,1)"))
+        Assert.Matches("s =\s+\[ 1\.99999999\d*|s =\s+\[ 2\.00000000\d* \]", TypeMatrix("s=integralsimpson(""sin(x)"",0,pi,100,1e-10,x)"))
+        Assert.Matches("s =\s+\[ 1\.7724538509\d* \]", TypeMatrix("s=integralinfinited(""exp(-x^2)"",-inf,inf,4,1e-10,x)"))
+    End Sub
+
+    <Fact>
+    Public Sub OdeSolvers()
+        Assert.Matches("y =\s+\[ 0\.367879441\d* \]", TypeMatrix("y=odesolverk4(""-y1"",""y1"",1,1,0,1e-10,1000)"))
+        Assert.Contains("第1、2个参数不对应", Msg("y=odesolverk4(""y2,-y1"",""y1"",1,1,0,1e-10,1000)"))
     End Sub
 
     <Fact>
