@@ -39,12 +39,16 @@ Public Class Dispatch2Tests
     Public Sub RootFinding()
         Assert.Matches("d2r =\s+\[ 1\.41421356237", TypeMatrix("d2r=solverootnewton(""x^2-2"",x,1,1e-12,100,2)"))
         Assert.Contains("执行出错,请仔细检查你的表达式是否有误", Msg("d2r=solverootnewton(""x^2-2"",x,d2nosuch,1e-12,100,2)"))
+        ' a template solver: bisection for the real root of x^3-x-1, and no root for x^2+1
+        Assert.Matches("d2r =\s+\[ 1\.3247179572\d* \]", TypeMatrix("d2r=dichotomy(""x^3-x-1"",x,1,2,1e-12,200)"))
+        Assert.Contains("函数执行出错", Msg("d2r=dichotomy(""x^2+1"",x,0,2,1e-12,200)"))
     End Sub
 
     <Fact>
     Public Sub NonlinearSystems()
         Assert.Matches("d2r =\s+\[ 1\.414213\d*\s+1\.414213", TypeMatrix("d2r=nonlinesolve(""x^2+y^2-4"",""x-y"",""x,y"",""1,1"")"))
         Assert.Contains("参数有误.", Msg("d2r=nonlinesolve(""x-y"",""x,y"")"))
+        Assert.Matches("d2r =\s+\[ 1\.41421\d*\s+1\.41421\d* \]", TypeMatrix("d2r=nlinsolve(""x^2+y^2-4,x-y"",""x,y"",1,40,3000,1e-20,1.5,1.5,0.7,1,1,-1,5,0)"))
     End Sub
 
     <Fact>
