@@ -13,6 +13,7 @@ Partial Public Class FormNumber
             a.Add(If(m.Value.StartsWith(""""), m.Value.Trim(""""c), m.Value))
         Next
         If 命令2补充1(c, a.ToArray, ans, e) Then Exit Sub
+        If 命令2补充2(c, a.ToArray, ans, e) Then Exit Sub
         DispContant("无法识别的函数:" & c)
     End Sub
 End Class
