@@ -12,6 +12,7 @@ Partial Public Class FormNumber
         For Each m As Match In Reg_Arry.Matches(st)
             a.Add(If(m.Value.StartsWith(""""), m.Value.Trim(""""c), m.Value))
         Next
+        If 命令2补充3(c, a.ToArray, ans, e) Then Exit Sub
         DispContant("无法识别的函数:" & c)
     End Sub
 End Class
