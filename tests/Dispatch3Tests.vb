@@ -5,7 +5,6 @@ Public Class Dispatch3Tests
     '每行另起一行输入(符号结果的富文本插入后, 框尾的换行不一定还在); 关掉高亮, 因为 Mono 下 DispContant 的高亮路径丢掉消息
     Private Shared Function T(ByVal line As String) As String
         OnUi(Function()
-                 Calculator.IsHighlightF = False
                  Calculator.RichTextBox_math1.AppendText(vbLf)
                  Return 0
              End Function)
@@ -43,6 +42,7 @@ Public Class Dispatch3Tests
         Assert.Contains("x = ""123456789012345678901234567891""", T("x=bignumberadd(123456789012345678901234567890,1)"))
         Assert.Contains("""1.4142135624""", T("bignumbersqrt(2,10)"))
         Assert.Contains("""FF""", T("bignumber10to16(255)"))
+        Assert.Contains("ans = ""3""", T("bignumberlog10(1000)"))
         Assert.Contains("""10""", T("combination(5,2)"))
         Assert.Contains("""5""", T("bgeulernumber(4)"))
         Assert.Contains("""7""", T("bgstirling(4,2)"))
@@ -85,6 +85,12 @@ Public Class Dispatch3Tests
         Assert.Equal({104.0, 105}, Vals(T("q=fileread(""" & f & """)")))
         Assert.Contains("第1个参数必须是行数为1的矩阵变量", T("filewrite(nosuch,""" & f & """)"))
         Assert.Contains("Matlab命令只接受参数为:on或者off的参数", T("matlab(maybe)"))
+        Try
+            Assert.Contains("Matlab已经开启", T("matlab(on)"))
+        Finally
+            Assert.Contains("Matlab调用已经关闭", T("matlab(off)"))
+        End Try
+        Assert.Contains("Cmd:>echo", T("r=cmd(echo,hi)"))
     End Sub
 
     <Fact>
@@ -115,6 +121,10 @@ Public Class Dispatch3Tests
         IO.File.WriteAllText(f, "i=0" & vbLf & "s=0" & vbLf & "loop(i<3)" & vbLf & "{" & vbLf & "i=i+1" & vbLf & "s=s+i" & vbLf & "}")
         T("runcode(""" & f & """)")
         Assert.Equal({6.0}, Vals(T("t=s+0")))
+        T("help(convolution)")
+        Assert.True(Opened("FormHelp"))
+        Assert.Equal("矩阵运算\convolution", OnUi(Function() Application.OpenForms.OfType(Of FormHelp).First.TreeView_Contents.SelectedNode?.ToolTipText))
+        CloseAll("FormHelp")
         Assert.Contains("help的参数个数有误", T("help(det,inv)"))
     End Sub
 End Class
