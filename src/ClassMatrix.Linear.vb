@@ -78,57 +78,25 @@ Partial Public Class ClassMatrix
         Return C
     End Function
 
-    ' 列主元 LU 分解 (就地): PA = LU, 奇异返回 False
-    Private Shared Function LuPiv(ByVal a(,) As Double, ByVal piv() As Integer, ByRef sign As Integer) As Boolean
+    ' 全主元 LU 分解 (就地): P A Q = LU (pc 为 Nothing 时只选列主元), 主元 <= tol (缺省为相对值) 时返回 False
+    Private Shared Function LuFull(ByVal a(,) As Double, ByVal pr() As Integer, ByVal pc() As Integer, ByRef sign As Integer, Optional ByVal tol As Double = -1) As Boolean
         Dim n As Integer = a.GetLength(0)
-        Dim tol As Double = MaxAbs(a) * n * Eps * 10
+        If tol < 0 Then tol = MaxAbs(a) * n * Eps * 10
         sign = 1
         For i As Integer = 0 To n - 1
-            piv(i) = i
-        Next
-        For k As Integer = 0 To n - 1
-            Dim p As Integer = k
-            For i As Integer = k + 1 To n - 1
-                If Math.Abs(a(i, k)) > Math.Abs(a(p, k)) Then p = i
-            Next
-            If Math.Abs(a(p, k)) <= tol OrElse a(p, k) = 0 Then Return False
-            If p <> k Then
-                For j As Integer = 0 To n - 1
-                    Dim t As Double = a(k, j) : a(k, j) = a(p, j) : a(p, j) = t
-                Next
-                Dim ti As Integer = piv(k) : piv(k) = piv(p) : piv(p) = ti
-                sign = -sign
-            End If
-            For i As Integer = k + 1 To n - 1
-                a(i, k) /= a(k, k)
-                For j As Integer = k + 1 To n - 1
-                    a(i, j) -= a(i, k) * a(k, j)
-                Next
-            Next
-        Next
-        Return True
-    End Function
-
-    ' 全主元 LU 分解 (就地): P A Q = LU, 奇异返回 False
-    Private Shared Function LuFull(ByVal a(,) As Double, ByVal pr() As Integer, ByVal pc() As Integer, ByRef sign As Integer) As Boolean
-        Dim n As Integer = a.GetLength(0)
-        Dim tol As Double = MaxAbs(a) * n * Eps * 10
-        sign = 1
-        For i As Integer = 0 To n - 1
-            pr(i) = i : pc(i) = i
+            pr(i) = i
+            If pc IsNot Nothing Then pc(i) = i
         Next
         For k As Integer = 0 To n - 1
             Dim p As Integer = k, q As Integer = k
             For i As Integer = k To n - 1
-                For j As Integer = k To n - 1
+                For j As Integer = k To If(pc Is Nothing, k, n - 1)
                     If Math.Abs(a(i, j)) > Math.Abs(a(p, q)) Then p = i : q = j
                 Next
             Next
             If Math.Abs(a(p, q)) <= tol OrElse a(p, q) = 0 Then Return False
             If p <> k Then
-                For j As Integer = 0 To n - 1
-                    Dim t As Double = a(k, j) : a(k, j) = a(p, j) : a(p, j) = t
-                Next
+                SwapRows(a, k, p)
                 Dim ti As Integer = pr(k) : pr(k) = pr(p) : pr(p) = ti
                 sign = -sign
             End If
@@ -139,17 +107,29 @@ Partial Public Class ClassMatrix
                 Dim ti As Integer = pc(k) : pc(k) = pc(q) : pc(q) = ti
                 sign = -sign
             End If
-            For i As Integer = k + 1 To n - 1
-                a(i, k) /= a(k, k)
-                For j As Integer = k + 1 To n - 1
-                    a(i, j) -= a(i, k) * a(k, j)
-                Next
-            Next
+            LuStep(a, k)
         Next
         Return True
     End Function
 
-    ' 用 LuPiv 的结果解 A X = B
+    Private Shared Sub SwapRows(ByVal a(,) As Double, ByVal k As Integer, ByVal p As Integer)
+        For j As Integer = 0 To a.GetLength(1) - 1
+            Dim t As Double = a(k, j) : a(k, j) = a(p, j) : a(p, j) = t
+        Next
+    End Sub
+
+    ' 以 a(k,k) 为主元消去第 k 列之下, 乘数存入 L 部分
+    Private Shared Sub LuStep(ByVal a(,) As Double, ByVal k As Integer)
+        Dim n As Integer = a.GetLength(0)
+        For i As Integer = k + 1 To n - 1
+            a(i, k) /= a(k, k)
+            For j As Integer = k + 1 To n - 1
+                a(i, j) -= a(i, k) * a(k, j)
+            Next
+        Next
+    End Sub
+
+    ' 用列主元 LuFull 的结果解 A X = B
     Private Shared Function LuSolve(ByVal lu(,) As Double, ByVal piv() As Integer, ByVal B(,) As Double) As Double(,)
         Dim n As Integer = lu.GetLength(0), p As Integer = B.GetLength(1)
         Dim X(n - 1, p - 1) As Double
@@ -161,12 +141,20 @@ Partial Public Class ClassMatrix
                 Next
                 X(i, c) = s
             Next
+        Next
+        Return BackSub(lu, X, n)
+    End Function
+
+    ' 上三角 R 的回代: 解 R(0..n-1) X = Y
+    Private Shared Function BackSub(ByVal R(,) As Double, ByVal Y(,) As Double, ByVal n As Integer) As Double(,)
+        Dim p As Integer = Y.GetLength(1), X(n - 1, p - 1) As Double
+        For c As Integer = 0 To p - 1
             For i As Integer = n - 1 To 0 Step -1
-                Dim s As Double = X(i, c)
+                Dim s As Double = Y(i, c)
                 For j As Integer = i + 1 To n - 1
-                    s -= lu(i, j) * X(j, c)
+                    s -= R(i, j) * X(j, c)
                 Next
-                X(i, c) = s / lu(i, i)
+                X(i, c) = s / R(i, i)
             Next
         Next
         Return X
@@ -175,7 +163,7 @@ Partial Public Class ClassMatrix
     ' 解方阵方程 A X = B, 奇异返回 Nothing
     Private Shared Function Solve(ByVal A(,) As Double, ByVal B(,) As Double) As Double(,)
         Dim lu(,) As Double = A.Clone, piv(A.GetLength(0) - 1) As Integer, sg As Integer
-        If Not LuPiv(lu, piv, sg) Then Return Nothing
+        If Not LuFull(lu, piv, Nothing, sg) Then Return Nothing
         Return LuSolve(lu, piv, B)
     End Function
 
@@ -186,12 +174,7 @@ Partial Public Class ClassMatrix
         Dim tol As Double = MaxAbs(A) * n * Eps * 10
         For k As Integer = 0 To n - 1
             If Math.Abs(w(k, k)) <= tol OrElse w(k, k) = 0 Then Return False
-            For i As Integer = k + 1 To n - 1
-                w(i, k) /= w(k, k)
-                For j As Integer = k + 1 To n - 1
-                    w(i, j) -= w(i, k) * w(k, j)
-                Next
-            Next
+            LuStep(w, k)
         Next
         SplitLU(w, L, U, crout)
         Return True
@@ -236,39 +219,10 @@ Partial Public Class ClassMatrix
         Dim m As Integer = A.GetLength(0), n As Integer = A.GetLength(1)
         R = A.Clone : Q = MEye(m)
         For k As Integer = 0 To Math.Min(m - 1, n) - 1
-            Dim v(m - 1) As Double, s As Double = 0
-            For i As Integer = k To m - 1
-                v(i) = R(i, k) : s += v(i) * v(i)
-            Next
-            s = Math.Sqrt(s)
-            If s = 0 Then Continue For
-            Dim alpha As Double = If(v(k) > 0, -s, s)
-            v(k) -= alpha
-            Dim vv As Double = 0
-            For i As Integer = k To m - 1
-                vv += v(i) * v(i)
-            Next
-            If vv = 0 Then Continue For
-            For j As Integer = 0 To n - 1
-                Dim d As Double = 0
-                For i As Integer = k To m - 1
-                    d += v(i) * R(i, j)
-                Next
-                d = 2 * d / vv
-                For i As Integer = k To m - 1
-                    R(i, j) -= d * v(i)
-                Next
-            Next
-            For i As Integer = 0 To m - 1
-                Dim d As Double = 0
-                For j As Integer = k To m - 1
-                    d += Q(i, j) * v(j)
-                Next
-                d = 2 * d / vv
-                For j As Integer = k To m - 1
-                    Q(i, j) -= d * v(j)
-                Next
-            Next
+            Dim v() As Double = Nothing, vv As Double
+            If Not HouseVec(R, k, k, v, vv) Then Continue For
+            HouseLeft(R, v, 0, k, m - 1, 0, n - 1, vv)
+            HouseRight(Q, v, 0, k, m - 1, 0, m - 1, vv)
             For i As Integer = k + 1 To m - 1
                 R(i, k) = 0
             Next
@@ -452,39 +406,10 @@ Partial Public Class ClassMatrix
         Dim n As Integer = A.GetLength(0)
         Dim h(,) As Double = A.Clone
         For k As Integer = 0 To n - 3
-            Dim v(n - 1) As Double, s As Double = 0
-            For i As Integer = k + 1 To n - 1
-                v(i) = h(i, k) : s += v(i) * v(i)
-            Next
-            s = Math.Sqrt(s)
-            If s = 0 Then Continue For
-            Dim alpha As Double = If(v(k + 1) > 0, -s, s)
-            v(k + 1) -= alpha
-            Dim vv As Double = 0
-            For i As Integer = k + 1 To n - 1
-                vv += v(i) * v(i)
-            Next
-            If vv = 0 Then Continue For
-            For j As Integer = 0 To n - 1
-                Dim d As Double = 0
-                For i As Integer = k + 1 To n - 1
-                    d += v(i) * h(i, j)
-                Next
-                d = 2 * d / vv
-                For i As Integer = k + 1 To n - 1
-                    h(i, j) -= d * v(i)
-                Next
-            Next
-            For i As Integer = 0 To n - 1
-                Dim d As Double = 0
-                For j As Integer = k + 1 To n - 1
-                    d += h(i, j) * v(j)
-                Next
-                d = 2 * d / vv
-                For j As Integer = k + 1 To n - 1
-                    h(i, j) -= d * v(j)
-                Next
-            Next
+            Dim v() As Double = Nothing, vv As Double
+            If Not HouseVec(h, k, k + 1, v, vv) Then Continue For
+            HouseLeft(h, v, 0, k + 1, n - 1, 0, n - 1, vv)
+            HouseRight(h, v, 0, k + 1, n - 1, 0, n - 1, vv)
             For i As Integer = k + 2 To n - 1
                 h(i, k) = 0
             Next
@@ -500,24 +425,51 @@ Partial Public Class ClassMatrix
         Dim v() As Double = x.Clone
         v(0) += If(x(0) >= 0, s, -s)
         Dim vv As Double = v.Sum(Function(t) t * t)
-        For j As Integer = colFrom To n - 1
+        HouseLeft(h, v, r0, r0, r0 + L - 1, colFrom, n - 1, vv)
+        HouseRight(h, v, r0, r0, r0 + L - 1, 0, rowTo, vv)
+    End Sub
+
+    ' a 的第 col 列 lo 行以下的 Householder 向量 v (长 = 行数), vv = v·v; 无需反射时返回 False
+    Private Shared Function HouseVec(ByVal a(,) As Double, ByVal col As Integer, ByVal lo As Integer, ByRef v() As Double, ByRef vv As Double) As Boolean
+        Dim m As Integer = a.GetLength(0), s As Double = 0
+        v = New Double(m - 1) {}
+        For i As Integer = lo To m - 1
+            v(i) = a(i, col) : s += v(i) * v(i)
+        Next
+        s = Math.Sqrt(s)
+        If s = 0 Then Return False
+        v(lo) -= If(v(lo) > 0, -s, s)
+        vv = 0
+        For i As Integer = lo To m - 1
+            vv += v(i) * v(i)
+        Next
+        Return vv <> 0
+    End Function
+
+    ' 行 lo..hi 左乘 I - 2vv^T/vv (列 c0..c1), v(i - off) 对应第 i 行
+    Private Shared Sub HouseLeft(ByVal a(,) As Double, ByVal v() As Double, ByVal off As Integer, ByVal lo As Integer, ByVal hi As Integer, ByVal c0 As Integer, ByVal c1 As Integer, ByVal vv As Double)
+        For j As Integer = c0 To c1
             Dim d As Double = 0
-            For i As Integer = 0 To L - 1
-                d += v(i) * h(r0 + i, j)
+            For i As Integer = lo To hi
+                d += v(i - off) * a(i, j)
             Next
             d = 2 * d / vv
-            For i As Integer = 0 To L - 1
-                h(r0 + i, j) -= d * v(i)
+            For i As Integer = lo To hi
+                a(i, j) -= d * v(i - off)
             Next
         Next
-        For i As Integer = 0 To rowTo
+    End Sub
+
+    ' 列 lo..hi 右乘 I - 2vv^T/vv (行 r0..r1), v(j - off) 对应第 j 列
+    Private Shared Sub HouseRight(ByVal a(,) As Double, ByVal v() As Double, ByVal off As Integer, ByVal lo As Integer, ByVal hi As Integer, ByVal r0 As Integer, ByVal r1 As Integer, ByVal vv As Double)
+        For i As Integer = r0 To r1
             Dim d As Double = 0
-            For j As Integer = 0 To L - 1
-                d += h(i, r0 + j) * v(j)
+            For j As Integer = lo To hi
+                d += a(i, j) * v(j - off)
             Next
             d = 2 * d / vv
-            For j As Integer = 0 To L - 1
-                h(i, r0 + j) -= d * v(j)
+            For j As Integer = lo To hi
+                a(i, j) -= d * v(j - off)
             Next
         Next
     End Sub
@@ -593,15 +545,7 @@ Partial Public Class ClassMatrix
     ' 行最简形求解 [A|B]: 返回特解(自由变量取 0)及零空间基; 无解返回 Nothing
     Private Shared Function GaussCore(ByVal A(,) As Double, ByVal B(,) As Double, ByVal tol As Double, ByRef basis(,) As Double) As Double(,)
         Dim m As Integer = A.GetLength(0), n As Integer = A.GetLength(1), p As Integer = B.GetLength(1)
-        Dim w(m - 1, n + p - 1) As Double
-        For i As Integer = 0 To m - 1
-            For j As Integer = 0 To n - 1
-                w(i, j) = A(i, j)
-            Next
-            For j As Integer = 0 To p - 1
-                w(i, n + j) = B(i, j)
-            Next
-        Next
+        Dim w(,) As Double = HCat(A, B)
         Dim pivCol As New List(Of Integer), r As Integer = 0
         For c As Integer = 0 To n - 1
             If r >= m Then Exit For
@@ -610,9 +554,7 @@ Partial Public Class ClassMatrix
                 If Math.Abs(w(i, c)) > Math.Abs(w(pr, c)) Then pr = i
             Next
             If Math.Abs(w(pr, c)) <= tol Then Continue For
-            For j As Integer = 0 To n + p - 1
-                Dim t As Double = w(r, j) : w(r, j) = w(pr, j) : w(pr, j) = t
-            Next
+            SwapRows(w, r, pr)
             Dim pv As Double = w(r, c)
             For j As Integer = 0 To n + p - 1
                 w(r, j) /= pv
@@ -653,6 +595,21 @@ Partial Public Class ClassMatrix
         Return X
     End Function
 
+    ' 左右拼接 [A|B]
+    Private Shared Function HCat(ByVal A(,) As Double, ByVal B(,) As Double) As Double(,)
+        Dim m As Integer = A.GetLength(0), n As Integer = A.GetLength(1), p As Integer = B.GetLength(1)
+        Dim w(m - 1, n + p - 1) As Double
+        For i As Integer = 0 To m - 1
+            For j As Integer = 0 To n - 1
+                w(i, j) = A(i, j)
+            Next
+            For j As Integer = 0 To p - 1
+                w(i, n + j) = B(i, j)
+            Next
+        Next
+        Return w
+    End Function
+
     ' 用 Cholesky 分解 A = L L^T, 不正定返回 Nothing
     Private Shared Function CholCore(ByVal A(,) As Double) As Double(,)
         Dim n As Integer = A.GetLength(0)
@@ -678,11 +635,7 @@ Partial Public Class ClassMatrix
     Private Shared Function DetCore(ByVal A(,) As Double, ByVal full As Boolean) As Double
         Dim n As Integer = A.GetLength(0), w(,) As Double = A.Clone, sg As Integer
         Dim p1(n - 1) As Integer, p2(n - 1) As Integer
-        If full Then
-            If Not LuFull(w, p1, p2, sg) Then Return 0
-        Else
-            If Not LuPiv(w, p1, sg) Then Return 0
-        End If
+        If Not LuFull(w, p1, If(full, p2, Nothing), sg) Then Return 0
         Dim d As Double = sg
         For i As Integer = 0 To n - 1
             d *= w(i, i)
@@ -880,18 +833,10 @@ Partial Public Class ClassMatrix
         Dim n As Integer = A.GetLength(0), Q(,) As Double = Nothing, R(,) As Double = Nothing
         HouseQR(A, Q, R)
         Dim tol As Double = MaxAbs(R) * n * Eps * 10
-        Dim X(,) As Double = MT(Q)
-        For c As Integer = 0 To n - 1
-            For i As Integer = n - 1 To 0 Step -1
-                If Math.Abs(R(i, i)) <= tol OrElse R(i, i) = 0 Then Return False
-                Dim s As Double = X(i, c)
-                For j As Integer = i + 1 To n - 1
-                    s -= R(i, j) * X(j, c)
-                Next
-                X(i, c) = s / R(i, i)
-            Next
+        For i As Integer = 0 To n - 1
+            If Math.Abs(R(i, i)) <= tol OrElse R(i, i) = 0 Then Return False
         Next
-        re = X
+        re = BackSub(R, MT(Q), n)
         Return True
     End Function
 
@@ -964,7 +909,7 @@ Partial Public Class ClassMatrix
     ''' <summary>列主元分解 P A = L U; crout 时 U 为单位上三角; up 为上界</summary>
     Public Function Math_Matrix_LUP(ByVal A(,) As Double, ByRef L(,) As Double, ByRef P(,) As Double, ByRef U(,) As Double, ByVal up As Integer, ByVal crout As Boolean) As Boolean
         Dim w(,) As Double = A.Clone, piv(up) As Integer, sg As Integer
-        If Not LuPiv(w, piv, sg) Then Return False
+        If Not LuFull(w, piv, Nothing, sg) Then Return False
         SplitLU(w, L, U, crout)
         P = PermMatrix(piv, True)
         Return True
@@ -1264,17 +1209,7 @@ Partial Public Class ClassMatrix
         Dim X(,) As Double = GaussCore(A, B, tol, basis)
         If X Is Nothing OrElse onlyParticular OrElse basis Is Nothing Then Return X
         If MaxAbs(B) = 0 Then Return basis
-        Dim n As Integer = X.GetLength(0), p As Integer = X.GetLength(1), f As Integer = basis.GetLength(1)
-        Dim R(n - 1, p + f - 1) As Double
-        For i As Integer = 0 To n - 1
-            For j As Integer = 0 To p - 1
-                R(i, j) = X(i, j)
-            Next
-            For j As Integer = 0 To f - 1
-                R(i, p + j) = basis(i, j)
-            Next
-        Next
-        Return R
+        Return HCat(X, basis)
     End Function
 
     ''' <summary>isRight 时 re = A·B^-1, 否则 re = A^-1·B; 维数不合或奇异返回 0, 否则返回结果行数</summary>
@@ -1428,18 +1363,7 @@ Partial Public Class ClassMatrix
         For i As Integer = 0 To n - 1
             If Math.Abs(R(i, i)) <= tol * rmax OrElse R(i, i) = 0 Then Return False
         Next
-        Dim Y(,) As Double = MMul(MT(Q), B), p As Integer = B.GetLength(1)
-        Dim Xs(n - 1, p - 1) As Double
-        For c As Integer = 0 To p - 1
-            For i As Integer = n - 1 To 0 Step -1
-                Dim s As Double = Y(i, c)
-                For j As Integer = i + 1 To n - 1
-                    s -= R(i, j) * Xs(j, c)
-                Next
-                Xs(i, c) = s / R(i, i)
-            Next
-        Next
-        x = Xs
+        x = BackSub(R, MMul(MT(Q), B), n)
         Return True
     End Function
 
