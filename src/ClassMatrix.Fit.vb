@@ -57,42 +57,19 @@ Partial Public Class ClassMatrix
         Return Double.IsNaN(v) OrElse Double.IsInfinity(v)
     End Function
 
-    ''' <summary>Solves A·x = b by Gaussian elimination with partial pivoting; Nothing when singular.</summary>
+    ''' <summary>Solves A·x = b by the column-pivoted LU of ClassMatrix.Linear; Nothing when a pivot is below 1E-300 or not finite.</summary>
     Private Function C4Solve(ByVal A(,) As Double, ByVal b() As Double) As Double()
-        Dim n As Integer = b.Length, M(n - 1, n) As Double
+        Dim n As Integer = b.Length, lu(,) As Double = A.Clone, piv(n - 1) As Integer, sg As Integer, B1(n - 1, 0) As Double
+        If Not LuFull(lu, piv, Nothing, sg, 1.0E-300) Then Return Nothing
         For i As Integer = 0 To n - 1
-            For j As Integer = 0 To n - 1
-                M(i, j) = A(i, j)
-            Next
-            M(i, n) = b(i)
+            If C4Bad(lu(i, i)) Then Return Nothing
+            B1(i, 0) = b(i)
         Next
-        For k As Integer = 0 To n - 1
-            Dim p As Integer = k
-            For i As Integer = k + 1 To n - 1
-                If Math.Abs(M(i, k)) > Math.Abs(M(p, k)) Then p = i
-            Next
-            If Math.Abs(M(p, k)) < 1.0E-300 OrElse C4Bad(M(p, k)) Then Return Nothing
-            For j As Integer = k To n
-                Dim t As Double = M(k, j) : M(k, j) = M(p, j) : M(p, j) = t
-            Next
-            For i As Integer = k + 1 To n - 1
-                Dim r As Double = M(i, k) / M(k, k)
-                If r <> 0 Then
-                    For j As Integer = k To n
-                        M(i, j) -= r * M(k, j)
-                    Next
-                End If
-            Next
+        Dim X1(,) As Double = LuSolve(lu, piv, B1), r(n - 1) As Double
+        For i As Integer = 0 To n - 1
+            r(i) = X1(i, 0)
         Next
-        Dim x(n - 1) As Double
-        For i As Integer = n - 1 To 0 Step -1
-            Dim s As Double = M(i, n)
-            For j As Integer = i + 1 To n - 1
-                s -= M(i, j) * x(j)
-            Next
-            x(i) = s / M(i, i)
-        Next
-        Return x
+        Return r
     End Function
 
     ''' <summary>Least squares for the design matrix G (rows = samples) by the normal equations.</summary>
