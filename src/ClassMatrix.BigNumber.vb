@@ -383,15 +383,6 @@ Partial Public Class ClassMatrix
         End Select
     End Function
 
-    'ln Γ(y) 的双精度估计 (y >= 0.5)
-    Private Shared Function BgLnGammaD(ByVal y As Double) As Double
-        Dim a As Double = 0
-        Do While y < 10
-            a -= Math.Log(y) : y += 1
-        Loop
-        Return a + (y - 0.5) * Math.Log(y) - y + 0.918938533 + 1 / (12 * y)
-    End Function
-
     'Γ(x): 递推到 z >= W 后用 Stirling 级数 (Bernoulli 数由正切数求得); 极点或结果超过 1000 位时返回空
     Public Function BigNumberGamma(ByVal s As String) As String
         Dim m As BigInteger, sc As Integer
@@ -401,10 +392,10 @@ Partial Public Class ClassMatrix
         Dim xd As Double = CDbl(BgDec(m, sc)), est As Double
         If xd < -5000 Or xd > 1000 Then Return ""
         If xd >= 0.5 Then
-            est = BgLnGammaD(xd) / Math.Log(10)
+            est = SpLnGamma(xd) / Math.Log(10)
         Else   '反射公式的上界: |Γ(x)| <= π / (2 dist(x,Z) Γ(1-x))
             If 2 * d > u Then d = u - d
-            est = Math.Log10(Math.PI / 2) - (BigInteger.Log10(d) - sc) - BgLnGammaD(1 - xd) / Math.Log(10)
+            est = Math.Log10(Math.PI / 2) - (BigInteger.Log10(d) - sc) - SpLnGamma(1 - xd) / Math.Log(10)
         End If
         If est > 1000 Then Return ""
         Dim W As Integer = BgDigits + 30 + Math.Max(0, CInt(Math.Ceiling(est))), one As BigInteger = BgP10(W)
