@@ -8,9 +8,6 @@ Partial Public Class Plural
         -Math.Sqrt(5 + 2 * Math.Sqrt(10 / 7)) / 3, Math.Sqrt(5 + 2 * Math.Sqrt(10 / 7)) / 3}
     Private Shared ReadOnly BsGw() As Double = {128 / 225, (322 + 13 * Math.Sqrt(70)) / 900, (322 + 13 * Math.Sqrt(70)) / 900,
         (322 - 13 * Math.Sqrt(70)) / 900, (322 - 13 * Math.Sqrt(70)) / 900}
-    'Lanczos g=7 系数
-    Private Shared ReadOnly BsLz() As Double = {0.99999999999980993, 676.5203681218851, -1259.1392167224028, 771.32342877765313,
-        -176.61502916214059, 12.507343278686905, -0.13857109526572012, 0.0000099843695780195716, 0.00000015056327351493116}
 
     'J_ν(z)，p 为阶 ν，d 为自变量 z
     Public Function PluralBesselJ(ByVal p As Plural, ByVal d As Plural, ByVal s As Plural) As Plural
@@ -122,7 +119,7 @@ Partial Public Class Plural
     'Coulomb波函数 F_L(η,ρ) = C_L(η) ρ^(L+1) e^(-iρ) M(L+1-iη, 2L+2, 2iρ)
     Public Function PluralCoulombWaveF(ByVal p As Plural, ByVal d As Plural, ByVal s As Plural, ByVal v As Plural) As Plural
         Dim ie As Plural = New Plural(0, 1) * d
-        Dim c As Plural = (2.0 ^ p) * PluralExp(-Math.PI / 2 * d) * PluralExp((BsLogGamma(p + 1 + ie) + BsLogGamma(p + 1 - ie)) / 2.0) * BsRGamma(2.0 * p + 2)
+        Dim c As Plural = (2.0 ^ p) * PluralExp(-Math.PI / 2 * d) * PluralExp((SpLnGamma(p + 1 + ie) + SpLnGamma(p + 1 - ie)) / 2.0) * BsRGamma(2.0 * p + 2)
         Dim i2 As Plural = New Plural(0, 1) * s
         Return c * (s ^ (p + 1)) * PluralExp(-i2) * BsM(p + 1 - ie, 2.0 * p + 2, 2.0 * i2, BsN(v, 10000))
     End Function
@@ -219,22 +216,11 @@ Partial Public Class Plural
         Return v
     End Function
 
-    'ln Γ(z)，Lanczos 近似，用于 Re z ≥ 0.5
-    Private Function BsLogGamma(ByVal z As Plural) As Plural
-        z = z - 1
-        Dim x As Plural = New Plural(BsLz(0), 0)
-        For i As Integer = 1 To 8
-            x = x + BsLz(i) / (z + CDbl(i))
-        Next
-        Dim t As Plural = z + 7.5
-        Return 0.5 * Math.Log(2 * Math.PI) + (z + 0.5) * PluralLog(t) - t + PluralLog(x)
-    End Function
-
     '1/Γ(z)，非正整数处为 0
     Private Function BsRGamma(ByVal z As Plural) As Plural
         If BsNonPosInt(z) Then Return New Plural(0, 0)
-        If z.Real < 0.5 Then Return PluralSin(Math.PI * z) / Math.PI * PluralExp(BsLogGamma(1 - z))
-        Return PluralExp(-BsLogGamma(z))
+        If z.Real < 0.5 Then Return PluralSin(Math.PI * z) / Math.PI * PluralExp(SpLnGamma(1 - z))
+        Return PluralExp(-SpLnGamma(z))
     End Function
 
     '广义超几何级数 Σ Π(a)k/Π(b)k w^k/k!，以 Decimal 复数累加抵抗相消；ratio = Σ|项|/|和|
