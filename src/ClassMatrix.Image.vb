@@ -33,13 +33,18 @@ Partial Public Class ClassMatrix
 
     '按权重求灰度; R 得到同透明度的灰色, 有元素超出颜色范围时返回 False
     Public Function ImageToGray(ByVal A(,) As Double, ByVal wR As Double, ByVal wG As Double, ByVal wB As Double, ByRef R(,) As Double) As Boolean
+        Return GrayMap(A, R, Function(k) Channel(wR * k.R + wG * k.G + wB * k.B))
+    End Function
+
+    '每点换成同透明度的灰色 f(颜色); 有元素超出颜色范围时返回 False
+    Private Function GrayMap(ByVal A(,) As Double, ByRef R(,) As Double, ByVal f As Func(Of Color, Integer)) As Boolean
         Dim c(,) As Integer = ArgbMatrix(A)
         If c Is Nothing Then Return False
         Dim o(A.GetLength(0) - 1, A.GetLength(1) - 1) As Double
         For i As Integer = 0 To o.GetLength(0) - 1
             For j As Integer = 0 To o.GetLength(1) - 1
                 Dim k As Color = Color.FromArgb(c(i, j))
-                Dim g As Integer = Channel(wR * k.R + wG * k.G + wB * k.B)
+                Dim g As Integer = f(k)
                 o(i, j) = PackArgb(k.A, g, g, g)
             Next
         Next
@@ -49,18 +54,7 @@ Partial Public Class ClassMatrix
 
     '灰度不小于 SplitValue 的点变白, 其余变黑(保留透明度)
     Public Function ImageToGrayBinary(ByVal A(,) As Double, ByVal wR As Single, ByVal wG As Single, ByVal wB As Single, ByRef R(,) As Double, ByVal SplitValue As Integer) As Boolean
-        Dim c(,) As Integer = ArgbMatrix(A)
-        If c Is Nothing Then Return False
-        Dim o(A.GetLength(0) - 1, A.GetLength(1) - 1) As Double
-        For i As Integer = 0 To o.GetLength(0) - 1
-            For j As Integer = 0 To o.GetLength(1) - 1
-                Dim k As Color = Color.FromArgb(c(i, j))
-                Dim v As Integer = If(wR * k.R + wG * k.G + wB * k.B >= SplitValue, 255, 0)
-                o(i, j) = PackArgb(k.A, v, v, v)
-            Next
-        Next
-        R = o
-        Return True
+        Return GrayMap(A, R, Function(k) If(wR * k.R + wG * k.G + wB * k.B >= SplitValue, 255, 0))
     End Function
 
     '颜色矩阵拆成 R, G, B, Alpha 四个同形矩阵
@@ -115,6 +109,16 @@ Partial Public Class ClassMatrix
 
     '转为 HSV: H 为度, S、V 在 [0,1]
     Public Function ImageToHSV(ByVal A(,) As Double, ByRef H(,) As Double, ByRef S(,) As Double, ByRef V(,) As Double) As Boolean
+        Return HueSplit(A, H, S, V, False)
+    End Function
+
+    '转为 HSB(色相、饱和度、亮度 (max+min)/2): H 为度, S、B 在 [0,1]
+    Public Function ImageToHSB(ByVal A(,) As Double, ByRef H(,) As Double, ByRef S(,) As Double, ByRef B(,) As Double) As Boolean
+        Return HueSplit(A, H, S, B, True)
+    End Function
+
+    'HSV 与 HSB 共用: hsb 时第三个分量为 (max+min)/2, S 按 HSL 定义
+    Private Function HueSplit(ByVal A(,) As Double, ByRef H(,) As Double, ByRef S(,) As Double, ByRef V(,) As Double, ByVal hsb As Boolean) As Boolean
         Dim c(,) As Integer = ArgbMatrix(A)
         If c Is Nothing Then Return False
         Dim m As Integer = A.GetLength(0) - 1, n As Integer = A.GetLength(1) - 1
@@ -124,35 +128,21 @@ Partial Public Class ClassMatrix
                 Dim k As Color = Color.FromArgb(c(i, j))
                 Dim r As Double = k.R / 255, g As Double = k.G / 255, b As Double = k.B / 255
                 Dim mx As Double = Math.Max(r, Math.Max(g, b)), mn As Double = Math.Min(r, Math.Min(g, b))
-                H(i, j) = Hue(r, g, b, mx, mn)
-                S(i, j) = If(mx = 0, 0, (mx - mn) / mx)
-                V(i, j) = mx
-            Next
-        Next
-        Return True
-    End Function
-
-    '转为 HSB(色相、饱和度、亮度 (max+min)/2): H 为度, S、B 在 [0,1]
-    Public Function ImageToHSB(ByVal A(,) As Double, ByRef H(,) As Double, ByRef S(,) As Double, ByRef B(,) As Double) As Boolean
-        Dim c(,) As Integer = ArgbMatrix(A)
-        If c Is Nothing Then Return False
-        Dim m As Integer = A.GetLength(0) - 1, n As Integer = A.GetLength(1) - 1
-        ReDim H(m, n), S(m, n), B(m, n)
-        For i As Integer = 0 To m
-            For j As Integer = 0 To n
-                Dim k As Color = Color.FromArgb(c(i, j))
-                Dim r As Double = k.R / 255, g As Double = k.G / 255, bb As Double = k.B / 255
-                Dim mx As Double = Math.Max(r, Math.Max(g, bb)), mn As Double = Math.Min(r, Math.Min(g, bb))
                 Dim l As Double = (mx + mn) / 2
-                H(i, j) = Hue(r, g, bb, mx, mn)
-                If mx = mn Then
-                    S(i, j) = 0
-                ElseIf l <= 0.5 Then
-                    S(i, j) = (mx - mn) / (mx + mn)
+                H(i, j) = Hue(r, g, b, mx, mn)
+                If Not hsb Then
+                    S(i, j) = If(mx = 0, 0, (mx - mn) / mx)
+                    V(i, j) = mx
                 Else
-                    S(i, j) = (mx - mn) / (2 - mx - mn)
+                    If mx = mn Then
+                        S(i, j) = 0
+                    ElseIf l <= 0.5 Then
+                        S(i, j) = (mx - mn) / (mx + mn)
+                    Else
+                        S(i, j) = (mx - mn) / (2 - mx - mn)
+                    End If
+                    V(i, j) = l
                 End If
-                B(i, j) = l
             Next
         Next
         Return True
