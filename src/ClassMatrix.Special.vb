@@ -515,18 +515,19 @@ Partial Public Class ClassMatrix
 
     '把矩阵 k 的每个元素 x 换成 J_n(x)
     Public Sub Bessel1(ByVal k(,) As Double, ByVal m As Integer, ByVal n As Integer)
-        For i As Integer = 0 To k.GetLength(0) - 1
-            For j As Integer = 0 To k.GetLength(1) - 1
-                k(i, j) = SpBesselJ(n, k(i, j))
-            Next
-        Next
+        SpEach(k, Function(x) SpBesselJ(n, x))
     End Sub
 
     '把矩阵 k 的每个元素 x 换成 Y_n(x)
     Public Sub Bessel2(ByVal k(,) As Double, ByVal m As Integer, ByVal n As Integer)
+        SpEach(k, Function(x) SpBesselY(n, x))
+    End Sub
+
+    '就地把矩阵每个元素 x 换成 f(x)
+    Private Shared Sub SpEach(ByVal k(,) As Double, ByVal f As Func(Of Double, Double))
         For i As Integer = 0 To k.GetLength(0) - 1
             For j As Integer = 0 To k.GetLength(1) - 1
-                k(i, j) = SpBesselY(n, k(i, j))
+                k(i, j) = f(k(i, j))
             Next
         Next
     End Sub
