@@ -312,9 +312,14 @@ Partial Public Class Plural
             Next
             Return -SpEuler - SpLog(w) - sum
         End If
-        Dim b As Plural = w + 1.0, c As New Plural(1.0E+300, 0), d As Plural = 1 / b, h As Plural = d
-        For i As Integer = 1 To 5000
-            Dim an As Double = -CDbl(i) * i
+        Return SpGammaCF(New Plural(0, 0), w, 5000) * SpExp(SpNeg(w))
+    End Function
+
+    'Γ(a,z) = e^-z z^a h 中连分式 h 的值
+    Private Shared Function SpGammaCF(ByVal a As Plural, ByVal z As Plural, ByVal nmax As Integer) As Plural
+        Dim b As Plural = z + 1.0 - a, c As New Plural(1.0E+300, 0), d As Plural = 1 / b, h As Plural = d
+        For i As Integer = 1 To nmax
+            Dim an As Plural = -CDbl(i) * (i - a)
             b = b + 2.0
             d = 1 / (an * d + b)
             c = b + an / c
@@ -322,7 +327,7 @@ Partial Public Class Plural
             h = h * del
             If Abs(del - 1.0) < 1.0E-16 Then Exit For
         Next
-        Return h * SpExp(SpNeg(w))
+        Return h
     End Function
 
     '级数 Σ w^k/(k·k!) 的偶次部分 se 与奇次部分 so
@@ -404,17 +409,7 @@ Partial Public Class Plural
         Dim r As Double = Abs(z)
         If (z.Real > 0 And r > Abs(a) + 1) Or r - Math.Abs(z.Real) > 8 Then
             '连分式求 Γ(a,z)
-            Dim b As Plural = z + 1.0 - a, c As New Plural(1.0E+300, 0), d As Plural = 1 / b, h As Plural = d
-            For i As Integer = 1 To 10000
-                Dim an As Plural = -CDbl(i) * (i - a)
-                b = b + 2.0
-                d = 1 / (an * d + b)
-                c = b + an / c
-                Dim del As Plural = c * d
-                h = h * del
-                If Abs(del - 1.0) < 1.0E-16 Then Exit For
-            Next
-            Dim g As Plural = SpExp(SpNeg(z)) * SpPow(z, a) * h
+            Dim g As Plural = SpExp(SpNeg(z)) * SpPow(z, a) * SpGammaCF(a, z, 10000)
             If upper Then Return g
             Return SpGamma(a) - g
         End If
