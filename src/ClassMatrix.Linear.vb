@@ -221,8 +221,8 @@ Partial Public Class ClassMatrix
         For k As Integer = 0 To Math.Min(m - 1, n) - 1
             Dim v() As Double = Nothing, vv As Double
             If Not HouseVec(R, k, k, v, vv) Then Continue For
-            HouseLeft(R, v, 0, k, m - 1, 0, n - 1, vv)
-            HouseRight(Q, v, 0, k, m - 1, 0, m - 1, vv)
+            House(R, v, 0, k, m - 1, 0, n - 1, vv, True)
+            House(Q, v, 0, k, m - 1, 0, m - 1, vv, False)
             For i As Integer = k + 1 To m - 1
                 R(i, k) = 0
             Next
@@ -255,14 +255,8 @@ Partial Public Class ClassMatrix
                     Dim t As Double = Math.Sign(z) / (Math.Abs(z) + Math.Sqrt(1 + z * z))
                     If z = 0 Then t = 1
                     Dim c As Double = 1 / Math.Sqrt(1 + t * t), sn As Double = c * t
-                    For i As Integer = 0 To m - 1
-                        Dim x As Double = W(i, p), y As Double = W(i, q)
-                        W(i, p) = c * x - sn * y : W(i, q) = sn * x + c * y
-                    Next
-                    For i As Integer = 0 To n - 1
-                        Dim x As Double = Vt(i, p), y As Double = Vt(i, q)
-                        Vt(i, p) = c * x - sn * y : Vt(i, q) = sn * x + c * y
-                    Next
+                    Rotate(W, p, q, c, sn, True)
+                    Rotate(Vt, p, q, c, sn, True)
                 Next
             Next
         Loop
@@ -350,6 +344,19 @@ Partial Public Class ClassMatrix
         Return P
     End Function
 
+    ' 平面旋转 x' = c x - s y, y' = s x + c y: cols 时作用于 a 的第 p、q 列, 否则第 p、q 行
+    Private Shared Sub Rotate(ByVal a(,) As Double, ByVal p As Integer, ByVal q As Integer, ByVal c As Double, ByVal s As Double, ByVal cols As Boolean)
+        For k As Integer = 0 To a.GetLength(If(cols, 0, 1)) - 1
+            If cols Then
+                Dim x As Double = a(k, p), y As Double = a(k, q)
+                a(k, p) = c * x - s * y : a(k, q) = s * x + c * y
+            Else
+                Dim x As Double = a(p, k), y As Double = a(q, k)
+                a(p, k) = c * x - s * y : a(q, k) = s * x + c * y
+            End If
+        Next
+    End Sub
+
     ' 对称矩阵循环 Jacobi 法: 特征值 d 升序, V 的列为对应特征向量
     Private Shared Function JacobiEig(ByVal A(,) As Double, ByRef d() As Double, ByRef V(,) As Double) As Boolean
         Dim n As Integer = A.GetLength(0)
@@ -383,18 +390,9 @@ Partial Public Class ClassMatrix
                     Dim th As Double = (w(q, q) - w(p, p)) / (2 * w(p, q))
                     Dim t As Double = If(th >= 0, 1, -1) / (Math.Abs(th) + Math.Sqrt(1 + th * th))
                     Dim c As Double = 1 / Math.Sqrt(1 + t * t), s As Double = t * c
-                    For k As Integer = 0 To n - 1
-                        Dim x As Double = w(k, p), y As Double = w(k, q)
-                        w(k, p) = c * x - s * y : w(k, q) = s * x + c * y
-                    Next
-                    For k As Integer = 0 To n - 1
-                        Dim x As Double = w(p, k), y As Double = w(q, k)
-                        w(p, k) = c * x - s * y : w(q, k) = s * x + c * y
-                    Next
-                    For k As Integer = 0 To n - 1
-                        Dim x As Double = Qm(k, p), y As Double = Qm(k, q)
-                        Qm(k, p) = c * x - s * y : Qm(k, q) = s * x + c * y
-                    Next
+                    Rotate(w, p, q, c, s, True)
+                    Rotate(w, p, q, c, s, False)
+                    Rotate(Qm, p, q, c, s, True)
                 Next
             Next
         Next
@@ -408,8 +406,8 @@ Partial Public Class ClassMatrix
         For k As Integer = 0 To n - 3
             Dim v() As Double = Nothing, vv As Double
             If Not HouseVec(h, k, k + 1, v, vv) Then Continue For
-            HouseLeft(h, v, 0, k + 1, n - 1, 0, n - 1, vv)
-            HouseRight(h, v, 0, k + 1, n - 1, 0, n - 1, vv)
+            House(h, v, 0, k + 1, n - 1, 0, n - 1, vv, True)
+            House(h, v, 0, k + 1, n - 1, 0, n - 1, vv, False)
             For i As Integer = k + 2 To n - 1
                 h(i, k) = 0
             Next
@@ -425,8 +423,8 @@ Partial Public Class ClassMatrix
         Dim v() As Double = x.Clone
         v(0) += If(x(0) >= 0, s, -s)
         Dim vv As Double = v.Sum(Function(t) t * t)
-        HouseLeft(h, v, r0, r0, r0 + L - 1, colFrom, n - 1, vv)
-        HouseRight(h, v, r0, r0, r0 + L - 1, 0, rowTo, vv)
+        House(h, v, r0, r0, r0 + L - 1, colFrom, n - 1, vv, True)
+        House(h, v, r0, r0, r0 + L - 1, 0, rowTo, vv, False)
     End Sub
 
     ' a 的第 col 列 lo 行以下的 Householder 向量 v (长 = 行数), vv = v·v; 无需反射时返回 False
@@ -446,30 +444,16 @@ Partial Public Class ClassMatrix
         Return vv <> 0
     End Function
 
-    ' 行 lo..hi 左乘 I - 2vv^T/vv (列 c0..c1), v(i - off) 对应第 i 行
-    Private Shared Sub HouseLeft(ByVal a(,) As Double, ByVal v() As Double, ByVal off As Integer, ByVal lo As Integer, ByVal hi As Integer, ByVal c0 As Integer, ByVal c1 As Integer, ByVal vv As Double)
-        For j As Integer = c0 To c1
+    ' left 时行 lo..hi 左乘 I - 2vv^T/vv (列 t0..t1), 否则列 lo..hi 右乘 (行 t0..t1); v(i - off) 对应第 i 行/列
+    Private Shared Sub House(ByVal a(,) As Double, ByVal v() As Double, ByVal off As Integer, ByVal lo As Integer, ByVal hi As Integer, ByVal t0 As Integer, ByVal t1 As Integer, ByVal vv As Double, ByVal left As Boolean)
+        For t As Integer = t0 To t1
             Dim d As Double = 0
             For i As Integer = lo To hi
-                d += v(i - off) * a(i, j)
+                d += v(i - off) * If(left, a(i, t), a(t, i))
             Next
             d = 2 * d / vv
             For i As Integer = lo To hi
-                a(i, j) -= d * v(i - off)
-            Next
-        Next
-    End Sub
-
-    ' 列 lo..hi 右乘 I - 2vv^T/vv (行 r0..r1), v(j - off) 对应第 j 列
-    Private Shared Sub HouseRight(ByVal a(,) As Double, ByVal v() As Double, ByVal off As Integer, ByVal lo As Integer, ByVal hi As Integer, ByVal r0 As Integer, ByVal r1 As Integer, ByVal vv As Double)
-        For i As Integer = r0 To r1
-            Dim d As Double = 0
-            For j As Integer = lo To hi
-                d += a(i, j) * v(j - off)
-            Next
-            d = 2 * d / vv
-            For j As Integer = lo To hi
-                a(i, j) -= d * v(j - off)
+                If left Then a(i, t) -= d * v(i - off) Else a(t, i) -= d * v(i - off)
             Next
         Next
     End Sub
@@ -499,14 +483,8 @@ Partial Public Class ClassMatrix
                     Dim r As Double = Math.Sqrt(x * x + y * y)
                     If r > 0 Then
                         Dim cs As Double = x / r, sn As Double = y / r
-                        For j As Integer = 0 To n - 1
-                            Dim t1 As Double = h(u - 1, j), t2 As Double = h(u, j)
-                            h(u - 1, j) = cs * t1 + sn * t2 : h(u, j) = -sn * t1 + cs * t2
-                        Next
-                        For i As Integer = 0 To n - 1
-                            Dim t1 As Double = h(i, u - 1), t2 As Double = h(i, u)
-                            h(i, u - 1) = cs * t1 + sn * t2 : h(i, u) = -sn * t1 + cs * t2
-                        Next
+                        Rotate(h, u - 1, u, cs, -sn, False)
+                        Rotate(h, u - 1, u, cs, -sn, True)
                         h(u, u - 1) = 0
                     End If
                     wr(u - 1) = h(u - 1, u - 1) : wr(u) = h(u, u) : wi(u - 1) = 0 : wi(u) = 0
