@@ -197,6 +197,15 @@ Partial Public Class ClassMatrix
         Return sse
     End Function
 
+    ''' <summary>f(), or NaN when it throws.</summary>
+    Private Function C4Try(ByVal f As Func(Of Double)) As Double
+        Try
+            Return f()
+        Catch ex As Exception
+            Return Double.NaN
+        End Try
+    End Function
+
     ''' <summary>Residuals of the equation formulas at x; NaN entries when evaluation fails.</summary>
     Private Function C4System(ByVal eqs() As String, ByVal vars() As String) As Func(Of Double(), Double())
         Dim list As New List(Of String)
@@ -208,11 +217,7 @@ Partial Public Class ClassMatrix
         Return Function(x() As Double)
                    Dim r(fs.Length - 1) As Double
                    For i As Integer = 0 To fs.Length - 1
-                       Try
-                           r(i) = fs(i)(x)
-                       Catch ex As Exception
-                           r(i) = Double.NaN
-                       End Try
+                       r(i) = C4Try(Function() fs(i)(x))
                    Next
                    Return r
                End Function
@@ -600,11 +605,7 @@ Partial Public Class ClassMatrix
                        For j As Integer = 0 To nx - 1
                            v(np + j) = X(i, j)
                        Next
-                       Try
-                           r(i) = If(y Is Nothing, 0, y(i)) - fm(v)
-                       Catch ex As Exception
-                           r(i) = Double.NaN
-                       End Try
+                       r(i) = C4Try(Function() If(y Is Nothing, 0, y(i)) - fm(v))
                    Next
                    Return r
                End Function
@@ -927,18 +928,9 @@ Partial Public Class ClassMatrix
                     If Math.Abs(A(p, q)) < 1.0E-300 Then Continue For
                     Dim th As Double = 0.5 * Math.Atan2(2 * A(p, q), A(q, q) - A(p, p))
                     Dim cs As Double = Math.Cos(th), sn As Double = Math.Sin(th)
-                    For k As Integer = 0 To n - 1
-                        Dim akp As Double = A(k, p), akq As Double = A(k, q)
-                        A(k, p) = cs * akp - sn * akq : A(k, q) = sn * akp + cs * akq
-                    Next
-                    For k As Integer = 0 To n - 1
-                        Dim apk As Double = A(p, k), aqk As Double = A(q, k)
-                        A(p, k) = cs * apk - sn * aqk : A(q, k) = sn * apk + cs * aqk
-                    Next
-                    For k As Integer = 0 To n - 1
-                        Dim vkp As Double = V(k, p), vkq As Double = V(k, q)
-                        V(k, p) = cs * vkp - sn * vkq : V(k, q) = sn * vkp + cs * vkq
-                    Next
+                    Rotate(A, p, q, cs, sn, True)
+                    Rotate(A, p, q, cs, sn, False)
+                    Rotate(V, p, q, cs, sn, True)
                 Next
             Next
         Next
@@ -1083,12 +1075,7 @@ Partial Public Class ClassMatrix
         Dim n As Integer = p.Length
         NP = Math.Max(NP, 4)
         Dim cst As Func(Of Double(), Double) = Function(q)
-                                                  Dim s As Double
-                                                  Try
-                                                      s = cost(q)
-                                                  Catch ex As Exception
-                                                      s = Double.NaN
-                                                  End Try
+                                                  Dim s As Double = C4Try(Function() cost(q))
                                                   Return If(C4Bad(s), Double.MaxValue, s)
                                               End Function
         Dim pop(NP - 1)() As Double, fit(NP - 1) As Double
