@@ -57,42 +57,19 @@ Partial Public Class ClassMatrix
         Return Double.IsNaN(v) OrElse Double.IsInfinity(v)
     End Function
 
-    ''' <summary>Solves A·x = b by Gaussian elimination with partial pivoting; Nothing when singular.</summary>
+    ''' <summary>Solves A·x = b by the column-pivoted LU of ClassMatrix.Linear; Nothing when a pivot is below 1E-300 or not finite.</summary>
     Private Function C4Solve(ByVal A(,) As Double, ByVal b() As Double) As Double()
-        Dim n As Integer = b.Length, M(n - 1, n) As Double
+        Dim n As Integer = b.Length, lu(,) As Double = A.Clone, piv(n - 1) As Integer, sg As Integer, B1(n - 1, 0) As Double
+        If Not LuFull(lu, piv, Nothing, sg, 1.0E-300) Then Return Nothing
         For i As Integer = 0 To n - 1
-            For j As Integer = 0 To n - 1
-                M(i, j) = A(i, j)
-            Next
-            M(i, n) = b(i)
+            If C4Bad(lu(i, i)) Then Return Nothing
+            B1(i, 0) = b(i)
         Next
-        For k As Integer = 0 To n - 1
-            Dim p As Integer = k
-            For i As Integer = k + 1 To n - 1
-                If Math.Abs(M(i, k)) > Math.Abs(M(p, k)) Then p = i
-            Next
-            If Math.Abs(M(p, k)) < 1.0E-300 OrElse C4Bad(M(p, k)) Then Return Nothing
-            For j As Integer = k To n
-                Dim t As Double = M(k, j) : M(k, j) = M(p, j) : M(p, j) = t
-            Next
-            For i As Integer = k + 1 To n - 1
-                Dim r As Double = M(i, k) / M(k, k)
-                If r <> 0 Then
-                    For j As Integer = k To n
-                        M(i, j) -= r * M(k, j)
-                    Next
-                End If
-            Next
+        Dim X1(,) As Double = LuSolve(lu, piv, B1), r(n - 1) As Double
+        For i As Integer = 0 To n - 1
+            r(i) = X1(i, 0)
         Next
-        Dim x(n - 1) As Double
-        For i As Integer = n - 1 To 0 Step -1
-            Dim s As Double = M(i, n)
-            For j As Integer = i + 1 To n - 1
-                s -= M(i, j) * x(j)
-            Next
-            x(i) = s / M(i, i)
-        Next
-        Return x
+        Return r
     End Function
 
     ''' <summary>Least squares for the design matrix G (rows = samples) by the normal equations.</summary>
@@ -220,6 +197,15 @@ Partial Public Class ClassMatrix
         Return sse
     End Function
 
+    ''' <summary>f(), or NaN when it throws.</summary>
+    Private Function C4Try(ByVal f As Func(Of Double)) As Double
+        Try
+            Return f()
+        Catch ex As Exception
+            Return Double.NaN
+        End Try
+    End Function
+
     ''' <summary>Residuals of the equation formulas at x; NaN entries when evaluation fails.</summary>
     Private Function C4System(ByVal eqs() As String, ByVal vars() As String) As Func(Of Double(), Double())
         Dim list As New List(Of String)
@@ -231,11 +217,7 @@ Partial Public Class ClassMatrix
         Return Function(x() As Double)
                    Dim r(fs.Length - 1) As Double
                    For i As Integer = 0 To fs.Length - 1
-                       Try
-                           r(i) = fs(i)(x)
-                       Catch ex As Exception
-                           r(i) = Double.NaN
-                       End Try
+                       r(i) = C4Try(Function() fs(i)(x))
                    Next
                    Return r
                End Function
@@ -623,11 +605,7 @@ Partial Public Class ClassMatrix
                        For j As Integer = 0 To nx - 1
                            v(np + j) = X(i, j)
                        Next
-                       Try
-                           r(i) = If(y Is Nothing, 0, y(i)) - fm(v)
-                       Catch ex As Exception
-                           r(i) = Double.NaN
-                       End Try
+                       r(i) = C4Try(Function() If(y Is Nothing, 0, y(i)) - fm(v))
                    Next
                    Return r
                End Function
@@ -950,18 +928,9 @@ Partial Public Class ClassMatrix
                     If Math.Abs(A(p, q)) < 1.0E-300 Then Continue For
                     Dim th As Double = 0.5 * Math.Atan2(2 * A(p, q), A(q, q) - A(p, p))
                     Dim cs As Double = Math.Cos(th), sn As Double = Math.Sin(th)
-                    For k As Integer = 0 To n - 1
-                        Dim akp As Double = A(k, p), akq As Double = A(k, q)
-                        A(k, p) = cs * akp - sn * akq : A(k, q) = sn * akp + cs * akq
-                    Next
-                    For k As Integer = 0 To n - 1
-                        Dim apk As Double = A(p, k), aqk As Double = A(q, k)
-                        A(p, k) = cs * apk - sn * aqk : A(q, k) = sn * apk + cs * aqk
-                    Next
-                    For k As Integer = 0 To n - 1
-                        Dim vkp As Double = V(k, p), vkq As Double = V(k, q)
-                        V(k, p) = cs * vkp - sn * vkq : V(k, q) = sn * vkp + cs * vkq
-                    Next
+                    Rotate(A, p, q, cs, sn, True)
+                    Rotate(A, p, q, cs, sn, False)
+                    Rotate(V, p, q, cs, sn, True)
                 Next
             Next
         Next
@@ -1106,12 +1075,7 @@ Partial Public Class ClassMatrix
         Dim n As Integer = p.Length
         NP = Math.Max(NP, 4)
         Dim cst As Func(Of Double(), Double) = Function(q)
-                                                  Dim s As Double
-                                                  Try
-                                                      s = cost(q)
-                                                  Catch ex As Exception
-                                                      s = Double.NaN
-                                                  End Try
+                                                  Dim s As Double = C4Try(Function() cost(q))
                                                   Return If(C4Bad(s), Double.MaxValue, s)
                                               End Function
         Dim pop(NP - 1)() As Double, fit(NP - 1) As Double
