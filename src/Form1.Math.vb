@@ -55,7 +55,7 @@ Partial Public Class FormNumber
         Dim filename1 As String
         T = Application.ExecutablePath
         sn = InStrRev(T, "\")
-        filename1 = Mid(T, 1, sn) & "Calculator\" & Filename & ".s"
+        filename1 = ApplicationDirectoryName & Filename & ".s"
         If My.Computer.FileSystem.FileExists(filename1) = False Then
             DispContant(Filename & "文件数据丢失")
             Exit Sub

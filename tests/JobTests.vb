@@ -61,3 +61,14 @@ Public Class MenuTests
              End Function)
     End Sub
 End Class
+
+Public Class ImplicitTests
+    <Fact>
+    Public Sub ImplicitFunctionFindsTheCircleAndTheSphere()
+        Dim circle As String = TypeMatrix("ic=implicitfunction(""x^2+y^2-1"",-2,2,20,-2,2,20)")
+        Assert.Matches("ic =\s+\[-1\.0+\s+1\.0+\s+-1\.0+\s+1\.0+ \]", circle)
+        Dim sphere As String = TypeMatrix("is=implicitfunction(""x^2+y^2+z^2-1"",-2,2,8,-2,2,8,-2,2,8,20)")
+        Assert.Matches("is =\s+\[-1\.0+\s+1\.0+\s+-1\.0+\s+1\.0+\s+-1\.0+\s+1\.0+ \]", sphere)
+        Assert.Contains("无法绘制图形", TypeMatrix("implicitfunction(""x^2+y^2+1"",-2,2,20,-2,2,20)"))
+    End Sub
+End Class
