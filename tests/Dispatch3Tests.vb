@@ -108,6 +108,17 @@ Public Class Dispatch3Tests
         T("d3gx=[0,1;0,1];d3gy=[0,0;1,1];d3gz=[1,2;3,4];")
         T("plot3d(d3gx,d3gy,d3gz)")
         Assert.True(Opened("FormPlot3D"))
+        Dim look = OnUi(Function()
+                            Dim p3 = Application.OpenForms.OfType(Of FormPlot3D).First
+                            p3.ToolStripMenuItem7.PerformClick()
+                            Dim dlg = Application.OpenForms.OfType(Of FormLooK).First
+                            dlg.NumericUpDown1.Value = 45
+                            dlg.NumericUpDown2.Value = -60
+                            dlg.Button_OK.PerformClick()
+                            dlg.Close()
+                            Return p3.Look1 * 1000 + p3.Look2
+                        End Function)
+        Assert.Equal(45000 - 60, look)
         CloseAll("FormPlot3D")
         Assert.Contains("此函数接收的参数个数必须是3的整数倍", T("plot3d(d3gx,d3gy)"))
         T("plotdoubley(d3gx,d3gy)")
