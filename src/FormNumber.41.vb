@@ -211,7 +211,7 @@ Partial Public Class FormNumber
         Try
             m_a = m_Max
         Catch ex As Exception
-            m_a = m0
+            m_a = m
         End Try
         If n_Max = "" Then
             n_a = m_a

@@ -26,6 +26,12 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub DigitFilesGivePiAndE()
+        Assert.Equal("gp = ""3.1415926535""", TypeMatrix("gp=getpi(10)"))
+        Assert.Equal("ge = ""2.71828""", TypeMatrix("ge=gete(5)"))
+    End Sub
+
+    <Fact>
     Public Sub ComplexConsoleKeepsVariables()
         Assert.Equal("z = 3 + 4i", TypeComplex("z=3+4*i"))
         Assert.Equal("ans = 5", TypeComplex("abs(z)"))
