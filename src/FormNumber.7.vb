@@ -55,6 +55,12 @@ Partial Public Class FormNumber
 
                 RunMyCode_(Str1, True, e)
             End If
+            ' The new line goes after the output, where the next command is typed. Mono's box would
+            ' put it where the caret stood before the output was added.
+            If Not e.SuppressKeyPress Then
+                e.SuppressKeyPress = True
+                RichTextBox_math1.AppendText(vbCrLf)
+            End If
         ElseIf e.KeyCode = Keys.V And e.Modifiers = Keys.Control Then 'ctrl+v 粘贴 2013年5月20日 添加
             ' The key is suppressed so the box's own paste does not insert the text a second time.
             Paste_Rixh(RichTextBox_math1, Clipboard.GetText, True)
