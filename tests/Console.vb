@@ -57,39 +57,11 @@ Public Module ConsoleInput
         Return Type(f.RichTextBox_express, line, AddressOf f.RichTextBox_express_KeyDown)
     End Function
 
-    '以给定的输出名调用FormNumber的方法(结果要显示)，返回其间控制台新出现的文本，随后删掉这段文本
-    Public Function RunCaller(ByVal outs As String, ByVal name As String, ParamArray args() As Object) As String
-        Return OnUi(Function()
-                        Dim f As FormNumber = Calculator(), box As RichTextBox = f.RichTextBox_math1
-                        Dim start As Integer = box.TextLength, hl As Boolean = f.IsHighlightF
-                        f.Names = outs.Split(","c)
-                        GetType(FormNumber).GetField("IsDispConstant", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(f, True)
-                        f.IsHighlightF = False
-                        Try
-                            GetType(FormNumber).GetMethod(name, Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, args)
-                        Finally
-                            f.IsHighlightF = hl
-                        End Try
-                        Dim added As String = box.Text.Substring(Math.Min(start, box.TextLength))
-                        '在Mono上选中控制台末尾一段再替换有时越界，所以整段重设文本
-                        box.Text = box.Text.Substring(0, Math.Min(start, box.TextLength))
-                        Return added
-                    End Function)
-    End Function
-
-    '矩阵变量按行展开的值
-    Public Function MatrixValues(ByVal name As String) As Double()
-        Return OnUi(Function()
-                        Dim f As FormNumber = Calculator(), k As Integer = f.GetMathIndex(name)
-                        If k = -1 Then Throw New Exception("no matrix " & name & " after: " & f.RichTextBox_math1.Text)
-                        Dim m As Matrix = f.Math1(k)
-                        Dim r As New List(Of Double)
-                        For i As Integer = 0 To m.m - 1
-                            For j As Integer = 0 To m.K1.Length \ m.m - 1
-                                r.Add(m.K1(i, j))
-                            Next
-                        Next
-                        Return r.ToArray()
-                    End Function)
+    '输入line(输出写在"="前, 可为[a,b,...]), 确认第一个输出已显示, 返回各输出变量按行展开的值
+    Public Function TypeValues(ByVal line As String) As Double()()
+        Dim shown As String = TypeMatrix(line)
+        Dim names() As String = line.Substring(0, line.IndexOf("=")).Trim("["c, "]"c).Split(","c)
+        Assert.True(shown.StartsWith(names(0) & " ="), line & " -> " & shown)
+        Return OnUi(Function() names.Select(Function(n) Calculator().Math1(Calculator().GetMathIndex(n)).K1.Cast(Of Double).ToArray()).ToArray())
     End Function
 End Module

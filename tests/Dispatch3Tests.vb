@@ -2,15 +2,6 @@ Imports System.Windows.Forms
 
 ''' <summary>Dispatcher part 3 through the matrix console: one good line and one mistake per family.</summary>
 Public Class Dispatch3Tests
-    '每行另起一行输入(符号结果的富文本插入后, 框尾的换行不一定还在); 关掉高亮, 因为 Mono 下 DispContant 的高亮路径丢掉消息
-    Private Shared Function T(ByVal line As String) As String
-        OnUi(Function()
-                 Calculator.RichTextBox_math1.AppendText(vbLf)
-                 Return 0
-             End Function)
-        Return TypeMatrix(line)
-    End Function
-
     '输出中第一个矩阵 [...] 里的数值, 按行排列
     Private Shared Function Vals(ByVal s As String) As Double()
         Return Text.RegularExpressions.Regex.Matches(s.Substring(s.IndexOf("["), s.IndexOf("]") - s.IndexOf("[")), "-?\d+(\.\d+)?(E[+-]\d+)?").Cast(Of Text.RegularExpressions.Match).Select(Function(m) CDbl(m.Value)).ToArray
@@ -39,74 +30,74 @@ Public Class Dispatch3Tests
 
     <Fact>
     Public Sub BigNumbersKeepEveryDigit()
-        Assert.Contains("d3x = ""123456789012345678901234567891""", T("d3x=bignumberadd(123456789012345678901234567890,1)"))
-        Assert.Contains("""1.4142135624""", T("d3a=bignumbersqrt(2,10)"))
-        Assert.Contains("""FF""", T("d3a=bignumber10to16(255)"))
-        Assert.Contains("d3a = ""3""", T("d3a=bignumberlog10(1000)"))
-        Assert.Contains("""10""", T("d3a=combination(5,2)"))
-        Assert.Contains("""5""", T("d3a=bgeulernumber(4)"))
-        Assert.Contains("""7""", T("d3a=bgstirling(4,2)"))
-        Assert.Contains("""4""", T("d3a=bgmodn(2,10,12)"))
-        Assert.Contains("bignumberadd的参数个数有误", T("bignumberadd(1)"))
-        Assert.Contains("第一个参数必须为大于0的自然数:0", T("combination(0,1)"))
+        Assert.Contains("d3x = ""123456789012345678901234567891""", TypeMatrix("d3x=bignumberadd(123456789012345678901234567890,1)"))
+        Assert.Contains("""1.4142135624""", TypeMatrix("d3a=bignumbersqrt(2,10)"))
+        Assert.Contains("""FF""", TypeMatrix("d3a=bignumber10to16(255)"))
+        Assert.Contains("d3a = ""3""", TypeMatrix("d3a=bignumberlog10(1000)"))
+        Assert.Contains("""10""", TypeMatrix("d3a=combination(5,2)"))
+        Assert.Contains("""5""", TypeMatrix("d3a=bgeulernumber(4)"))
+        Assert.Contains("""7""", TypeMatrix("d3a=bgstirling(4,2)"))
+        Assert.Contains("""4""", TypeMatrix("d3a=bgmodn(2,10,12)"))
+        Assert.Contains("bignumberadd的参数个数有误", TypeMatrix("bignumberadd(1)"))
+        Assert.Contains("第一个参数必须为大于0的自然数:0", TypeMatrix("combination(0,1)"))
     End Sub
 
     <Fact>
     Public Sub ImagesRoundTripThroughAFile()
-        T("d3img=[-1,-16777216;-8355712,-1];")
-        Assert.Equal({1.0}, Vals(T("d3a=imageisgray(d3img)")))
-        Assert.Equal({255.0, 0, 128, 255}, Vals(T("[d3r,d3g,d3b]=imagetoargb(d3img)")))
+        TypeMatrix("d3img=[-1,-16777216;-8355712,-1];")
+        Assert.Equal({1.0}, Vals(TypeMatrix("d3a=imageisgray(d3img)")))
+        Assert.Equal({255.0, 0, 128, 255}, Vals(TypeMatrix("[d3r,d3g,d3b]=imagetoargb(d3img)")))
         Dim f As String = IO.Path.Combine(IO.Path.GetTempPath, "d3d3img.png").ToLower
-        Assert.Contains("已经生产图片文件", T("imagewrite(d3img,""" & f & """)"))
-        Assert.Equal({-1.0, -16777216, -8355712, -1}, Vals(T("d3y=imageread(""" & f & """)")))
-        Assert.Contains("第2个参数必须为矩阵变量", T("imagefilter(d3img,nosuch)"))
+        Assert.Contains("已经生产图片文件", TypeMatrix("imagewrite(d3img,""" & f & """)"))
+        Assert.Equal({-1.0, -16777216, -8355712, -1}, Vals(TypeMatrix("d3y=imageread(""" & f & """)")))
+        Assert.Contains("第2个参数必须为矩阵变量", TypeMatrix("imagefilter(d3img,nosuch)"))
     End Sub
 
     <Fact>
     Public Sub ConvolutionMultipliesPolynomials()
-        T("d3u=[1;2];d3w=[1;1];")
-        Assert.Equal({1.0, 0, 3, 0, 2, 0}, Vals(T("d3v=convolution(d3u,d3w)")))
-        Assert.Contains("convolution的参数个数有误", T("convolution(d3u)"))
+        TypeMatrix("d3u=[1;2];d3w=[1;1];")
+        Assert.Equal({1.0, 0, 3, 0, 2, 0}, Vals(TypeMatrix("d3v=convolution(d3u,d3w)")))
+        Assert.Contains("convolution的参数个数有误", TypeMatrix("convolution(d3u)"))
     End Sub
 
     <Fact>
     Public Sub CentroidOfTheUnitSquare()
-        T("d3px=[0,1,1,0];d3py=[0,0,1,1];")
-        Assert.Equal({0.5, 0.5}, Vals(T("d3c=polycentroid(d3px,d3py)")))
-        Assert.Contains("第5个参数有误:zq", T("geometryline(d3px,d3py,d3px,d3py,zq)"))
+        TypeMatrix("d3px=[0,1,1,0];d3py=[0,0,1,1];")
+        Assert.Equal({0.5, 0.5}, Vals(TypeMatrix("d3c=polycentroid(d3px,d3py)")))
+        Assert.Contains("第5个参数有误:zq", TypeMatrix("geometryline(d3px,d3py,d3px,d3py,zq)"))
     End Sub
 
     <Fact>
     Public Sub FilesAndOutsideHosts()
         Dim f As String = IO.Path.Combine(IO.Path.GetTempPath, "d3bytes.bin").ToLower
-        T("d3d=[104,105];")
-        T("filewrite(d3d,""" & f & """)")
+        TypeMatrix("d3d=[104,105];")
+        TypeMatrix("filewrite(d3d,""" & f & """)")
         Assert.Equal("hi", IO.File.ReadAllText(f))
-        Assert.Equal({104.0, 105}, Vals(T("d3q=fileread(""" & f & """)")))
-        Assert.Contains("第1个参数必须是行数为1的矩阵变量", T("filewrite(nosuch,""" & f & """)"))
-        Assert.Contains("Matlab命令只接受参数为:on或者off的参数", T("matlab(maybe)"))
+        Assert.Equal({104.0, 105}, Vals(TypeMatrix("d3q=fileread(""" & f & """)")))
+        Assert.Contains("第1个参数必须是行数为1的矩阵变量", TypeMatrix("filewrite(nosuch,""" & f & """)"))
+        Assert.Contains("Matlab命令只接受参数为:on或者off的参数", TypeMatrix("matlab(maybe)"))
         Try
-            Assert.Contains("Matlab已经开启", T("matlab(on)"))
+            Assert.Contains("Matlab已经开启", TypeMatrix("matlab(on)"))
         Finally
-            Assert.Contains("Matlab调用已经关闭", T("matlab(off)"))
+            Assert.Contains("Matlab调用已经关闭", TypeMatrix("matlab(off)"))
         End Try
-        Assert.Contains("Cmd:>echo", T("d3r=cmd(echo,hi)"))
+        Assert.Contains("Cmd:>echo", TypeMatrix("d3r=cmd(echo,hi)"))
     End Sub
 
     <Fact>
     Public Sub PuzzlesAndSparseMatrices()
-        T("d3n=[1,2,3];")
-        Assert.Contains("1+2+3=6", T("fillnumbergame2(d3n,6,0,5)"))
-        Assert.Contains("第3个误差参数必须不小于0", T("fillnumbergame(d3n,6,-1,1)"))
-        T("d3sa=[1,0;0,2];d3ss=sparsecreate(d3sa);")
-        Assert.Equal({1.0, 0, 0, 2}, Vals(T("d3st=sparset(d3ss,1)")))
-        Assert.Contains("参数必须是列数为3的矩阵变量", T("sparsesort(d3sa)"))
+        TypeMatrix("d3n=[1,2,3];")
+        Assert.Contains("1+2+3=6", TypeMatrix("fillnumbergame2(d3n,6,0,5)"))
+        Assert.Contains("第3个误差参数必须不小于0", TypeMatrix("fillnumbergame(d3n,6,-1,1)"))
+        TypeMatrix("d3sa=[1,0;0,2];d3ss=sparsecreate(d3sa);")
+        Assert.Equal({1.0, 0, 0, 2}, Vals(TypeMatrix("d3st=sparset(d3ss,1)")))
+        Assert.Contains("参数必须是列数为3的矩阵变量", TypeMatrix("sparsesort(d3sa)"))
     End Sub
 
     <Fact>
     Public Sub PlotsOpenTheirWindows()
-        T("d3gx=[0,1;0,1];d3gy=[0,0;1,1];d3gz=[1,2;3,4];")
-        T("plot3d(d3gx,d3gy,d3gz)")
+        TypeMatrix("d3gx=[0,1;0,1];d3gy=[0,0;1,1];d3gz=[1,2;3,4];")
+        TypeMatrix("plot3d(d3gx,d3gy,d3gz)")
         Assert.True(Opened("FormPlot3D"))
         Dim look = OnUi(Function()
                             Dim p3 = Application.OpenForms.OfType(Of FormPlot3D).First
@@ -120,8 +111,8 @@ Public Class Dispatch3Tests
                         End Function)
         Assert.Equal(45000 - 60, look)
         CloseAll("FormPlot3D")
-        Assert.Contains("此函数接收的参数个数必须是3的整数倍", T("plot3d(d3gx,d3gy)"))
-        T("plotdoubley(d3gx,d3gy)")
+        Assert.Contains("此函数接收的参数个数必须是3的整数倍", TypeMatrix("plot3d(d3gx,d3gy)"))
+        TypeMatrix("plotdoubley(d3gx,d3gy)")
         Assert.True(Opened("FormDrawNew"))
         CloseAll("FormDrawNew")
     End Sub
@@ -130,12 +121,12 @@ Public Class Dispatch3Tests
     Public Sub ScriptsRunAndHelpOpens()
         Dim f As String = IO.Path.Combine(IO.Path.GetTempPath, "d3code.txt").ToLower
         IO.File.WriteAllText(f, "d3i=0" & vbLf & "d3s=0" & vbLf & "loop(d3i<3)" & vbLf & "{" & vbLf & "d3i=d3i+1" & vbLf & "d3s=d3s+d3i" & vbLf & "}")
-        T("runcode(""" & f & """)")
-        Assert.Equal({6.0}, Vals(T("d3t=d3s+0")))
-        T("help(convolution)")
+        TypeMatrix("runcode(""" & f & """)")
+        Assert.Equal({6.0}, Vals(TypeMatrix("d3t=d3s+0")))
+        TypeMatrix("help(convolution)")
         Assert.True(Opened("FormHelp"))
         Assert.Equal("矩阵运算\convolution", OnUi(Function() Application.OpenForms.OfType(Of FormHelp).First.TreeView_Contents.SelectedNode?.ToolTipText))
         CloseAll("FormHelp")
-        Assert.Contains("help的参数个数有误", T("help(det,inv)"))
+        Assert.Contains("help的参数个数有误", TypeMatrix("help(det,inv)"))
     End Sub
 End Class

@@ -15,25 +15,23 @@ Public Class StandinTests
     <Fact>
     Public Sub MatlabTakesTheVariablesThenEveryLineUntilOff()
         Dim log As String = NewLog()
-        TypeMatrix("mt=[1,2;3,4]")
-        Dim f = Calculator()
-        ' matlab(on) typed before MATLAB runs needs the dispatcher; this calls its target.
-        OnUi(Function() f.GetType().GetMethod("MatlabONorOFF", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {"on"}))
+        TypeMatrix("sdm=[1,2;3,4]")
+        TypeMatrix("matlab(on)")
         Dim sent As String = IO.File.ReadAllText(log)
         Assert.Contains("Matlab.Application MinimizeCommandWindow", sent)
         Assert.Contains("Execute format long;", sent)
-        Assert.Contains(vbCrLf & "mt=[1 2 ;3 4 ];", sent)
+        Assert.Contains(vbCrLf & "sdm=[1 2 ;3 4 ];", sent)
         ' While on, a typed line goes to Execute (its answer is shown through DispContant).
-        TypeMatrix("x=mt*2")
-        Assert.EndsWith("Matlab.Application Execute x=mt*2" & vbLf, IO.File.ReadAllText(log))
+        TypeMatrix("sdx=sdm*2")
+        Assert.EndsWith("Matlab.Application Execute sdx=sdm*2" & vbLf, IO.File.ReadAllText(log))
         ' A second on sends nothing; off quits.
         TypeMatrix("matlab(on)")
-        Assert.EndsWith("Execute x=mt*2" & vbLf, IO.File.ReadAllText(log))
+        Assert.EndsWith("Execute sdx=sdm*2" & vbLf, IO.File.ReadAllText(log))
         TypeMatrix("matlab(off)")
-        Assert.EndsWith("Execute x=mt*2" & vbLf & "Matlab.Application Quit" & vbLf, IO.File.ReadAllText(log))
+        Assert.EndsWith("Execute sdx=sdm*2" & vbLf & "Matlab.Application Quit" & vbLf, IO.File.ReadAllText(log))
         ' Off: lines are the calculator's own again.
-        Assert.Matches("3\.0+\s+5\.0+\s+7\.0+\s+9\.0+", TypeMatrix("y=mt*2+1"))
-        Assert.DoesNotContain("y=mt", IO.File.ReadAllText(log))
+        Assert.Matches("3\.0+\s+5\.0+\s+7\.0+\s+9\.0+", TypeMatrix("sdy=sdm*2+1"))
+        Assert.DoesNotContain("sdy=", IO.File.ReadAllText(log))
     End Sub
 
     <Fact>
