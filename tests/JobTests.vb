@@ -26,6 +26,18 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub SavedVariablesImportBack()
+        ' A path holding "\" is taken as it is (MONO_IOMAP maps it); one without opens a save dialog.
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath, "jobsave.txt")
+        TypeMatrix("jsa=[1,2;3,4.5]")
+        Assert.Contains("数据已经保存到", TypeMatrix("savedata(jsa,""" & path.Replace("/", "\") & """)"))
+        TypeMatrix("die(jsa)")
+        TypeMatrix("importdata(""" & path.Replace("/", "\") & """)")
+        Assert.Matches("3\.0+\s+4\.50+ \]", TypeMatrix("jsb=jsa+0"))
+        IO.File.Delete(path)
+    End Sub
+
+    <Fact>
     Public Sub DigitFilesGivePiAndE()
         Assert.Equal("gp = ""3.1415926535""", TypeMatrix("gp=getpi(10)"))
         Assert.Equal("ge = ""2.71828""", TypeMatrix("ge=gete(5)"))
