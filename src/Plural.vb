@@ -347,22 +347,6 @@ Partial Public Class Plural
         Return p1
     End Function
 
-    Private Shared ReadOnly LanczosC() As Double = {0.99999999999980993, 676.5203681218851, -1259.1392167224028, 771.32342877765313,
-        -176.61502916214059, 12.507343278686905, -0.13857109526572012, 0.0000099843695780195716, 0.00000015056327351493116}
-
-    '复数 lnΓ(z)：Lanczos 近似(g=7)，Re z<0.5 用反射公式
-    Private Function LnGamma(ByVal z As Plural) As Plural
-        If z.Real < 0.5 Then
-            Return Math.Log(Math.PI) - PluralLog(PluralSin(Math.PI * z)) - LnGamma(1 - z)
-        End If
-        Dim w As Plural = z - 1, x As Plural = LanczosC(0)
-        For k As Integer = 1 To 8
-            x = x + LanczosC(k) / (w + k)
-        Next
-        Dim t As Plural = w + 7.5
-        Return (w + 0.5) * PluralLog(t) - t + 0.91893853320467274 + PluralLog(x)
-    End Function
-
     'Lentz 法的防零
     Private Shared Function NotTiny(ByVal z As Plural) As Plural
         If Abs(z) < 1.0E-300 Then Return New Plural(1.0E-300, 0)
@@ -397,7 +381,7 @@ Partial Public Class Plural
     '正则化下不完全伽马函数 P(a,x)：级数，或 Re x>0 且 |x|>|a|+1 时用 Q 的连分式
     Private Function GammaP(ByVal a As Plural, ByVal x As Plural) As Plural
         If x.Real = 0 And x.Imag = 0 Then Return New Plural(0, 0)
-        Dim pre As Plural = PluralExp(a * PluralLog(x) - x - LnGamma(a))
+        Dim pre As Plural = PluralExp(a * PluralLog(x) - x - SpLnGamma(a))
         If x.Real > 0 And Abs(x) > Abs(a) + 1 Then
             Dim b As Plural = x + 1 - a, c As New Plural(1.0E+300, 0), d As Plural = 1 / b, h As Plural = d
             For n As Integer = 1 To 5000
@@ -424,7 +408,7 @@ Partial Public Class Plural
     Private Function BetaI(ByVal a As Plural, ByVal b As Plural, ByVal x As Plural) As Plural
         If x.Real = 0 And x.Imag = 0 Then Return New Plural(0, 0)
         If x.Real > (a.Real + 1) / (a.Real + b.Real + 2) Then Return 1 - BetaI(b, a, 1 - x)
-        Dim front As Plural = PluralExp(a * PluralLog(x) + b * PluralLog(1 - x) - LnGamma(a) - LnGamma(b) + LnGamma(a + b)) / a
+        Dim front As Plural = PluralExp(a * PluralLog(x) + b * PluralLog(1 - x) - SpLnGamma(a) - SpLnGamma(b) + SpLnGamma(a + b)) / a
         Dim c As New Plural(1, 0), d As Plural = 1 / NotTiny(1 - (a + b) * x / (a + 1)), h As Plural = d
         For m As Integer = 1 To 5000
             Dim aa As Plural = m * (b - m) * x / ((a + 2 * m - 1) * (a + 2 * m))
@@ -445,7 +429,7 @@ Partial Public Class Plural
     Public Function PluralInverseFunction(ByVal p As Plural, ByVal d As Plural, ByVal s As Plural, ByVal type As Integer) As Plural
         Dim x As Plural
         Select Case type
-            Case 1 : x = PluralExp((PluralLog(p) + LnGamma(d + 1)) / d)
+            Case 1 : x = PluralExp((PluralLog(p) + SpLnGamma(d + 1)) / d)
             Case 2 : x = d / (d + s)
             Case Else : x = 0.88622692545275801 * p
         End Select
@@ -467,10 +451,10 @@ Partial Public Class Plural
     Private Function InverseResidual(ByVal type As Integer, ByVal x As Plural, ByVal p As Plural, ByVal a As Plural, ByVal b As Plural, ByRef df As Plural) As Plural
         Select Case type
             Case 1
-                df = PluralExp((a - 1) * PluralLog(x) - x - LnGamma(a))
+                df = PluralExp((a - 1) * PluralLog(x) - x - SpLnGamma(a))
                 Return GammaP(a, x) - p
             Case 2
-                df = PluralExp((a - 1) * PluralLog(x) + (b - 1) * PluralLog(1 - x) - LnGamma(a) - LnGamma(b) + LnGamma(a + b))
+                df = PluralExp((a - 1) * PluralLog(x) + (b - 1) * PluralLog(1 - x) - SpLnGamma(a) - SpLnGamma(b) + SpLnGamma(a + b))
                 Return BetaI(a, b, x) - p
             Case Else
                 df = 1.1283791670955126 * PluralExp(-x * x)
