@@ -393,9 +393,9 @@ Partial Public Class FormNumber
             End If
         End If
         '将angle变成弧度
-        c2 = c2 / Math.PI
-        c1 = c1 / Math.PI
-        c3 = c3 / Math.PI
+        c2 = c2 * Math.PI / 180
+        c1 = c1 * Math.PI / 180
+        c3 = c3 * Math.PI / 180
         '进行坐标旋转
         If Mr1 > 0 Then
             If Mr2 > 0 Then

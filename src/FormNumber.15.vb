@@ -39,7 +39,7 @@ Partial Public Class FormNumber
             ' give A=(1,2,2).
             A(0, 0) -= b(0, 0) : A(0, 1) -= b(0, 1) : A(0, 2) -= b(0, 2)
             If IsTyep = 3 Then
-                ii = SymIndex(f)
+                ii = GetSymIndex(f)
                 If ii > -1 Then f = SymsMath(1, ii)
                 f = f.ToLower
                 ' Builds "(base+step*x)" for one coordinate. A negative step already carries its
@@ -280,7 +280,7 @@ L2:
         Dim B As String = Diff_Call(f, x, x0, 0.001, "0")
         If B = "" Then DispContant("请检查曲线方程是否正确.") : Exit Sub
         Dim x1 As Double = CDbl(B)
-        f2 = RegReplace(f, "\b" & x & "\b", x0)
+        f2 = RegReplace(f, "\b" & x & "\b", "(" & x0 & ")")
         Run_Function.PluralRunMain(f2, t, 0)
         f2 = t.ToString
         Dim d0 As Double = CDbl(f2)
@@ -292,7 +292,7 @@ L2:
             x2(0, ii) = x2(0, ii - 1) + 1
         Next
         For ii = 0 To 19
-            f2 = RegReplace(f, "\b" & x & "\b", x2(0, ii).ToString)
+            f2 = RegReplace(f, "\b" & x & "\b", "(" & x2(0, ii).ToString & ")")
             Run_Function.PluralRunMain(f2, t, 0)
             f2 = t.ToString
             y2(0, ii) = CDbl(f2)

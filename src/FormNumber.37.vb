@@ -70,10 +70,12 @@ Partial Public Class FormNumber
 
         i = frm.Length - 1
         For j = 0 To i
-            ' Each name from the second argument is rewritten as y(j) on word boundaries, so the
-            ' first name becomes y(0). SymFunction above still sees the original names.
-            f = RegReplace(f, "\b" + frm(j) + "\b", "y(" + j.ToString + ")")
+            ' Each name from the second argument is rewritten as @(j) on word boundaries and then
+            ' as y(j), so a later name y cannot match inside a y(0) already written. SymFunction
+            ' above still sees the original names.
+            f = RegReplace(f, "\b" + frm(j) + "\b", "@(" + j.ToString + ")")
         Next
+        f = f.Replace("@", "y")
         name_1 = IntergalArry(f)
 
         ' IntergalArry must yield one right-hand side per variable name, or the generated

@@ -129,7 +129,7 @@ Partial Public Class FormNumber
             ' Drops the trailing "*" and wraps the whole product in parentheses.
             f = "(" & Mid(f, 1, f.Length - 1) & ")"
             If Cn <> 1.0 Then
-                f = "(" & f & ")^"
+                f = "(" & f & "^"
                 If Cn > 0 Then
                     f = f & Cn.ToString & ")"
                 Else

@@ -160,7 +160,7 @@ foo:
         'w(0,3)表示m/n=1表示X=常数
         'w(0,4),表示是主方向，1表示主方向
         i = GetMathIndex(ModeLVar)
-        If i = -1 OrElse (Math1(i).K1.Length <> 5 And Math1(i).m <> 1) Then
+        If i = -1 OrElse (Math1(i).K1.Length <> 5 Or Math1(i).m <> 1) Then
             DispContant("第3个参数必须为1*5的矩阵变量")
             Exit Sub
         Else
