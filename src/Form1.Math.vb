@@ -858,10 +858,10 @@ Partial Public Class FormNumber
                 For k = 0 To b_m
                     a2 = a(i, k) * b(i, k)
                     ret += a(i, k) * a2
-                    sum += a2 * a2
+                    sum += a2
                 Next
             Next
-            ret = ret - sum
+            ret = ret - sum * sum
         End If
 
         Return ret

@@ -805,7 +805,7 @@ Partial Public Class FormNumber
 	End Function
 
 	''' <summary>
-	''' Returns (Σ a^Type)^(1/Type), with elements taken with their sign. Type 2 on [3,4] gives 5.
+	''' Returns (Σ |a|^Type)^(1/Type). Type 2 on [3,4] gives 5.
 	''' </summary>
 	Private Function norm(ByVal arry(,) As Double, ByVal m1 As Integer, ByVal Type As Integer) As Double
 		Dim n1 As Integer
@@ -820,7 +820,7 @@ Partial Public Class FormNumber
 
 		For I = 0 To m1
 			For j = 0 To n1
-				norm = norm + arry(I, j) ^ Type
+				norm = norm + Math.Abs(arry(I, j)) ^ Type
 			Next
 		Next
 

@@ -474,8 +474,8 @@ l2:
         ii = CInt(f1)
         If ii > f1 Then ii -= 1
         ' p=1 would index one past the end, so it is clamped to the largest value.
-        If ii >= x1.Length Then ii = x1.Length - 1 : f1 = ii
-        If ii * 1.0 = f1 Then
+        If ii >= x1.Length Then ii = x1.Length - 1
+        If ii * 1.0 <> f1 Then
             x2 = x1(ii)
         ElseIf ii > 0 Then
             x2 = x1(ii) + x1(ii - 1)

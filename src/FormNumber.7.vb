@@ -46,8 +46,7 @@ Partial Public Class FormNumber
                         ' The statement starts after the last ";" or line break before the "[", so
                         ' a name such as "a=" written ahead of the bracket runs together with
                         ' every row of the matrix.
-                        i = InStrRev(Str2, ";", j)
-                        If i = 0 Then i = InStrRev(Str2, ControlChars.Lf, j)
+                        i = Math.Max(InStrRev(Str2, ";", j), InStrRev(Str2, ControlChars.Lf, j))
                         Str1 = Mid(Str2, i + 1, Str2.Length - i)
                     End If
 

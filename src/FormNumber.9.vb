@@ -154,6 +154,7 @@ Partial Public Class FormNumber
             If IsType1 <> -1 Then
                 I1 = x2.Length - 1
                 ReDim Preserve x1(I1)
+                m2 = m1
                 For J1 = 0 To I1
                     x1(J1) = x1(0)
                 Next
@@ -172,8 +173,7 @@ Partial Public Class FormNumber
                 End If
             End If
         End If
-        ' The row count m2 comes from x_. When x_ is a scalar it stays 1, so the result is one row
-        ' holding y_'s elements in row order: x_ scalar and y_ 2x3 give a 1x6 result.
+        ' The row count m2 comes from x_, or from y_ when x_ is a scalar.
         m1 = x1.Length \ m2 - 1
         m2 = m2 - 1
         I1 = 0

@@ -399,22 +399,20 @@ Partial Public Class FormNumber
             Next
 
         End If
-        ' Results are appended to Math1 as new entries. The first takes name_, with "1" added when
-        ' there are several, and the others take their own name plus "1".
-        k = Math1.Length + Math2.Length - 1
-        ReDim Preserve Math1(k)
+        ' Results are stored under their names, into an existing entry or a new one. The first takes
+        ' name_, with "1" added when there are several, and the others take their own name plus "1".
         If Math2.Length > 1 Then
             Math2(0).Name = name_ + "1"
         Else
             Math2(0).Name = name_
         End If
 
-        k = k - Math2.Length + 1
+        k = MathIndex(Math2(0).Name)
         Math1(k) = Math2(0)
         Me.显示矩阵(Math2(0).K1, Math2(0).m, k)
         For i = 1 To Math2.Length - 1
             Math2(i).Name = pars(i) + "1"
-            k = k + 1
+            k = MathIndex(Math2(i).Name)
             Math1(k) = Math2(i)
             Me.显示矩阵(Math2(i).K1, Math2(0).m, k)
         Next

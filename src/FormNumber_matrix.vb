@@ -315,9 +315,9 @@ Partial Public Class FormNumber
         Code = Reg.Replace(Code, AddressOf RunMyCode_Call1)
         Code = Code.Replace(" ", "")
         ' Each match is one statement: an optional target (a bracket literal or a name, followed
-        ' by "="), then a bracket literal or text up to ";". The empty alternatives let empty
-        ' matches through, and those are skipped below.
-        Reg = New Regex("(\[[^]]+]\=|[a-z][a-z\d_]*\=|)(\[[^]]+]|[^;]+)(;|)")
+        ' by "="), then a bracket literal or text up to ";" or a line break. The empty alternatives
+        ' let empty matches through, and those are skipped below.
+        Reg = New Regex("(\[[^]]+]\=|[a-z][a-z\d_]*\=|)(\[[^]]+]|[^;\r\n]+)(;|)")
         I = Reg.Matches(Code).Count
         If I = 0 Then Exit Sub
         I -= 1

@@ -33,10 +33,10 @@ Public Module ConsoleInput
         Return CType(Calculator().Invoke(f), T)
     End Function
 
-    '清空框后输入line并按回车，返回这一行之后新出现的文本；变量留在程序里，只有显示清空
-    Private Function Type(ByVal box As RichTextBox, ByVal line As String, ByVal handler As Action(Of Object, KeyEventArgs)) As String
+    '清空框后(keep时不清空)输入line并按回车，返回这一行之后新出现的文本；变量留在程序里，只有显示清空
+    Private Function Type(ByVal box As RichTextBox, ByVal line As String, ByVal handler As Action(Of Object, KeyEventArgs), Optional ByVal keep As Boolean = False) As String
         Return OnUi(Function()
-                        box.Clear()
+                        If Not keep Then box.Clear()
                         box.AppendText(line)
                         Dim start As Integer = box.TextLength
                         handler(box, New KeyEventArgs(Keys.Enter))
@@ -46,9 +46,9 @@ Public Module ConsoleInput
     End Function
 
     '矩阵控制台
-    Public Function TypeMatrix(ByVal line As String) As String
+    Public Function TypeMatrix(ByVal line As String, Optional ByVal keep As Boolean = False) As String
         Dim f As FormNumber = Calculator()
-        Return Type(f.RichTextBox_math1, line, AddressOf f.RichTextBox_math1_KeyDown)
+        Return Type(f.RichTextBox_math1, line, AddressOf f.RichTextBox_math1_KeyDown, keep)
     End Function
 
     '复数控制台
