@@ -747,7 +747,6 @@ Partial Public Class ClassMatrix
         Next
         Dim report As String = String.Join(vbCrLf, found.OrderBy(Function(q) q.Item1).Select(Function(q) q.Item2))
         If report = "" Then report = "没有找到合适的拟合函数"
-        e.SuppressKeyPress = True
         Clipboard.SetText(report)
         MessageBox.Show(report, "nlinFitAutoMatch")
     End Sub

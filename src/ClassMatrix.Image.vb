@@ -735,7 +735,7 @@ Partial Public Class ClassMatrix
             Dim e As String = FG4Expr(k)
             If e.StartsWith("(") AndAlso e.EndsWith(")") AndAlso depth > 0 Then e = e.Substring(1, e.Length - 2)
             e &= "=" & FgNum(data(k))
-            If Math.Abs(data(k) - target) <= tol AndAlso Not FG4Out.Contains(e) Then FG4Out.Add(e)
+            If Math.Abs(data(k) - target) <= tol + 1E-12 * Math.Max(1, Math.Abs(target)) AndAlso Not FG4Out.Contains(e) Then FG4Out.Add(e)
         Else
             For i As Integer = 0 To data.Length - 1
                 If du(i) <> 0 Then Continue For

@@ -151,8 +151,9 @@ end1:
         Else
             RichTextBox_math1.Focus()
         End If
-        ' SendKeys goes to the focused control, so focus has to move to the input box first.
-        SendKeys.Send("{ENTER}")
+        Dim k As New KeyEventArgs(Keys.Enter), obj As RichTextBox = If(Button_Matrix.Enabled, RichTextBox_express, RichTextBox_math1)
+        If Button_Matrix.Enabled Then RichTextBox_express_KeyDown(obj, k) Else RichTextBox_math1_KeyDown(obj, k)
+        If Not k.SuppressKeyPress Then obj.SelectedText = vbLf
     End Sub
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         '回退
@@ -161,7 +162,8 @@ end1:
         Else
             RichTextBox_math1.Focus()
         End If
-        SendKeys.Send("{BS}")
+        Dim obj As RichTextBox = If(Button_Matrix.Enabled, RichTextBox_express, RichTextBox_math1)
+        If obj.SelectionStart > 0 Then obj.Select(obj.SelectionStart - 1, 1) : obj.SelectedText = ""
     End Sub
     Private Sub ToolStripMenuItem20_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem20.Click
         If FormPlotData.Visible Then

@@ -167,7 +167,7 @@ Partial Public Class FormNumber
                 If 参数有误3(c, a, 4, 6, "surfrota(x,y,z,angle[,axis,n])") Then Return True
                 Dim r As Double
                 If Not Double.TryParse(GetSymMatrix(p(3)), r) Then DispContant("第4个旋转角度参数有误") : Return True
-                SurfRota(p(0), p(1), p(2), r, p(4), p(5))
+                SurfRota(p(0), p(1), p(2), r, p(4), If(p(5) = "", "8", p(5)))
 
             Case "hash"
                 If 参数有误3(c, a, 2, 2, "hash(files,type)") Then Return True

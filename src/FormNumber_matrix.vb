@@ -422,7 +422,7 @@ Partial Public Class FormNumber
             DirectCast(ColMul, Double(,))(0, j) = B
         Next j
     End Function
-    Private Sub ToolStripMenuItem18_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripMenuItem18.Click
+    Private Sub ToolStripMenuItem18_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripMenuItem19.Click
         Dim saveFileDialog1 As New SaveFileDialog
         saveFileDialog1.Filter = "*.rtf|*.rtf|*.txt|*.txt|*.html|*.html"
         saveFileDialog1.FileName = "Data" & Now.Year.ToString & "_" & Now.Month.ToString & "_" & Now.Day.ToString & "_" & Environment.TickCount.ToString
@@ -535,7 +535,7 @@ Partial Public Class FormNumber
         If i = 11 Then Return 36
         Return 42
     End Function
-    Private Sub ToolStripMenuItem19_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripMenuItem19.Click
+    Private Sub ToolStripMenuItem19_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripMenuItem18.Click
         Dim openFileDialog1 As New OpenFileDialog
         openFileDialog1.Filter = "*.txt;*.rtf;*.html;*.htm|*.txt;*.rtf;*.html;*.htm|*.*|*.*"
         ' When the selection is an existing path, no dialog is shown. An extension not found in
