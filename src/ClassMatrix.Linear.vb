@@ -238,7 +238,7 @@ Partial Public Class ClassMatrix
             Return True
         End If
         Dim W(,) As Double = A.Clone, Vt(,) As Double = MEye(n)
-        Dim sweep As Integer, rotated As Boolean = True
+        Dim sweep As Integer, rotated As Boolean = True, tiny As Double = A.Cast(Of Double).Sum(Function(y) y * y) * (m * Eps) ^ 2
         Do While rotated
             rotated = False
             sweep += 1
@@ -249,7 +249,8 @@ Partial Public Class ClassMatrix
                     For i As Integer = 0 To m - 1
                         al += W(i, p) * W(i, p) : be += W(i, q) * W(i, q) : ga += W(i, p) * W(i, q)
                     Next
-                    If Math.Abs(ga) <= Eps * Math.Sqrt(al * be) OrElse ga = 0 Then Continue For
+                    ' 一列的范数相对整个矩阵可忽略(已塌缩)时也算正交
+                    If Math.Abs(ga) <= Eps * Math.Sqrt(al * be) OrElse ga = 0 OrElse Math.Min(al, be) <= tiny Then Continue For
                     rotated = True
                     Dim z As Double = (be - al) / (2 * ga)
                     Dim t As Double = Math.Sign(z) / (Math.Abs(z) + Math.Sqrt(1 + z * z))
@@ -782,11 +783,11 @@ Partial Public Class ClassMatrix
         Return r
     End Function
 
-    ''' <summary>谱条件数 σmax/σmin; 失败或 σmin=0 返回 0</summary>
+    ''' <summary>谱条件数 σmax/σmin; 失败返回 0, σmin 可忽略(奇异)返回 ∞</summary>
     Public Function Math_Matrix_Spectral_norm_Cond(ByVal A(,) As Double, ByVal m As Integer) As Double
         Dim U(,) As Double = Nothing, s() As Double = Nothing, V(,) As Double = Nothing
         If Not SvdCore(A, U, s, V) Then Return 0
-        If s(s.Length - 1) <= DefaultTol(A, s) Then Return 0
+        If s(s.Length - 1) <= DefaultTol(A, s) Then Return Double.PositiveInfinity
         Return s(0) / s(s.Length - 1)
     End Function
 

@@ -267,7 +267,7 @@ Public Class LinearTests
         Assert.Equal(10.0, R.Math_Matrix_Cond(New Double(,) {{1, 0}, {0, 10}}, 2), 10)
         Assert.Equal(0.0, R.Math_Matrix_Cond(sing, 3))
         Assert.Equal(10.0, R.Math_Matrix_Spectral_norm_Cond(New Double(,) {{0, 10}, {1, 0}}, 2), 10)
-        Assert.Equal(0.0, R.Math_Matrix_Spectral_norm_Cond(sing, 3))
+        Assert.Equal(Double.PositiveInfinity, R.Math_Matrix_Spectral_norm_Cond(sing, 3))
         Assert.Equal(2, R.Math_Matrix_Orth(New Double(,) {{1, 1}, {1, 1}}, 2, re))
         Assert.Equal(1, re.GetLength(1)) : Assert.Equal(0.5, re(0, 0) * re(1, 0), 12)
         Assert.Equal(0, R.Math_Matrix_Orth(New Double(1, 1) {}, 2, re))
