@@ -31,7 +31,10 @@ Partial Public Class ClassMatrix
         End If
         If (Kinds And 1) <> 0 Then
             For Each s As String() In Syms
-                If want.Count = 0 OrElse want.Contains(s(0)) Then FormNumber.SymsMath(1, FormNumber.SymIndex(s(0))) = s(1)
+                If want.Count = 0 OrElse want.Contains(s(0)) Then
+                    Dim i As Integer = FormNumber.SymIndex(s(0))
+                    FormNumber.SymsMath(1, i) = s(1)
+                End If
             Next
             For Each A As Matrix In Mats
                 If want.Count = 0 OrElse want.Contains(A.Name) Then
