@@ -528,7 +528,7 @@ Partial Public Class ClassMatrix
         Return fx
     End Function
 
-    ''' <summary>Rosenbrock search minimising the formula f; the unknowns' values joined by commas, or "".</summary>
+    ''' <summary>Rosenbrock search minimising the formula f; the unknowns' values and then the minimum value, joined by commas ("x…,f"), or "".</summary>
     Public Function Rosenbrock(ByVal f As String, ByVal vars() As String, ByVal x0() As Double, ByVal a As Double, ByVal b As Double, ByVal erro As Double, ByVal loops As Integer) As String
         Dim fs = C4Compile(New String() {f}, vars)
         If fs Is Nothing Then Return ""
@@ -540,7 +540,7 @@ Partial Public Class ClassMatrix
             Return ""
         End Try
         If C4Bad(fmin) Then Return ""
-        Return String.Join(",", x.Select(Function(v) CStr(v)))
+        Return C4Join(x, fmin)
     End Function
 
     ''' <summary>

@@ -93,14 +93,14 @@ Next1:
             DispContant("第七个参数(最大循环次数)必须是大于0的数据") : Exit Sub
         End Try
         ' An empty return means failure. Otherwise the result is the comma-separated values of the
-        ' unknowns.
+        ' unknowns followed by the minimum value, which is not kept.
         f1 = Run_Function.Rosenbrock(f1, x_syms, x0, ji, bs, erro, i)
         If f1 = "" Then
             DispContant("函数执行失败,请检查你的表达式是否有误!或者请更换迭代初值,因为当中出现除0的时候也是会运行失败的.") : Exit Sub
         End If
         ReDim x_syms(0)
-        x_syms = f1.Split(",") : WuSuo = x_syms.Length - 1
-        ' Stored as a 1×N row matrix under name_. For example, "1.5,2" becomes [1.5 2].
+        x_syms = f1.Split(",") : WuSuo = x_syms.Length - 2
+        ' Stored as a 1×N row matrix under name_. For example, "1.5,2,0.1" becomes [1.5 2].
         Dim x_k(0, WuSuo) As Double
         For i = 0 To WuSuo
             x_k(0, i) = x_syms(i)

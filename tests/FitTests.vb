@@ -40,8 +40,8 @@ Public Class FitTests
     <Fact>
     Public Sub DirectSearchAndPenaltyFindConstrainedMinimum()
         Dim r = Nums(Cm.Rosenbrock("(x-1)^2+(y-2)^2+1", {"x", "y"}, {0, 0}, 3, -0.5, 1.0E-10, 5000))
-        Assert.Equal(2, r.Length)
-        Assert.Equal(1, r(0), 5) : Assert.Equal(2, r(1), 5)
+        Assert.Equal(3, r.Length)
+        Assert.Equal(1, r(0), 5) : Assert.Equal(2, r(1), 5) : Assert.Equal(1, r(2), 8)
         ' min x²+y², x+y>=2 → (1,1), f=2
         Dim p = Nums(Cm.PenaltyFunction("x^2+y^2", {"x", "y"}, {3, -1}, 3, -0.5, 1.0E-10, 5000, 1, 10, 30, 1.0E-8, {"x+y>=2"}))
         Assert.Equal(1, p(0), 3) : Assert.Equal(1, p(1), 3) : Assert.Equal(2, p(2), 3)
