@@ -43,7 +43,8 @@ Partial Public Class FormNumber
                                   CShort(Array.IndexOf({"nlinsolvepso3", "nlinsolve", "nlinsolveminga", "nlinsolveminpso", "nlinsolve2"}, c)), ans)
                 End If
             Case "nlinsolvepluralga", "nlinsolvepluralpso"
-                If 参数个数2(c, a, "f,x[,x0,xmin,xmax,nbird,n,error]") Then nlinSolvePlural(a, CShort(If(c = "nlinsolvepluralga", 0, 1)))
+                ' (a) 按值传入, a 不补 "": nlinSolvePlural 与 nlinFitPlural 按给出的参数个数取默认值
+                If 参数个数2(c, (a), "f,x[,x0,xmin,xmax,nbird,n,error]") Then nlinSolvePlural(a, CShort(If(c = "nlinsolvepluralga", 0, 1)))
             Case "solveimplicitga", "solveimplicitpso", "solveimplicitsf", "solveimplicitdichotomy"
                 If 参数个数2(c, a, "f...") Then
                     SolveImplicitFunction(a, CShort(Array.IndexOf({"solveimplicitga", "solveimplicitpso", "solveimplicitsf", "solveimplicitdichotomy"}, c)))
@@ -90,7 +91,7 @@ Partial Public Class FormNumber
             Case "newtonrapsonfit"
                 If 参数个数2(c, a, "f,b,x,y,xdata,b0,d,error,n") Then NewtonRapsonFit(a(0), a(1), a(2), a(3), a(4), a(5), a(6), a(7), a(8), ans)
             Case "nlinfitpluralga", "nlinfitpluralpso"
-                If 参数个数2(c, a, "f,a,x,y,xdata[,a0,amin,amax,nbird,n,error]") Then nlinFitPlural(a, CShort(If(c = "nlinfitpluralga", 0, 1)))
+                If 参数个数2(c, (a), "f,a,x,y,xdata[,a0,amin,amax,nbird,n,error]") Then nlinFitPlural(a, CShort(If(c = "nlinfitpluralga", 0, 1)))
             Case "nlinfitnn"
                 If 参数个数2(c, a, "x,y,...") Then nlinFitNN(a, 0S)
             Case "solvenn"
