@@ -459,9 +459,9 @@ lb4:
     ''' operator, and stores them in Names(0).
     ''' </summary>
     Private Sub FindInCol(ByVal a As String, ByVal ColN As String, ByVal condtiont As String, ByVal values As String)
-        '例如:x=FindInCol(Z,2,"=",2)
+        '例如:x=FindInCol(Z,2,=,2)
         '将矩阵第2列的值=2筛选出来
-        'x=FindInCol(Z,2,">=",2)
+        'x=FindInCol(Z,2,>=,2)
 
         Dim Vm1 As Integer = GetMathIndex(a)
         If Vm1 = -1 Then

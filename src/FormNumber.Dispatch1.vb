@@ -111,7 +111,7 @@ Partial Public Class FormNumber
             Case "find"
                 If n(3, 3, "find(a,>=,值)") Then FindMath(a(0), a(2), a(1), ans)
             Case "findincol"
-                If n(4, 4, "findincol(a,列,""="",值)") Then FindInCol(a(0), a(1), a(2), a(3))
+                If n(4, 4, "findincol(a,列,=,值)") Then FindInCol(a(0), a(1), a(2), a(3))
             Case "setvaluebyindex"
                 If n(3, 4, "setvaluebyindex(值,a,i,j)") Then SetValueByIndex(a(0), a(1), a(2), p(3, ""), ans)
             Case "setdatabycondition"
