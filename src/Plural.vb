@@ -23,7 +23,7 @@ Partial Public Class Plural
     End Operator
 
     Public Shared Operator -(ByVal a As Plural) As Plural
-        Return New Plural(-a.Real, -a.Imag)
+        Return New Plural(0 - a.Real, 0 - a.Imag)
     End Operator
 
     Public Shared Operator *(ByVal a As Plural, ByVal b As Plural) As Plural

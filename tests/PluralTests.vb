@@ -144,7 +144,7 @@ Public Class PluralTests
         Dim cm As New ClassMatrix
         cm.PluralData = New Plural(0) {}
         Dim re As Double = 9, im As Double = 9
-        For Each s In {"sin(", "foo", "1+", "sin(1,2)", "2*(3", "(3,2)5", "1.5.2", "besselj(1,2)", "", "2in"}
+        For Each s In {"sin(", "foo", "1+", "sin(1,2)", "2*(3", "(3,2)5", "1.5.2", "besselj(1)", "", "2in"}
             Assert.False(cm.PluralRunMain(s, re, im), s)
         Next
         Assert.Equal(9.0, re)
