@@ -97,7 +97,7 @@ Partial Public Class Plural
     'ln Γ(z)：上移到 Re≥10 后用 Stirling 级数，对数求和给出解析延拓
     Private Shared Function SpLnGamma(ByVal z As Plural) As Plural
         Dim sh As New Plural(0, 0), x As Plural = z
-        If z.Imag = 0 And z.Real = Math.Round(z.Real) And z.Real >= 1 And z.Real <= 23 Then '正整数: (z-1)! 在 Double 中精确
+        If SpIsInt(z) And z.Real >= 1 And z.Real <= 23 Then '正整数: (z-1)! 在 Double 中精确
             Dim fac As Double = 1
             For k As Integer = 2 To CInt(z.Real) - 1
                 fac *= k
