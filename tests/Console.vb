@@ -62,6 +62,19 @@ Public Module ConsoleInput
         Dim shown As String = TypeMatrix(line)
         Dim names() As String = line.Substring(0, line.IndexOf("=")).Trim("["c, "]"c).Split(","c)
         Assert.True(shown.StartsWith(names(0) & " ="), line & " -> " & shown)
-        Return OnUi(Function() names.Select(Function(n) Calculator().Math1(Calculator().GetMathIndex(n)).K1.Cast(Of Double).ToArray()).ToArray())
+        Return names.Select(Function(n) ValueOf(n).Cast(Of Double).ToArray()).ToArray()
     End Function
+
+    '矩阵变量name的值
+    Public Function ValueOf(ByVal name As String) As Double(,)
+        Return OnUi(Function() Calculator().Math1(Calculator().GetMathIndex(name)).K1)
+    End Function
+
+    '逐个元素比较, 误差不超过tol
+    Public Sub Near(ByVal expected() As Double, ByVal actual() As Double, ByVal tol As Double)
+        Assert.Equal(expected.Length, actual.Length)
+        For i As Integer = 0 To expected.Length - 1
+            Assert.True(Math.Abs(expected(i) - actual(i)) <= tol, "element " & i & ": " & actual(i) & " <> " & expected(i))
+        Next
+    End Sub
 End Module

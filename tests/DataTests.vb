@@ -47,7 +47,7 @@ Public Class DataTests
             TypeMatrix("um=[1 2 3;4 5 6]")
             Dim f = Calculator()
             Assert.StartsWith("uk =", TypeMatrix("uk=scaleby(um,3)"))
-            Dim k(,) As Double = OnUi(Function() f.Math1(f.GetMathIndex("uk")).K1)
+            Dim k(,) As Double = ValueOf("uk")
             Assert.Equal(New Double(,) {{3, 6, 9}, {12, 15, 18}}, k)
             ' a non-matrix result is kept as text
             Assert.Contains("uh = ""5""", TypeMatrix("uh=hyp(3,4)"))
@@ -111,7 +111,7 @@ Public Class DataTests
         Finally
             IO.File.WriteAllText(path, shipped, Text.Encoding.UTF8)
         End Try
-        Assert.Equal(New Double(,) {{1, 2}, {3, 4}}, OnUi(Function() f.Math1(f.GetMathIndex("cm")).K1))
+        Assert.Equal(New Double(,) {{1, 2}, {3, 4}}, ValueOf("cm"))
         Assert.Matches("ans =\s+\[ 10\.0+ \]", TypeMatrix("sum(cm)"))
         Assert.Equal("ans = 2 + 4i", TypeComplex("cz*2"))
         Assert.Equal("x^2+1", OnUi(Function()

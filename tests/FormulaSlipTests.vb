@@ -1,9 +1,5 @@
 ''' <summary>Slips of the first commit in commands that build formulas or read shaped inputs, typed into the matrix console.</summary>
 Public Class FormulaSlipTests
-    Private Shared Function Value(ByVal name As String) As Double()
-        Return OnUi(Function() Calculator().Math1(Calculator().GetMathIndex(name)).K1.Cast(Of Double).ToArray())
-    End Function
-
     <Fact>
     Public Sub UnknownNamedYAndProductPowersBuildValidFormulas()
         TypeMatrix("sbt=[1,3]")
@@ -26,8 +22,8 @@ Public Class FormulaSlipTests
     <Fact>
     Public Sub GeometryTurnsByDegreesAndEvaluatesNegativeX()
         TypeMatrix("sbr=coortransf(1,0,,90)")
-        Assert.Equal(0, Value("sbrx")(0), 12)
-        Assert.Equal(-1, Value("sbry")(0), 12)
+        Assert.Equal(0, ValueOf("sbrx")(0, 0), 12)
+        Assert.Equal(-1, ValueOf("sbry")(0, 0), 12)
         TypeMatrix("sbp=[1,2,3]")
         TypeMatrix("sbq=[0,0,1]")
         Assert.Equal({0.4, 0.8, 1.8}, TypeValues("sbi=geometrylineinterface(sbp,sbq,""x+y+z-3"",3)")(0).Select(Function(v) Math.Round(v, 9)))

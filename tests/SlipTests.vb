@@ -1,24 +1,20 @@
 ''' <summary>Slips of the first commit typed into the matrix console (issue 27, items 1-7).</summary>
 Public Class SlipTests
-    Private Shared Function K(ByVal name As String) As Double(,)
-        Return OnUi(Function() Calculator().Math1(Calculator().GetMathIndex(name)).K1)
-    End Function
-
     <Fact>
     Public Sub MatricesOverSeveralLinesAndScriptLinesEachRun()
         ' a ";" on an earlier line does not start the statement of a matrix typed over two lines
         TypeMatrix("saq=[1,2;3,4]")
         TypeMatrix("sam=[1 2", True)
         Assert.StartsWith("sam =", TypeMatrix("3 4]", True))
-        Assert.Equal(New Double(,) {{1, 2}, {3, 4}}, K("sam"))
+        Assert.Equal(New Double(,) {{1, 2}, {3, 4}}, ValueOf("sam"))
         ' a user function file, run as the start-up argument's file is, with one statement a line
         Dim dir As String = OnUi(Function() Calculator().ApplicationDirectoryName) & "DefineFunction\Matrix\"
         IO.Directory.CreateDirectory(dir)
         IO.File.WriteAllText(dir & "sascript.txt", "sarow=[1 2" & vbCrLf & "3 4]" & vbCrLf & "saval=7" & vbCrLf & "satwice=saval*2" & vbCrLf)
         Try
             TypeMatrix("sascript(0)")
-            Assert.Equal(New Double(,) {{1, 2}, {3, 4}}, K("sarow"))
-            Assert.Equal(New Double(,) {{14}}, K("satwice"))
+            Assert.Equal(New Double(,) {{1, 2}, {3, 4}}, ValueOf("sarow"))
+            Assert.Equal(New Double(,) {{14}}, ValueOf("satwice"))
         Finally
             IO.File.Delete(dir & "sascript.txt")
         End Try
@@ -39,8 +35,8 @@ Public Class SlipTests
         ' a scalar first argument keeps the matrix's shape; B(0.5,4) = 32/35
         TypeMatrix("sab=[1 2;3 4]")
         TypeMatrix("sabeta=beta(0.5,sab)")
-        Assert.Equal(2, K("sabeta").GetLength(0))
-        Assert.Equal(32 / 35, K("sabeta")(1, 1), 10)
+        Assert.Equal(2, ValueOf("sabeta").GetLength(0))
+        Assert.Equal(32 / 35, ValueOf("sabeta")(1, 1), 10)
     End Sub
 
     <Fact>

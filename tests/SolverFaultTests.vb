@@ -6,13 +6,6 @@ Imports System.Windows.Forms
 ''' implicit curve and surface that the plot windows receive.
 ''' </summary>
 Public Class SolverFaultTests
-    Private Shared Sub Near(ByVal expected() As Double, ByVal actual() As Double, ByVal tol As Double)
-        Assert.Equal(expected.Length, actual.Length)
-        For i As Integer = 0 To expected.Length - 1
-            Assert.True(Math.Abs(expected(i) - actual(i)) <= tol, "element " & i & ": " & actual(i) & " <> " & expected(i))
-        Next
-    End Sub
-
     <Fact>
     Public Sub RankDeficientMatrixHasRankPseudoInverseSingularValuesAndBasis()
         TypeMatrix("fars=[1 2 3;2 4 6;1 1 1]")

@@ -4,13 +4,6 @@
 ''' (Bisection is in Dispatch2Tests.)
 ''' </summary>
 Public Class TemplateSolverTests
-    Private Shared Sub Near(ByVal expected() As Double, ByVal actual() As Double, ByVal tol As Double)
-        Assert.Equal(expected.Length, actual.Length)
-        For i As Integer = 0 To expected.Length - 1
-            Assert.True(Math.Abs(expected(i) - actual(i)) <= tol, "element " & i & ": " & actual(i) & " <> " & expected(i))
-        Next
-    End Sub
-
     Private Const Circle As String = """x^2+y^2-4,x-y"",""x,y"""
 
     <Fact>
