@@ -697,7 +697,7 @@ Partial Public Class ClassMatrix
             Return FillNumberGame(False, data.Skip(1).ToArray(), FgNum(data(0)), data(0), target, count, tol)
         End If
         If data.Length = 0 Then
-            Return If(Math.Abs(value - target) <= tol, expr & "=" & FgNum(value), "")
+            Return If(Math.Abs(value - target) <= tol + 1E-12 * Math.Max(1, Math.Abs(target)), expr & "=" & FgNum(value), "")
         End If
         Dim x As Double = data(0), rest() As Double = data.Skip(1).ToArray(), out As New List(Of String)
         Dim wrapped As String = If(expr.Replace("(-", "(").IndexOfAny(New Char() {"+"c, "-"c}) >= 0, "(" & expr & ")", expr)
@@ -787,7 +787,7 @@ Partial Public Class ClassMatrix
                     e &= op(k) & txt(k + 1)
                 Next
                 Dim v As Double = EvalOps(vals, op)
-                If Math.Abs(v - target) <= tol Then
+                If Math.Abs(v - target) <= tol + 1E-12 * Math.Max(1, Math.Abs(target)) Then
                     out.Add(e & "=" & FgNum(v))
                     If out.Count >= count Then Exit Do
                 End If

@@ -560,6 +560,9 @@ Partial Public Class FormNumber
                 R2(0, k) = newy(k1, k2)
                 R3(0, k) = newz(k1, k2)
                 K11 = Math.Sqrt(newy(k1, k2) ^ 2 + newz(k1, k2) ^ 2)
+                For k3 = 1 To k6
+                    R(k3, k) = newx(k1, k2)
+                Next
                 ' A point with radius 0 lies on the axis, and the divisions below would give NaN
                 ' for it.
                 If K11 <> 0 Then
@@ -567,7 +570,6 @@ Partial Public Class FormNumber
                     K22 = newy(k1, k2) / K11
 
                     For k3 = 1 To k6
-                        R(k3, k) = newx(k1, k2)
                         ' These are the angle-addition formulas. With the point at radius K11 and
                         ' own angle phi, y becomes K11*cos(phi+theta) and z becomes
                         ' K11*sin(phi+theta), while x stays fixed, so each step turns the point

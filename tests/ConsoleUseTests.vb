@@ -28,12 +28,17 @@ Public Class ConsoleUseTests
         TypeMatrix("fbsz=[0 0 0]")
         TypeMatrix("surfrota(fbsx,fbsy,fbsz,90)")
         Assert.Equal(9, OnUi(Function() Calculator().Math1(Calculator().GetMathIndex("rota_y")).m))
+        TypeMatrix("fbs0=[0 0 0]")
+        TypeMatrix("surfrota(fbsy,fbs0,fbsx,6.28318530717959)")
+        Assert.All(ValueOf("rota_x").Cast(Of Double)(), Sub(v) Assert.Equal(1.0, v))
     End Sub
 
     <Fact>
     Public Sub FillNumberGame4FindsAnswersThroughFractions()
         TypeMatrix("fbg=[3 3 8 8]")
         Assert.Equal("fbga = ""8/(3-(8/3))=24""", TypeMatrix("fbga=fillnumbergame4(fbg,24,0,5)"))
+        TypeMatrix("fbg=[1 49 49]")
+        Assert.Contains("1/49*49=1", TypeMatrix("fillnumbergame(fbg,1,0,9)"))
     End Sub
 
     <Fact>
