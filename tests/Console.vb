@@ -33,6 +33,16 @@ Public Module ConsoleInput
         Return CType(Calculator().Invoke(f), T)
     End Function
 
+    '关闭满足条件的已打开窗口
+    Public Sub CloseForms(ByVal which As Func(Of Form, Boolean))
+        OnUi(Function()
+                 For Each w In Application.OpenForms.Cast(Of Form).Where(which).ToArray()
+                     w.Close()
+                 Next
+                 Return True
+             End Function)
+    End Sub
+
     '清空框后(keep时不清空)输入line并按回车，返回这一行之后新出现的文本；变量留在程序里，只有显示清空
     Private Function Type(ByVal box As RichTextBox, ByVal line As String, ByVal handler As Action(Of Object, KeyEventArgs), Optional ByVal keep As Boolean = False) As String
         Return OnUi(Function()

@@ -19,15 +19,6 @@ Public Class Dispatch3Tests
         Return False
     End Function
 
-    Private Shared Sub CloseAll(ByVal name As String)
-        OnUi(Function()
-                 For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType.Name = name).ToList
-                     f.Close()
-                 Next
-                 Return 0
-             End Function)
-    End Sub
-
     <Fact>
     Public Sub BigNumbersKeepEveryDigit()
         Assert.Contains("d3x = ""123456789012345678901234567891""", TypeMatrix("d3x=bignumberadd(123456789012345678901234567890,1)"))
@@ -110,11 +101,11 @@ Public Class Dispatch3Tests
                             Return p3.Look1 * 1000 + p3.Look2
                         End Function)
         Assert.Equal(45000 - 60, look)
-        CloseAll("FormPlot3D")
+        CloseForms(Function(w) TypeOf w Is FormPlot3D)
         Assert.Contains("此函数接收的参数个数必须是3的整数倍", TypeMatrix("plot3d(d3gx,d3gy)"))
         TypeMatrix("plotdoubley(d3gx,d3gy)")
         Assert.True(Opened("FormDrawNew"))
-        CloseAll("FormDrawNew")
+        CloseForms(Function(w) TypeOf w Is FormDrawNew)
     End Sub
 
     <Fact>
@@ -126,7 +117,7 @@ Public Class Dispatch3Tests
         TypeMatrix("help(convolution)")
         Assert.True(Opened("FormHelp"))
         Assert.Equal("矩阵运算\convolution", OnUi(Function() Application.OpenForms.OfType(Of FormHelp).First.TreeView_Contents.SelectedNode?.ToolTipText))
-        CloseAll("FormHelp")
+        CloseForms(Function(w) TypeOf w Is FormHelp)
         Assert.Contains("help的参数个数有误", TypeMatrix("help(det,inv)"))
     End Sub
 End Class

@@ -33,12 +33,7 @@ Public Class FormulaSlipTests
             Assert.Equal(361, c(0)(1)(0), 9)
             Assert.Equal(81, c(1)(1)(10), 6)
         Finally
-            OnUi(Function()
-                     For Each w In System.Windows.Forms.Application.OpenForms.OfType(Of FormFPlot).ToArray()
-                         w.Close()
-                     Next
-                     Return 0
-                 End Function)
+            CloseForms(Function(w) TypeOf w Is FormFPlot)
         End Try
     End Sub
 End Class

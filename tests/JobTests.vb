@@ -71,12 +71,7 @@ Public Class MenuTests
         Threading.Thread.Sleep(500)
         Assert.Equal(3, OnUi(Function() Application.OpenForms.OfType(Of FormFPlot).Single().Curves()(0)(0).Length))
         Assert.Equal("科学计算器V8.0", OnUi(Function() Application.OpenForms("FormDescription").Controls("Label_Name").Text))
-        OnUi(Function()
-                 For Each w In Application.OpenForms.Cast(Of Form).Where(Function(x) x IsNot f).ToArray()
-                     w.Close()
-                 Next
-                 Return True
-             End Function)
+        CloseForms(Function(x) x IsNot f)
     End Sub
 End Class
 

@@ -78,11 +78,6 @@ Public Class SolverFaultTests
             Next
         Next
         Threading.Thread.Sleep(500)
-        OnUi(Function()
-                 For Each w In Application.OpenForms.Cast(Of Form).Where(Function(f) TypeOf f Is FormPlot OrElse TypeOf f Is FormPlot3D).ToArray()
-                     w.Close()
-                 Next
-                 Return True
-             End Function)
+        CloseForms(Function(f) TypeOf f Is FormPlot OrElse TypeOf f Is FormPlot3D)
     End Sub
 End Class
