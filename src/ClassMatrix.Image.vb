@@ -690,6 +690,11 @@ Partial Public Class ClassMatrix
         Return If(x < 0, "(" & s & ")", s)
     End Function
 
+    '与 target 相差不超过 tol, 另容许浮点舍入(如 1/49*49)
+    Private Function FgNear(ByVal v As Double, ByVal target As Double, ByVal tol As Double) As Boolean
+        Return Math.Abs(v - target) <= tol + 1E-12 * Math.Max(1, Math.Abs(target))
+    End Function
+
     '按原顺序在数之间填 + - * /, 从左到右依次计算(必要时加括号), 与 target 相差不超过 tol 的算式
     '每行一个 "算式=值", 最多 count 个
     Public Function FillNumberGame(ByVal IsFirst As Boolean, ByVal data() As Double, ByVal expr As String, ByVal value As Double, ByVal target As Double, ByVal count As Integer, ByVal tol As Double) As String
@@ -697,7 +702,7 @@ Partial Public Class ClassMatrix
             Return FillNumberGame(False, data.Skip(1).ToArray(), FgNum(data(0)), data(0), target, count, tol)
         End If
         If data.Length = 0 Then
-            Return If(Math.Abs(value - target) <= tol + 1E-12 * Math.Max(1, Math.Abs(target)), expr & "=" & FgNum(value), "")
+            Return If(FgNear(value, target, tol), expr & "=" & FgNum(value), "")
         End If
         Dim x As Double = data(0), rest() As Double = data.Skip(1).ToArray(), out As New List(Of String)
         Dim wrapped As String = If(expr.Replace("(-", "(").IndexOfAny(New Char() {"+"c, "-"c}) >= 0, "(" & expr & ")", expr)
@@ -735,7 +740,7 @@ Partial Public Class ClassMatrix
             Dim e As String = FG4Expr(k)
             If e.StartsWith("(") AndAlso e.EndsWith(")") AndAlso depth > 0 Then e = e.Substring(1, e.Length - 2)
             e &= "=" & FgNum(data(k))
-            If Math.Abs(data(k) - target) <= tol + 1E-12 * Math.Max(1, Math.Abs(target)) AndAlso Not FG4Out.Contains(e) Then FG4Out.Add(e)
+            If FgNear(data(k), target, tol) AndAlso Not FG4Out.Contains(e) Then FG4Out.Add(e)
         Else
             For i As Integer = 0 To data.Length - 1
                 If du(i) <> 0 Then Continue For
@@ -787,7 +792,7 @@ Partial Public Class ClassMatrix
                     e &= op(k) & txt(k + 1)
                 Next
                 Dim v As Double = EvalOps(vals, op)
-                If Math.Abs(v - target) <= tol + 1E-12 * Math.Max(1, Math.Abs(target)) Then
+                If FgNear(v, target, tol) Then
                     out.Add(e & "=" & FgNum(v))
                     If out.Count >= count Then Exit Do
                 End If
