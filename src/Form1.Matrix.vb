@@ -248,7 +248,7 @@ Partial Public Class FormNumber
                         Exit Sub
 ss:
                         DispContant("执行命令的时候出错,请确认你的矩阵非奇异.")
-                        GoTo s3
+                        Exit Sub
                     ElseIf c = "lupq" Or c = "lupq2" Then
                         m = Math1(l).m
                         If m * m <> A.Length Then DispContant("只有方阵才能进行全选主元三角分解分解.") : Exit Sub
@@ -288,7 +288,7 @@ ss:
                         Exit Sub
 ssq:
                         DispContant("执行命令的时候出错,请确认你的矩阵非奇异.")
-                        GoTo s3
+                        Exit Sub
                     ElseIf c = "maxpeakvalue" Then
                         m = Math1(l).m
                         re = Run_Function.Math_Matrix_PeakValue(A, m, True)
@@ -688,6 +688,7 @@ s1:
                         ' div0 hands the stored K1 arrays to the solver, not the A and B fetched
                         ' above.
                         re = Run_Function.Math_Matrix_Div_Gauss(Math1(l).K1, Math1(l2).K1, False)
+                        If re Is Nothing Then DispContant("求解失败，请仔细检查矩阵是否有误") : Exit Sub
                         m = re.GetLength(0)
                     ElseIf c = "div2" Then
                         m = Run_Function.Math_Matrix_Div(A, B, Math1(l).m, Math1(l2).m, re, False)
@@ -708,6 +709,7 @@ s1:
                     ElseIf c = "solveequationgauss" Then
                         If Math1(l).m <> Math1(l2).m Then DispContant("2矩阵行数不一致") : Exit Sub
                         re = Run_Function.Math_Matrix_Div_Gauss(A, B, False)
+                        If re Is Nothing Then DispContant("求解失败，请仔细检查矩阵是否有误") : Exit Sub
                         m = re.GetLength(0)
                     ElseIf c = "kron" Then
                         m = Run_Function.Math_Matrix_Kronecker(A, B, Math1(l).m, Math1(l2).m, re)
