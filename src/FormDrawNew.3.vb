@@ -170,6 +170,8 @@ Partial Public Class FormDrawNew
         Dim OnMenuStrip As ToolStripMenuItem = CType(Obj0.OwnerItem, ToolStripMenuItem)
         Dim Index As Integer = Obj0.ToolTipText
         Dim On_obj As ClassDraw = Obj(Index)
+        ' A context-menu copy has no owner item, so the main-menu copy is the one that moves.
+        If OnMenuStrip Is Nothing Then Obj0 = FindCurveItem(Index) : OnMenuStrip = CType(Obj0.OwnerItem, ToolStripMenuItem)
         ' The flag is flipped first, so the branch below reads the new axis.
         On_obj.IsLeftAxis = Not On_obj.IsLeftAxis
         ' Removing and re-adding the curve item carries its whole submenu to the other axis menu.
@@ -182,9 +184,23 @@ Partial Public Class FormDrawNew
             sender.Text = "移至左纵坐标"
             OnMenuStrip = 曲线ToolStripMenuItem1
         End If
+        ' The move entry is the last child of the main-menu copy.
+        Obj0.DropDownItems(Obj0.DropDownItems.Count - 1).Text = sender.Text
         OnMenuStrip.DropDownItems.Add(Obj0)
         Draw2D()
     End Sub
+    ''' <summary>
+    ''' Finds the main-menu curve item whose ToolTipText holds the given index.
+    ''' </summary>
+    Private Function FindCurveItem(ByVal Index As Integer) As ToolStripMenuItem
+        For Each Item As ToolStripItem In 曲线ToolStripMenuItem.DropDownItems
+            If Item.ToolTipText = Index.ToString Then Return CType(Item, ToolStripMenuItem)
+        Next
+        For Each Item As ToolStripItem In 曲线ToolStripMenuItem1.DropDownItems
+            If Item.ToolTipText = Index.ToString Then Return CType(Item, ToolStripMenuItem)
+        Next
+        Return Nothing
+    End Function
     ''' <summary>
     ''' Re-enables every sibling of the clicked line-style item. The caller then disables the chosen
     ''' one, so the disabled entry marks the current style.
@@ -208,7 +224,7 @@ Partial Public Class FormDrawNew
         Dim On_obj As ClassDraw = Obj(Index)
         Dim S As String = InputBox("请在文本框里输入2n个正整数[1-30],相邻数据以逗号分隔,其中奇数项代表短划线长度（像素），偶数项代表空白区域长度(像素)", "自定义线形")
         Try
-            S.Replace(" ", "")
+            S = S.Replace(" ", "")
             If S <> "" Then
                 ' For example, "4,2,1,2" gives dash 4, gap 2, dash 1, gap 2.
                 Dim SC() As String = S.Split(","c)
@@ -226,6 +242,7 @@ Partial Public Class FormDrawNew
                 ' The pattern is applied only after every entry has passed the range check.
                 On_obj.LineColor.DashStyle = System.Drawing.Drawing2D.DashStyle.Custom
                 On_obj.LineColor.DashPattern = SCs
+                On_obj.IsShowLine = True
             End If
         Catch ex As Exception
             MessageBox.Show("数据有误") : Exit Sub
@@ -244,6 +261,7 @@ Partial Public Class FormDrawNew
         On_obj.LineColor.DashStyle = System.Drawing.Drawing2D.DashStyle.Custom
         ' Dash 5, gap 5, dash 1, gap 5.
         On_obj.LineColor.DashPattern = New Single() {5, 5, 1, 5}
+        On_obj.IsShowLine = True
         Draw2D()
     End Sub
     Private Sub LinePoint3(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -255,6 +273,7 @@ Partial Public Class FormDrawNew
         On_obj.LineColor.DashStyle = System.Drawing.Drawing2D.DashStyle.Custom
         ' Dash 5, gap 5.
         On_obj.LineColor.DashPattern = New Single() {5, 5}
+        On_obj.IsShowLine = True
         Draw2D()
     End Sub
     Private Sub LinePoint1(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -266,6 +285,7 @@ Partial Public Class FormDrawNew
         On_obj.LineColor.DashStyle = System.Drawing.Drawing2D.DashStyle.Custom
         ' Dash 1, gap 2.
         On_obj.LineColor.DashPattern = New Single() {1, 2}
+        On_obj.IsShowLine = True
         Draw2D()
     End Sub
     Private Sub LinePoint2(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -275,6 +295,7 @@ Partial Public Class FormDrawNew
         LineAll(sender)
         sender.Enabled = False
         On_obj.LineColor.DashStyle = System.Drawing.Drawing2D.DashStyle.Solid
+        On_obj.IsShowLine = True
         Draw2D()
     End Sub
     Private Sub LineEnable(ByVal sender As System.Object, ByVal e As System.EventArgs)
