@@ -106,6 +106,7 @@ Partial Public Class FormDrawNew
         '=============================================输入名称==============================================================
         Dim s As String
         s = InputBox("", "名称", boj.Name)
+        If s = "" Then Exit Sub
         ' Leading spaces are trimmed but one character is always kept. The trailing loop can still
         ' empty a name made only of spaces.
         While s.Length > 1 And s.StartsWith(" ")
