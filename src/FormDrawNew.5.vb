@@ -27,9 +27,9 @@ Partial Public Class FormDrawNew
         ' The vertical reserve is 6 px at the top, matching ly, plus the tick length and 8 px
         ' more. Height 400, margins 60 and 30, pen width 1: 400 - 90 - 8 - 7 - 6 = 289.
         DrawHeight = PictureBox_Plot.Height - Draw_Down_Height - Draw_Top_Height - 4 - 2 - 2 - AxisPen.Width * 7 - 2 - 4
-        ' A negative size means the margins exceed the picture box; the method returns and the
-        ' current images stay as they are.
-        If DrawWidth < 0 Or DrawHeight < 0 Then Exit Sub
+        ' A size of zero or less means the margins fill or exceed the picture box; the method
+        ' returns and the current images stay as they are.
+        If DrawWidth <= 0 Or DrawHeight <= 0 Then Exit Sub
         ' The series bitmap is exactly the plot area, so points outside the axis ranges land
         ' outside it and are clipped instead of spilling into the margins.
         DrawBitmap = New Bitmap(DrawWidth, DrawHeight)
@@ -279,7 +279,7 @@ Partial Public Class FormDrawNew
                                 Next
                             ElseIf DrawClass.PointType = 2 Then      '菱形
 
-                                T = DrawClass.PointSize / 2
+                                T = (DrawClass.PointSize + 2) / 2
                                 For i = 0 To n
                                     If (DrawPoint(i).X - DrawPoint0.X) ^ 2 + (DrawPoint(i).Y - DrawPoint0.Y) ^ 2 >= k Then
                                         DrawPoint0 = DrawPoint(i)
@@ -430,6 +430,7 @@ Partial Public Class FormDrawNew
             End If
         Next
 
+        Draw.Dispose()
         '-------------------------底图-----------------------------------
         Dim sf As New StringFormat
         Dim DrawBitmapNew As New Bitmap(PictureBox_Plot.Width, PictureBox_Plot.Height)
@@ -638,6 +639,7 @@ Partial Public Class FormDrawNew
         ' DrawBitmap is passed to DrawYName, and each title is then centred on it by its own
         ' height.
         j = DrawBitmap.Height \ 2 + Draw_Top_Height + 10
+        Dim PlotBitmap As Bitmap = DrawBitmap
         '绘制Y轴标题
         If AxisLeftName <> "" Then
             DrawYName(AxisLeftName, AxisNameFont, AxisBrush, DrawBitmap)
@@ -652,6 +654,9 @@ Partial Public Class FormDrawNew
         End If
 
 
+        GraphicsNew.Dispose()
+        sf.Dispose()
+        PlotBitmap.Dispose()
         PictureBox_Plot.Image = DrawBitmapNew '显示图像
         If Draw_IsEnable Then
             ' BitOld receives the composed image only while Draw_IsEnable is set.
@@ -782,6 +787,7 @@ Partial Public Class FormDrawNew
                     ly = ly + Label_Line_Height : n = n + Label_Line_Height
                 End If
             Next
+            Draw.Dispose()
             PictureBox_Label.Image = DrawBitmap
             ' Keeps the legend inside the plot horizontally. The left bound is checked first, and
             ' only one bound is applied per call.
