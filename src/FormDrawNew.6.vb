@@ -21,6 +21,7 @@ Partial Public Class FormDrawNew
         bitTemp = New Bitmap(W_, H_)
         g = Graphics.FromImage(bitTemp)
         g.DrawString(yName, Fonts, DrawBrush, 0, 0)
+        g.Dispose()
 
 
         bit = New Bitmap(H_, W_)
@@ -30,6 +31,8 @@ Partial Public Class FormDrawNew
         g.TranslateTransform(0, W_)
         g.RotateTransform(270)
         g.DrawImage(bitTemp, 0, 0, W_, H_)
+        g.Dispose()
+        bitTemp.Dispose()
     End Sub
 
     ''' <summary>
@@ -61,6 +64,8 @@ Partial Public Class FormDrawNew
         Dim bit As New Bitmap(1, 1)
         Dim g As Graphics = Graphics.FromImage(bit)
         GetHeightWeight = g.MeasureString(name_, fonts)
+        g.Dispose()
+        bit.Dispose()
     End Function
 
 
@@ -434,10 +439,10 @@ Partial Public Class FormDrawNew
             Exit Sub
         End Try
 
-        Dim B As Integer
-        ' The tick count is rounded to an Integer. Over 500 ticks is refused. On a 0 to 100 range,
+        Dim B As Double
+        ' The tick count is rounded to a whole number. Over 500 ticks is refused. On a 0 to 100 range,
         ' 0.2 gives 500 and is accepted, while 0.1 gives 1000 and is refused.
-        B = (AxisXMax0 - AxisXMin0) / d
+        B = Math.Round((AxisXMax0 - AxisXMin0) / d)
         If B > 500 Then
             MessageBox.Show("间距太小")
             Exit Sub
@@ -492,8 +497,8 @@ Partial Public Class FormDrawNew
             Exit Sub
         End Try
 
-        Dim B As Integer
-        B = (AxisLeftMax0 - AxisLeftMin0) / d
+        Dim B As Double
+        B = Math.Round((AxisLeftMax0 - AxisLeftMin0) / d)
         If B > 500 Then
             MessageBox.Show("间距太小")
             Exit Sub
@@ -629,9 +634,9 @@ Partial Public Class FormDrawNew
             Exit Sub
         End Try
 
-        Dim B As Integer
+        Dim B As Double
         ' The rounded tick count must not exceed 500.
-        B = (AxisRightMax0 - AxisRightMin0) / d
+        B = Math.Round((AxisRightMax0 - AxisRightMin0) / d)
         If B > 500 Then
             MessageBox.Show("间距太小")
             Exit Sub
