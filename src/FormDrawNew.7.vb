@@ -55,7 +55,7 @@ Partial Public Class FormDrawNew
 
     Private Sub 刻度值ToolStripMenuItem2_Click(sender As System.Object, e As System.EventArgs) Handles 刻度值ToolStripMenuItem2.Click
         Dim str As String
-        str = InputBox("请输入" + AxisXValue.Length.ToString() + "个刻度是数据,每个数据以逗号分隔", , )
+        str = InputBox("请输入" + AxisRightValue.Length.ToString() + "个刻度是数据,每个数据以逗号分隔", , )
 
         ' Cancel also returns an empty string, so it exits here.
         If str = "" Then
@@ -258,7 +258,10 @@ Partial Public Class FormDrawNew
             Draw_Position.Y = e.Y - 10
             graph.DrawLine(Draw_LineColor, Draw_Position.X, Draw_Position.Y - 10, Draw_Position.X, Draw_Position.Y + 10)
             graph.DrawLine(Draw_LineColor, Draw_Position.X - 10, Draw_Position.Y, Draw_Position.X + 10, Draw_Position.Y)
+            graph.Dispose()
+            Dim oldImage As Image = PictureBox_Plot.Image
             PictureBox_Plot.Image = bit
+            If oldImage IsNot Nothing AndAlso oldImage IsNot BitOld Then oldImage.Dispose()
             Return
         End If
 
@@ -531,6 +534,7 @@ Partial Public Class FormDrawNew
         If PictureBox_Label.Visible Then
             gh = Graphics.FromImage(OldBit)
             gh.DrawImage(PictureBox_Label.Image, PictureBox_Label.Left, PictureBox_Label.Top - 40, PictureBox_Label.Width, PictureBox_Label.Height)
+            gh.Dispose()
         End If
         ' The format is chosen by extension, ignoring case. Anything not matched, ".jpeg"
         ' included, is saved as JPEG.
@@ -616,6 +620,7 @@ Partial Public Class FormDrawNew
             ' crosshair frame and remains when the crosshair is turned off. It uses the last
             ' crosshair center, inset 20 px from each side.
             graph.DrawLine(Pens.Black, 20, Draw_Position.Y, BitOld.Width - 20, Draw_Position.Y)
+            graph.Dispose()
 
             PictureBox_Plot.Image = BitOld
             Return
@@ -630,6 +635,7 @@ Partial Public Class FormDrawNew
 
             graph = Graphics.FromImage(BitOld)
             graph.DrawLine(Pens.Black, Draw_Position.X, 20, Draw_Position.X, BitOld.Height - 20)
+            graph.Dispose()
 
             PictureBox_Plot.Image = BitOld
             Return
