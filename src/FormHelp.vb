@@ -174,11 +174,22 @@ Public Class FormHelp
         Return S
     End Function
     ''' <summary>
-    ''' Marks every search hit. The markers become highlighted text only after escaping, so the
-    ''' highlight tags are not escaped.
+    ''' Wraps every search hit in markers. The markers become highlight tags only after escaping, so
+    ''' the highlight tags are not escaped.
     ''' </summary>
     Private Function SearchCall(ByVal match As System.Text.RegularExpressions.Match) As String
-        Return "#s#"
+        Return "#s#" & match.Value & "#e#"
+    End Function
+
+    ''' <summary>
+    ''' Runs the search only on the text between "@n@" placeholders, so the placeholders stay intact.
+    ''' </summary>
+    Private Function SearchOutside(ByVal S As String) As String
+        Dim Parts() As String = System.Text.RegularExpressions.Regex.Split(S, "(@\d+@)")
+        For jNum As Integer = 0 To Parts.Length - 1 Step 2
+            Parts(jNum) = Reg_Search.Replace(Parts(jNum), AddressOf SearchCall)
+        Next
+        Return String.Join("", Parts)
     End Function
 
     '关键词上色
@@ -190,7 +201,7 @@ Public Class FormHelp
             ' Each tag becomes an "@n@" placeholder first, so the search pattern cannot hit text
             ' inside markup.
             Code = RegS.Replace(Code, AddressOf RegLinkCall2)
-            Code = Reg_Search.Replace(Code, AddressOf SearchCall)
+            Code = SearchOutside(Code)
             ' Placeholders are put back from the last one issued to the first.
             While (RegSearchIndex > 0)
                 RegSearchIndex -= 1
@@ -246,8 +257,9 @@ Public Class FormHelp
         End While
 
         If IsSearch Then
-            ' Every marker shows the search text as typed, not the text the pattern matched.
-            Code = Code.Replace("#s#", "<font color=""#ff0000"" style=""background-color: rgb(255, 255, 0);""><b>" & SearchText & "</b></font>")
+            ' The markers around each hit become the highlight tags; the hit keeps the text it matched.
+            Code = Code.Replace("#s#", "<font color=""#ff0000"" style=""background-color: rgb(255, 255, 0);""><b>")
+            Code = Code.Replace("#e#", "</b></font>")
         End If
 
 
@@ -614,6 +626,11 @@ Public Class FormHelp
                     If My.Computer.FileSystem.FileExists(SetText) Then
                         Code = My.Computer.FileSystem.ReadAllText(SetText, System.Text.Encoding.Default)
                         Colorful()
+                        WebBrowser_Obj.DocumentText = Code
+                        Code = ""
+                        PageCurrentIndex = PageCurrentIndex + 1
+                        PageLink(PageCurrentIndex) = SetText
+                        PageSum = PageCurrentIndex
                     End If
                 End If
             End If
@@ -763,7 +780,12 @@ TempNew:        If PageCurrentIndex <> -1 Then
                 Else
                     ' Selects the matching entry in the visible tab when there is one; the page is
                     ' rendered either way.
+                    Dim jNum As Integer = PageCurrentIndex
                     FindNew(S) '不一定找得到
+                    ' The selection handler has already loaded and recorded the page.
+                    If PageCurrentIndex <> jNum Then
+                        Exit Sub
+                    End If
                     S = ApplicationPath & S
                     If My.Computer.FileSystem.FileExists(S) Then
                         Code = My.Computer.FileSystem.ReadAllText(S, System.Text.Encoding.Default)
@@ -1136,7 +1158,7 @@ TempNew:        If PageCurrentIndex <> -1 Then
     End Sub
 
     Private Sub TextBox_Index_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox_Index.TextChanged
-        Dim S As String = TextBox_Index.Text.Replace(" ", "")
+        Dim S As String = TextBox_Index.Text.Replace(" ", "").ToLower
         If S <> "" Then
             For jNum As Integer = 0 To ListView_Index.Items.Count - 1
                 ' Row 0 is sorted, so the first prefix match is the alphabetically first entry.
