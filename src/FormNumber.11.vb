@@ -581,6 +581,7 @@ Partial Public Class FormNumber
 		If n < 1 Or m * m <> k1.Length Then Return False
 		m = m - 1
 		ReDim ret(m, m)
+		If n = 1 Then ret = CType(k1.Clone(), Double(,))
 		Pow1_Call(k1, n, m, ret) 'm:行数和列数相同
 		Return True
 	End Function
@@ -1063,7 +1064,7 @@ Partial Public Class FormNumber
 		'' 写入History
 		If History <> "" Then
 			' The command is appended to History before its elements are parsed.
-			My.Computer.FileSystem.WriteAllText(History, vbCrLf & Str1 & " = [ " & Str2 & " ]", True)
+			My.Computer.FileSystem.WriteAllText(History, vbCrLf & If(Names.Length > 1, "[" & Str1 & "]", Str1) & " = [ " & Str2 & " ]", True)
 		End If
 
 		' Whitespace-only lines are emptied and then removed, so the element text holds no blank
