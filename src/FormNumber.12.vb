@@ -259,13 +259,17 @@ Partial Public Class FormNumber
         ' The line height is taken as the Y distance between two lines of "N" in a scratch box.
         ' ArrowTop centres the arrow label in one line: a height of 18 and a label of 12 give an
         ' offset of 3.
-        Dim Barrow As SizeF = Me.CreateGraphics.MeasureString("N", RichTextBox_math1.Font)
+        Dim Barrow As SizeF
+        Using g As Graphics = Me.CreateGraphics
+            Barrow = g.MeasureString("N", RichTextBox_math1.Font)
+        End Using
         Dim RtBox As RichTextBox = New RichTextBox
         RtBox.Font = RichTextBox_math1.Font
         RtBox.Text = "N"
         TempHeight = RtBox.GetPositionFromCharIndex(1).Y
         RtBox.Text &= vbCrLf & "N"
         TempHeight = RtBox.GetPositionFromCharIndex(RtBox.TextLength).Y - TempHeight
+        RtBox.Dispose()
         Me.ArrowTop = RichTextBox3.Top + ((TempHeight - Me.Label_Jiantou.Height) \ 2)
         Me.Label_Jiantou.Top = RichTextBox_math1.GetPositionFromCharIndex(RichTextBox_math1.TextLength).Y + Me.ArrowTop
         If Me.Label_Jiantou.Top < RichTextBox3.Top Then Me.Label_Jiantou.Top = RichTextBox3.Top
@@ -321,7 +325,10 @@ Partial Public Class FormNumber
                 Next j
             Next i
             For i = 0 To n
-                Ret(i, i) = I1.NextDouble * Type1
+                Ret(i, i) = (1 - I1.NextDouble) * Type1
+                For j = 0 To n
+                    If j <> i Then Ret(i, i) += Ret(i, j)
+                Next j
             Next i
         End If
         Return m
@@ -538,7 +545,7 @@ Partial Public Class FormNumber
         'inf*i => smsg
         reg1 = New Regex("\binf\*i\b")
         If reg1.IsMatch(express) Then
-            i = PluralRunData.Length
+            i = PluralRunData.Length + 1
             ReDim Preserve Run_Function.PluralData(i)
             Run_Function.PluralData(i) = New Plural
             Run_Function.PluralData(i).Name = "smsg"
@@ -700,7 +707,7 @@ SetSelection:
                 temp = obj.Lines(StartLine)
                 obj.SelectionStart = i
                 obj.SelectionLength = temp.Length
-                obj.ForeColor = Me.RichTextBox_math1.ForeColor
+                obj.SelectionColor = Me.RichTextBox_math1.ForeColor
 
                 For Each match In reg.Matches(temp)
                     ' Colours are applied in RichTextBox_HighlightFunction, so the offsets only
