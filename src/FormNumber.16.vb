@@ -311,7 +311,7 @@ LabName:    DispContant("无法识别的矩阵变量:" & k(0))
         ' that isn't a number stops the scan and the rest take defaults.
         i = arry.Length - 1
         Try
-            tol = arry(i)
+            tol = Double.Parse(arry(i), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture)
         Catch ex As Exception
             tol = 0.00001
             echo = 400
@@ -324,7 +324,7 @@ LabName:    DispContant("无法识别的矩阵变量:" & k(0))
             Exit Sub
         End If
         Try
-            step_ = arry(i)
+            step_ = Double.Parse(arry(i), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture)
         Catch ex As Exception
             step_ = 0.001
             echo = 400
@@ -336,7 +336,7 @@ LabName:    DispContant("无法识别的矩阵变量:" & k(0))
             Exit Sub
         End If
         Try
-            echo = arry(i)
+            echo = Integer.Parse(arry(i), Globalization.CultureInfo.InvariantCulture)
         Catch ex As Exception
             echo = 100
             GoTo Lab1
@@ -352,8 +352,8 @@ Lab1:   If i < 2 Then
         If arry(i - 1).IndexOf(",") = -1 Then
             arrstr1 = arry(i).Split(",")
             ReDim arrstr2(arrstr1.Length - 1)
-            For i = 0 To arrstr2.Length - 1
-                arrstr2(i) = "1.123457"
+            For IndexSyms = 0 To arrstr2.Length - 1
+                arrstr2(IndexSyms) = "1.123457"
             Next
 
         Else
@@ -381,7 +381,7 @@ Lab1:   If i < 2 Then
             arrstr(i) = arry(i)
             i -= 1
         End While
-        mat = Run_Function.NonLinerSolve(arrstr, arrstr1, arrstr2, "0.00001", "0.01", 100)
+        mat = Run_Function.NonLinerSolve(arrstr, arrstr1, arrstr2, tol.ToString, step_.ToString, echo)
         If mat Is Nothing Then
             DispContant("计算出错,请仔细检查表达式是否有误!")
             Exit Sub
@@ -474,7 +474,10 @@ LabName:            ix = SymIndex(name_)
                     value *= IndexSym
                     f1 = Run_Function.Diff(f1, x, False)
                     f = RegReplace(f1, "\b" & x & "\b", x0)
-                    Run_Function.PluralRunMain(f, f2, 0)
+                    If f1 = "" OrElse Not Run_Function.PluralRunMain(f, f2, 0) Then
+                        DispContant("计算出错,请仔细检查表达式是否有误!")
+                        Exit Sub
+                    End If
                     If f2 <> 0 Then
                         ' The k-th coefficient is f^(k)(x0)/k!; zero coefficients add no term. For
                         ' x^2 at x0 = 1 with n = 2 this builds 1+2*(x-1)+1*(x-1)^2, which the
@@ -634,7 +637,7 @@ LabName:            ix = SymIndex(name_)
         n_ = ""
         If IsType = 1 Then
             If k < 0 Then
-                DispContant("欧拉数必须不小于0:" & n_)
+                DispContant("欧拉数必须不小于0:" & k.ToString)
                 Exit Sub
             End If
             ' Odd-index Euler numbers are zero, so nothing is computed. An even index 2j is
@@ -649,7 +652,7 @@ LabName:            ix = SymIndex(name_)
             If k Mod 2 = 1 Then n_ = "-"
         ElseIf IsType = 2 Then
             If k < 1 Then
-                DispContant("BgCatalanNumber数参数n不能小于1:" & n_)
+                DispContant("BgCatalanNumber数参数n不能小于1:" & k.ToString)
                 Exit Sub
             End If
             f = Run_Function.Catalan(k)
