@@ -318,6 +318,7 @@ Partial Public Class FormNumber
         ElseIf Type_ = 15 Then
             ' q^p = exp(p·log q), with p multiplied on the left of log q.
             k = quaternions_Call(k1, k4, 14.0#)
+            If k Is Nothing Then Return Nothing
             k3 = quaternions_Call(k2, k, 2.0#)
             k = quaternions_Call(k3, k4, 13.0#)
 
@@ -440,6 +441,7 @@ Partial Public Class FormNumber
             k2 = quaternions_Call(k1, k1, 2.0#)
             k2(0, 0) += 1
             k = quaternions_Call(k2, k4, 16.0#)
+            If k Is Nothing Then Return Nothing
             For i = 0 To 3
                 k3(0, i) = k(0, i) + k1(0, i)
             Next
@@ -450,6 +452,7 @@ Partial Public Class FormNumber
             k2 = quaternions_Call(k1, k1, 2.0#)
             k2(0, 0) -= 1
             k = quaternions_Call(k2, k4, 16.0#)
+            If k Is Nothing Then Return Nothing
             For i = 0 To 3
                 k3(0, i) = k(0, i) + k1(0, i)
             Next
@@ -465,6 +468,7 @@ Partial Public Class FormNumber
             k3(0, 0) = 1 - k1(0, 0)
             k2 = quaternions_Call(k, k4, 14.0#)
             k = quaternions_Call(k3, k4, 14.0#)
+            If k2 Is Nothing OrElse k Is Nothing Then Return Nothing
             For i = 0 To 3
                 k(0, i) = (k2(0, i) - k(0, i)) / 2
             Next
@@ -478,11 +482,12 @@ Partial Public Class FormNumber
             k3(0, 0) = k1(0, 0) - 1
             k2 = quaternions_Call(k, k4, 14.0#)
             k = quaternions_Call(k3, k4, 14.0#)
+            If k2 Is Nothing OrElse k Is Nothing Then Return Nothing
             For i = 0 To 3
                 k(0, i) = (k2(0, i) - k(0, i)) / 2
             Next
         ElseIf Type_ < 37 Then
-            ' The vector part of k2 becomes the unit vector of q's vector part, or (1,1,1) when
+            ' The vector part of k2 becomes the unit vector of q's vector part, or the unit vector along (1,1,1) when
             ' there is none. The scalar of k2 is left as passed in. The result is the negated
             ' product k2·k3.
             For i = 1 To 3
@@ -495,18 +500,25 @@ Partial Public Class FormNumber
                 Next
             Else
                 For i = 1 To 3
-                    k2(0, i) = 1
+                    k2(0, i) = 1 / Sqrt(3)
                 Next
             End If
             If Type_ = 33 Then
                 k = quaternions_Call(k1, k2, 2.0#)
                 k3 = quaternions_Call(k, k4, 29.0#)
             ElseIf Type_ = 34 Then
-                k3 = quaternions_Call(k1, k4, 29.0#)
+                k3 = quaternions_Call(k1, k4, 30.0#)
             ElseIf Type_ = 35 Then
                 k = quaternions_Call(k1, k2, 2.0#)
                 k3 = quaternions_Call(k, k4, 31.0#)
+            ElseIf Type_ = 36 Then
+                k = quaternions_Call(k1, k2, 2.0#)
+                For i = 0 To 3
+                    k(0, i) = -k(0, i)
+                Next
+                k3 = quaternions_Call(k, k4, 32.0#)
             End If
+            If k3 Is Nothing Then Return Nothing
             k = quaternions_Call(k2, k3, 2.0#)
             For i = 0 To 3
                 k(0, i) = -k(0, i)
@@ -516,6 +528,8 @@ Partial Public Class FormNumber
             For i = 0 To 3
                 k3(0, 0) += k1(0, i) ^ 2
             Next
+            If k3(0, 0) = 0 Then : DispContant("除数不能为0") : Return Nothing
+            End If
             For i = 1 To 3
                 k(0, i) = -k1(0, i) / k3(0, 0)
             Next
