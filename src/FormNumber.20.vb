@@ -192,7 +192,7 @@ end1:
             For index_ = f.Length To 1 Step -1
                 out = Hex(AscW(Mid(f, index_, 1))) & "," & out
             Next
-            out = Mid(out, 1, out.Length - 1)
+            If out.Length > 0 Then out = Mid(out, 1, out.Length - 1)
         ElseIf Type_ = 1 Then
             '行为1
             f = f.Replace(" ", ",")
@@ -242,7 +242,10 @@ end1:
         ListBox1.Font = Font0
         ListBox2.Font = Font0
         ' Both lists are sized to fit this text plus 14 px.
-        Dim si As SizeF = CreateGraphics.MeasureString("NormalConfidenceInterval2", Font0)
+        Dim si As SizeF
+        Using g As Graphics = CreateGraphics()
+            si = g.MeasureString("NormalConfidenceInterval2", Font0)
+        End Using
         Dim Width_ As Integer = si.Width + 14
         ListBox1.Width = Width_
         ListBox2.Width = Width_
@@ -590,13 +593,13 @@ end1:
                             K(index, t_) = CDbl(cc(t_))
                         Next
                     Next
+                    index = MathIndex(name_)
+                    Math1(index).m = m + 1
+                    Math1(index).K1 = K
+                    显示矩阵(K, m + 1, index)
                 Catch ex As Exception
                     DispContant("计算结果超出可表示范围")
                 End Try
-                index = MathIndex(name_)
-                Math1(index).m = m + 1
-                Math1(index).K1 = K
-                显示矩阵(K, m + 1, index)
                 My.Computer.FileSystem.DeleteFile(Path_)
             Else
                 index = SymIndex(name_)
@@ -786,10 +789,16 @@ end1:
         显示矩阵(R1, m, index)
     End Sub
     Private Sub FormNumber_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles Me.DragEnter
+        If e.Data.GetDataPresent(DataFormats.FileDrop) Then
+            e.Effect = DragDropEffects.Copy
+        End If
+    End Sub
+
+    Private Sub FormNumber_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles Me.DragDrop
         Dim f As String
         Try
-            ' Only the first dropped file is used, and the import runs when the drag enters the
-            ' window, not on drop. Data that is not a file list throws and is ignored.
+            ' Only the first dropped file is used. Data that is not a file list throws and is
+            ' ignored.
             f = e.Data.GetData(DataFormats.FileDrop)(0)
             If My.Computer.FileSystem.FileExists(f) = False Then
                 Exit Sub
