@@ -280,7 +280,7 @@ L5:
             For i = 0 To Math2.Length - 1
                 For r = 0 To j
                     For c = 0 To k
-                        symy += Math2(i).K1(r, c).ToString & ","
+                        symy += If(Math2(i).K1.Length = 1, Math2(i).K1(0, 0), Math2(i).K1(r, c)).ToString & ","
                         MathIndextmp += 1
                         If MathIndextmp >= 256 Then
                             MathIndextmp = 0
@@ -455,6 +455,7 @@ L7:
             ' Button_Matrix.Enabled decides which input box and which history file are used.
             If Button_Matrix.Enabled Then
                 obj1 = RichTextBox_express
+                If Not My.Computer.FileSystem.FileExists(HistoryPlural) Then Exit Sub
                 str = My.Computer.FileSystem.ReadAllText(HistoryPlural)
             Else
                 obj1 = RichTextBox_math1
