@@ -48,7 +48,6 @@ Partial Public Class FormNumber
                 Exit Sub
             End Try
         End If
-        Type_ = 1
         If p00 Is Nothing Then
             '第1个为数据
             If p01 Is Nothing Then
@@ -142,11 +141,11 @@ Partial Public Class FormNumber
         n = GetSymMatrix(n)
         Try
             n2 = CInt(n)
-            ' A digit count below 1 falls back to 6, and larger counts are clamped to 16.
+            ' A digit count below 1 falls back to 6, and larger counts are clamped to 15.
             If n2 < 1 Then
                 n2 = 6
-            ElseIf n2 > 16 Then
-                n2 = 16
+            ElseIf n2 > 15 Then
+                n2 = 15
             End If
         Catch ex As Exception
             DispContant("第2个参数无法识别")
@@ -374,7 +373,7 @@ Partial Public Class FormNumber
                 DispContant("第7个数据参数索引超出范围")
                 Exit Sub
             End If
-            If N6 * Math1(m5).K1.Length \ Math1(m5).m + N7 - 1 > Math1(m5).K1.Length Then
+            If (N6 - 1) * Math1(m5).K1.Length \ Math1(m5).m + N7 > Math1(m5).K1.Length Then
                 DispContant("第8个数据参数索引超出范围")
                 Exit Sub
             End If
@@ -514,6 +513,8 @@ Partial Public Class FormNumber
                 Num = 8
             End If
         Catch ex As Exception
+            DispContant("第6个参数有误")
+            Exit Sub
         End Try
         '先把所有旋转的角度值算出来
         ReDim fa2(Num - 1), psi2(Num - 1)
