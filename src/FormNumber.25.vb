@@ -376,6 +376,7 @@ Partial Public Class FormNumber
             ' points give m = 2: the loop writes points 0 to 2 with trailing commas, and p = 3
             ' closes the array. With 1 point the loop is skipped and p = 0.
             ds &= "{" & Math1(YIndex).K1(0, p).ToString & "," & Math1(XIndex).K1(0, p).ToString & "}}"
+            m = Math1(YIndex).K1.Length - 1
 
         End If
 
@@ -595,8 +596,9 @@ Partial Public Class FormNumber
             j -= 1
             x2(j) = Reg_Integral_0.Replace(x2(j), AddressOf IntegralFunctionReplace)
             For i = 0 To xA.Length - 1
-                x2(j) = RegReplace(x2(j), "\b" & xA(i) & "\b", "x(" & i.ToString & ")")
+                x2(j) = RegReplace(x2(j), "\b" & xA(i) & "\b", "#(" & i.ToString & ")")
             Next
+            x2(j) = x2(j).Replace("#(", "x(")
         End While
 
         k = x2.Length - 1
