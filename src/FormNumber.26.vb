@@ -238,9 +238,10 @@ Partial Public Class FormNumber
 
 
         For i = 0 To AryX.Length - 1
-            f = RegReplace(f, "\b" & AryX(i) & "\b", "x(" & i.ToString & ")")
+            f = RegReplace(f, "\b" & AryX(i) & "\b", "#(" & i.ToString & ")")
 
         Next
+        f = f.Replace("#(", "x(")
 
         ' The formula becomes a residual: the model value minus the observed value stored in the
         ' last Datak column.
@@ -348,6 +349,7 @@ Partial Public Class FormNumber
             If arry(i) = "all" Then
                 temp2 = -1
                 temp1 = -1
+                temp3 = -1
                 Exit For
             End If
             If arry(i) = "sym" Then
@@ -624,6 +626,7 @@ Partial Public Class FormNumber
                         str(i, j) = MyBm.GetPixel(i, j).ToArgb
                     Next
                 Next
+                MyBm.Dispose()
 
             Else
 
@@ -783,6 +786,7 @@ Partial Public Class FormNumber
 
                 ' The return value is checked only for matrix input.
                 Run_Function.ImageToArgb(MyBm, output_R, output_G, output_B, output_Alpha)
+                MyBm.Dispose()
 
             Else
                 DispContant("参数无法识别")
