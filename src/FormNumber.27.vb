@@ -266,16 +266,16 @@ Partial Public Class FormNumber
 
         Dimension2_index = m1.m - 1 : dimension1_index = m1.K1.Length \ m1.m - 1
 
-        super_dimen2 = (MaxValue - MinValue) \ InerVal
+        super_dimen2 = CInt(Floor((MaxValue - MinValue) / InerVal))
 
         ReDim Matrix_x(0, super_dimen2), Matrix_y(0, super_dimen2)
         For i As Integer = 0 To super_dimen2
-            Matrix_x(0, i) = CDbl(MinValue_) + InerVal * i
+            Matrix_x(0, i) = MinValue + InerVal * i
         Next
         For i As Integer = 0 To Dimension2_index
             For j As Integer = 0 To dimension1_index
                 If (m1.K1(i, j) >= MinValue And m1.K1(i, j) <= MaxValue) Then
-                    super_dimen2 = (m1.K1(i, j) - MinValue) \ CLng(InterVal_)
+                    super_dimen2 = CInt(Floor((m1.K1(i, j) - MinValue) / InerVal))
                     Matrix_y(0, super_dimen2) += 1
                 End If
             Next
@@ -354,6 +354,8 @@ Partial Public Class FormNumber
                 Application.DoEvents()
                 a1 = a
                 n1 = a
+                Readfilestream = Nothing : WriteFileStream = Nothing
+                Try
                 Readfilestream = New FileStream(file_, FileMode.Open)
                 file_ &= ".Encryption"
                 WriteFileStream = New FileStream(file_, FileMode.Create)
@@ -376,8 +378,10 @@ Partial Public Class FormNumber
                     WriteFileStream.Write(buffer, 0, n)
                     n = Readfilestream.Read(buffer, 0, 1024)
                 End While
-                Readfilestream.Close()
-                WriteFileStream.Close()
+                Finally
+                    If Readfilestream IsNot Nothing Then Readfilestream.Close()
+                    If WriteFileStream IsNot Nothing Then WriteFileStream.Close()
+                End Try
             Next
             starttime = Environment.TickCount - starttime
             DispContant("执行完毕,共耗时:" & starttime.ToString & "ms")
@@ -406,6 +410,8 @@ Step2:
             Dim starttime As Integer = Environment.TickCount
             For Each file_ In path.FileNames
                 Application.DoEvents()
+                Readfilestream = Nothing : WriteFileStream = Nothing
+                Try
                 Readfilestream = New FileStream(file_, FileMode.Open)
                 n1 = 0
                 n = 1
@@ -429,7 +435,10 @@ Step2:
                     WriteFileStream.Close()
                     If Readfilestream.Position >= Readfilestream.Length Then n = 0
                 End While
-                Readfilestream.Close()
+                Finally
+                    If Readfilestream IsNot Nothing Then Readfilestream.Close()
+                    If WriteFileStream IsNot Nothing Then WriteFileStream.Close()
+                End Try
             Next
             starttime = Environment.TickCount - starttime
             DispContant("文件分割完毕,共耗时:" & starttime.ToString & "ms")
@@ -452,6 +461,8 @@ Step2:
                 file1 = Mid(file_, 1, file_.Length - 2)
                 If My.Computer.FileSystem.FileExists(file1) Then My.Computer.FileSystem.DeleteFile(file1)
                 My.Computer.FileSystem.CopyFile(file_, file1)
+                Readfilestream = Nothing : ReadFileStream2 = Nothing
+                Try
                 Readfilestream = New FileStream(file1, FileMode.Open)
                 Readfilestream.Position = Readfilestream.Length
                 n = 1
@@ -466,7 +477,10 @@ Step2:
                     ReadFileStream2.Close()
                     n += 1
                 End While
-                Readfilestream.Close()
+                Finally
+                    If ReadFileStream2 IsNot Nothing Then ReadFileStream2.Close()
+                    If Readfilestream IsNot Nothing Then Readfilestream.Close()
+                End Try
             Next
             starttime = Environment.TickCount - starttime
             DispContant("文件合并完毕,共耗时:" & starttime.ToString & "ms")
