@@ -301,6 +301,7 @@ Partial Public Class FormNumber
                 Try
                     A_1 = CDbl(MaxA)
                 Catch
+                    Throw
                 End Try
             Catch ex As Exception
                 DispContant("参数上限有误")
@@ -331,6 +332,7 @@ Partial Public Class FormNumber
                 Try
                     A_1 = CDbl(MinA)
                 Catch
+                    Throw
                 End Try
             Catch ex As Exception
                 DispContant("参数下限有误")
