@@ -254,13 +254,14 @@ Partial Public Class FormNumber
         End If
         Solve_dim = NameSplit.Length - 1
         For MathID = 0 To Solve_dim
-            Limit = RegReplace(Limit, "\b" & NameSplit(MathID) & "\b", "#x(" & MathID.ToString & ")")
-            Minf = RegReplace(Minf, "\b" & NameSplit(MathID) & "\b", "x(" & MathID.ToString & ")")
+            Limit = RegReplace(Limit, "\b" & NameSplit(MathID) & "\b", "#" & ChrW(1) & "(" & MathID.ToString & ")")
+            Minf = RegReplace(Minf, "\b" & NameSplit(MathID) & "\b", ChrW(1) & "(" & MathID.ToString & ")")
 
         Next
 
+        Minf = Minf.Replace(ChrW(1), "x"c)
         Minf = Me.Run_Function.GetShortFunctionExpress(Minf)
-        Limit = Limit.Replace("#", "")
+        Limit = Limit.Replace("#", "").Replace(ChrW(1), "x"c)
         va = Limit.Split(",")
 
         Limit = ""
