@@ -206,7 +206,7 @@ Partial Public Class FormNumber
             Next
         End If
 
-        re = New Regex("(?<=symbol{)(\n|.)+(?<=})") '创建匹配表达式,获取定义符号大括弧中的内容
+        re = New Regex("(?<=symbol{)(\n|.)+?(?<=\n})") '创建匹配表达式,获取定义符号大括弧中的内容
         If re.IsMatch(str) Then
             str1 = re.Match(str).Value
             R = New Regex("[a-z][\da-z_]* *\=.+") '定义一个符号赋值表达式正则
@@ -313,12 +313,12 @@ Partial Public Class FormNumber
                         ' as bad data.
                         Arr3(0, 0) = CDbl("")
                     End If
-                    If Yz1(0) = "inf" Then
+                    If Yz1(g1) = "inf" Then
                         Arr3(0, 0) = Double.PositiveInfinity
-                    ElseIf Yz1(0) = "-inf" Then
+                    ElseIf Yz1(g1) = "-inf" Then
                         Arr3(0, 0) = Double.NegativeInfinity
                     Else
-                        Arr3(0, 0) = CDbl(Yz1(0))
+                        Arr3(0, 0) = CDbl(Yz1(g1))
                     End If
                     M += 1
                 Else
@@ -474,6 +474,7 @@ Partial Public Class FormNumber
                 Exit Do
             End If
         Loop
+        If Files(0) = "" Then Return 0
         Return Files.Length
     End Function
 
@@ -634,6 +635,8 @@ Partial Public Class FormNumber
                     v2 = Mid(f, 1, Num - 1)
                     f = Mid(f, Num + 4, f.Length - Num - 3)
                     f = v2 & f
+                    a2 = Num
+                    Continue Do
                 End If
             End If
             ' Searching goes on past the " _" just handled, so a continuation that is not between
