@@ -383,6 +383,7 @@ Partial Public Class FormNumber
         a0 = Run_Function.Convolution(a0, b0)
         i = MathIndex(name_)
         n = a0.GetLength(0)
+        Math1(i).m = n
         Math1(i).K1 = a0
         Me.显示矩阵(a0, n, i)
     End Sub
