@@ -541,7 +541,7 @@ f222:                   If lIf And Not IfJudge Then
             m1 = Math0.K1.Length \ n1
             i = CInt(a)
             j = CInt(ix1)
-            If i < 1 And i > n1 Or j < 1 Or j > m1 Then
+            If i < 1 Or i > n1 Or j < 1 Or j > m1 Then
                 Return Nothing
             End If
             i = i - 1
@@ -807,9 +807,9 @@ f222:                   If lIf And Not IfJudge Then
                     If n1 < 0 Then n1 = 1
                     cs.SolveLineEquation_GPBICG(b2, b1, i, n1, error_, Loop_, k)
                 ElseIf Type_ = 11 Then
-                    n2 = CInt(D_ - 1)
-                    If n2 < 0 Then n2 = 0
-                    cs.SolveLineEquation_FOM(b2, b1, n2, Loop_, error_, k)
+                    i = CInt(D_ - 1)
+                    If i < 0 Then i = 0
+                    cs.SolveLineEquation_FOM(b2, b1, i, Loop_, error_, k)
                 ElseIf Type_ = 12 Then
                     cs.SolveLineEquation_TFQMR(b2, b1, error_, Loop_, k)
                 ElseIf Type_ = 13 Then
@@ -817,12 +817,12 @@ f222:                   If lIf And Not IfJudge Then
                 ElseIf Type_ = 14 Then
                     cs.SolveLineEquation_NRSOR(b2, b1, w, error_, Loop_, k)
                 ElseIf Type_ = 15 Then
-                    n2 = CInt(D_ - 1)
-                    If n2 < 0 Then n2 = 0
-                    cs.SolveLineEquation_GMRES(b2, b1, n2, Loop_, error_, k)
+                    i = CInt(D_ - 1)
+                    If i < 0 Then i = 0
+                    cs.SolveLineEquation_GMRES(b2, b1, i, Loop_, error_, k)
                 ElseIf Type_ = 16 Then
-                    n2 = CInt(D_ - 1)
-                    cs.SolveLineEquation_GCR(b2, b1, n2, Loop_, error_, k)
+                    i = CInt(D_ - 1)
+                    cs.SolveLineEquation_GCR(b2, b1, i, Loop_, error_, k)
                 ElseIf Type_ = 17 Then
                     cs.SolveLineEquation_BCG(b2, b1, Loop_, error_, k)
                 End If
