@@ -361,6 +361,7 @@ Re1:
                     K(img0, j) = img2.GetPixel(img0, j).ToArgb
                 Next
             Next
+            img2.Dispose()
         Else
             Math1(img0).GetK(K)
         End If
@@ -579,10 +580,12 @@ Re1:
                     ' B are equal.
                     If color0.R <> color0.G Or color0.R <> color0.B Then
                         K = 0
+                        img2.Dispose()
                         GoTo Re0
                     End If
                 Next
             Next
+            img2.Dispose()
             K = 1
         End If
 Re0:
@@ -732,7 +735,7 @@ Re0:
                 ' The time matrix is written with a comma after every value and a ";" after each
                 ' row, so a 2x3 matrix becomes "a,b,c,;d,e,f,;". The buffer is flushed every 512
                 ' values, so the string does not grow with the whole matrix.
-                Str0 = Str0 & t0.K1(i, j).ToString & ","
+                Str0 = Str0 & t0.K1(i, j).ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
                 q_ = q_ + 1
                 If q_ >= 512 Then
                     q_ = 0
@@ -747,11 +750,11 @@ Re0:
         ' Placeholders are matched case-insensitively. A placeholder that forms the start of
         ' another token would also match inside it, so keep the script's tokens distinct.
         script = RegReplace(script, "(?i)@Path", tempPath)
-        script = RegReplace(script, "(?i)@x", x0_.ToString)
-        script = RegReplace(script, "(?i)@z", z0_.ToString)
-        script = RegReplace(script, "(?i)@Vp", Vp0_.ToString)
-        script = RegReplace(script, "(?i)@Vs", Vs0_.ToString)
-        script = RegReplace(script, "(?i)@Density", Density0_.ToString)
+        script = RegReplace(script, "(?i)@x", x0_.ToString(System.Globalization.CultureInfo.InvariantCulture))
+        script = RegReplace(script, "(?i)@z", z0_.ToString(System.Globalization.CultureInfo.InvariantCulture))
+        script = RegReplace(script, "(?i)@Vp", Vp0_.ToString(System.Globalization.CultureInfo.InvariantCulture))
+        script = RegReplace(script, "(?i)@Vs", Vs0_.ToString(System.Globalization.CultureInfo.InvariantCulture))
+        script = RegReplace(script, "(?i)@Density", Density0_.ToString(System.Globalization.CultureInfo.InvariantCulture))
         script = RegReplace(script, "(?i)@n", n0_.ToString)
         script = RegReplace(script, "(?i)@F", f)
         If IsU Then
@@ -779,7 +782,7 @@ Re0:
             Dim K(m, n) As Double
             For i = 0 To m
                 For j = 0 To n
-                    K(i, j) = num(idx)
+                    K(i, j) = Double.Parse(num(idx), System.Globalization.CultureInfo.InvariantCulture)
                     idx = idx + 1
                 Next
             Next
