@@ -383,7 +383,9 @@ GoExit1:
         PhFile = RegReplace(PhFile, "(?i)@f", f0)
         ' The function definition from SymFunction is appended after the filled template. An empty
         ' return from RunCode means the run failed.
+        Dim TempFile As String = InputFile
         InputFile = RunCode(PhFile & vbCrLf & FunStr, False)
+        File.Delete(TempFile)
         If InputFile = "" Then
             DispContant("执行出错,请检查输入参数是否有误,")
             Exit Sub
@@ -503,7 +505,9 @@ GoExit1:
         PhFile = RegReplace(PhFile, "(?i)@h", KK.ToString())
         PhFile = RegReplace(PhFile, "(?i)@f", f)
         PhFile = RegReplace(PhFile, "(?i)@Loop", m.ToString()) & vbCrLf & FunStr
+        Dim TempFile As String = InputFile
         InputFile = RunCode(PhFile, False)
+        File.Delete(TempFile)
         If InputFile = "" Then
             DispContant("执行出错,请仔细检查输入参数是否有误")
             Exit Sub
@@ -592,7 +596,7 @@ GoExit1:
             End If
         End If
         Try
-            Dim io1 As New FileStream(f, FileMode.Open, FileAccess.Read)
+            Using io1 As New FileStream(f, FileMode.Open, FileAccess.Read)
             ' The whole file becomes one row of values from 0 to 255, sized from the stream
             ' length. For example, a 3000-byte file is read in chunks of 1024, 1024 and 952. An
             ' empty file gives a row with no elements.
@@ -607,7 +611,7 @@ GoExit1:
                 Next
                 i = io1.Read(AK1, 0, 1024)
             End While
-            io1.Close()
+            End Using
         Catch ex As Exception
             DispContant("读取文件出错")
             Exit Sub
@@ -655,7 +659,7 @@ GoExit1:
             End If
         Next
         Try
-            Dim io1 As New FileStream(f, FileMode.Create)
+            Using io1 As New FileStream(f, FileMode.Create)
             ReDim AK1(1023)
             ' Full 1024-byte blocks are written first, then the remainder. For example, 2500
             ' values give two full blocks and then 452 bytes.
@@ -678,7 +682,7 @@ GoExit1:
                 End While
                 io1.Write(AK1, 0, ispass)
             End If
-            io1.Close()
+            End Using
             ' The target receives 1 on success and 0 if any file operation throws.
             j = 1
         Catch ex As Exception
@@ -723,6 +727,7 @@ GoExit1:
             Exit Sub
         End If
         M1 = Math1(i)
+        Dim Src(,) As Double = M1.K1
         row1 = M1.m
         col = M1.K1.Length \ row1
         x1 = GetSymMatrix(x1)
@@ -789,7 +794,7 @@ GoExit1:
             cow1 -= 1
             While row <= cow1
                 For m = 0 To col
-                    M2.K1(i, m) = M1.K1(row, m)
+                    M2.K1(i, m) = Src(row, m)
                 Next
                 i += 1
                 row += j
@@ -813,7 +818,7 @@ GoExit1:
             cow1 -= 1
             While row <= cow1
                 For m = 0 To row1
-                    M2.K1(m, i) = M1.K1(m, row)
+                    M2.K1(m, i) = Src(m, row)
                 Next
                 i += 1
                 row += j
