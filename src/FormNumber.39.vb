@@ -610,6 +610,7 @@ Partial Public Class FormNumber
                         Math1(index1).K1(index2, index3) = Bitmap1.GetPixel(index3, index2).ToArgb
                     Next
                 Next
+                Bitmap1.Dispose()
                 显示矩阵(Math1(index1).K1, rows + 1, index1)
             Else
                 index = 0
