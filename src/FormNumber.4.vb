@@ -770,9 +770,11 @@ L1:
         i = f.Length : f = ""
 
         While i > 80
-            i = i - 80
-            f += Mid(letters(0), 1, 80) + " _" + vbCrLf
-            letters(0) = Mid(letters(0), 81, i)
+            j = letters(0).LastIndexOfAny("*/^(), ".ToCharArray(), 79) + 1
+            If j < 1 Then Exit While
+            i = i - j
+            f += Mid(letters(0), 1, j) + " _" + vbCrLf
+            letters(0) = Mid(letters(0), j + 1, i)
         End While
         f += letters(0)
 
