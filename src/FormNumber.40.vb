@@ -371,7 +371,7 @@ Partial Public Class FormNumber
         ' For all solvers, a return of -1 means no feasible solution and 1 means the objective is
         ' unbounded.
         If IsIntType = 1 Then
-            max0 = f_int
+            max0 = f_int - f2
             i = Run_Function.LinProgRegInt(c_x1, c4, c0, f_int1, boolint, boolInf, up_down, index, max0, c0.Length - 1, c_x1.Length - 1)
 
         ElseIf IsIntType = 0 Then
@@ -572,6 +572,7 @@ Partial Public Class FormNumber
         Next
         ' Solves the stacked 2m-row system coef·sol = rhs.
         sol = Run_Function.Math_Matrix_Div_Gauss(coef, rhs, False)
+        If sol Is Nothing Then DispContant("求解失败，请仔细检查矩阵是否有误") : Exit Sub
         i1 = 0
         ' Each result row holds the real part of one unknown in column 0 and its imaginary part in
         ' column 1. Column 1 stays 0 for a real unknown.
