@@ -326,8 +326,8 @@ Partial Public Class FormNumber
             nbird1 = GetSymMatrix(nbird1)
             Try
                 nbird = CInt(nbird1)
-                ' A negative or unparsable population size falls back to 200.
-                If nbird < 0 Then nbird = 200
+                ' A population size below 1 or unparsable falls back to 200.
+                If nbird < 1 Then nbird = 200
             Catch ex As Exception
                 nbird = 200
             End Try
