@@ -274,11 +274,11 @@ Partial Public Class FormNumber
                     DispContant("第2、8个变量不对应")
                     Exit Sub
                 End If
-                ' As with the lower bound, a single column gets -100 as the imaginary part.
+                ' Mirroring the lower bound, a single column gets 100 as the imaginary part.
                 If Math1(j).m = Math1(j).K1.Length Then
                     For i = 0 To mc
                         Y(i, 0) = Math1(j).K1(i, 0)
-                        Y(i, 1) = -100
+                        Y(i, 1) = 100
                     Next
                 ElseIf Math1(j).m * 2 = Math1(j).K1.Length Then
                     For i = 0 To mc
@@ -446,6 +446,7 @@ Partial Public Class FormNumber
 
         Dim OptionsValue_ As Boolean = False
         file = RunCode(file, OptionsValue_)
+        System.IO.File.Delete(Paras)
         If file = "" Then
             DispContant("函数执行命令出错,请检查输入参数是否有误")
             Exit Sub
