@@ -204,7 +204,7 @@ Partial Public Class FormNumber
 				If Math1(j).m = Math1(j).K1.Length Then
 					For kk = 0 To N
 						K3(kk, 0) = Math1(j).K1(kk, 0)
-						K3(kk, 1) = -100
+						K3(kk, 1) = 100
 					Next
 				ElseIf Math1(j).m * 2 = Math1(j).K1.Length Then
 					For kk = 0 To N
@@ -354,6 +354,7 @@ Partial Public Class FormNumber
 		FName = RegReplace(FName, "@NB", j.ToString) : FName = RegReplace(FName, "@LS", nn.ToString) : FName = RegReplace(FName, "@ER", k.ToString) : FName = RegReplace(FName, "@PF", tmp_file)
 		FName = RegReplace(FName, "@F", S)
 		FName = FName & ControlChars.CrLf & GName : FName = RunCode(FName, False)
+		System.IO.File.Delete(tmp_file)
 
 		If (FName = "") Then
 			DispContant("函数执行命令出错,请检查输入参数是否有误") : Exit Sub
