@@ -54,7 +54,7 @@ error2:
                     k1 = Math1(i).m
                     k2 = Math1(i).K1.Length
                 Else
-                    If (Math1(i).m <> 1 Or Math1(i).K1.Length <> 1) And (Math1(i).m <> k1 And Math1(i).K1.Length <> k2) Then
+                    If (Math1(i).m <> 1 Or Math1(i).K1.Length <> 1) And (Math1(i).m <> k1 Or Math1(i).K1.Length <> k2) Then
                         DispContant("第" & (k + 1).ToString & "矩阵变量维数不对应")
                         Exit Sub
                     End If
@@ -67,7 +67,7 @@ error2:
                     k1 = Math1(i).m
                     k2 = Math1(i).K1.Length
                 Else
-                    If (Math1(i).m <> 1 Or Math1(i).K1.Length <> 1) And (Math1(i).m <> k1 And Math1(i).K1.Length <> k2) Then
+                    If (Math1(i).m <> 1 Or Math1(i).K1.Length <> 1) And (Math1(i).m <> k1 Or Math1(i).K1.Length <> k2) Then
                         DispContant("第" & (k + 1).ToString & "矩阵变量维数不对应")
                         Exit Sub
                     End If
@@ -202,9 +202,9 @@ error2:
         For k = 0 To j
             ' Each integration variable, matched as a whole word, becomes x(k), its position in
             ' the bound data.
-            fff = RegReplace(fff, "\b" & ks(k) & "\b", "#x(" & k.ToString & ")")
+            fff = RegReplace(fff, "\b" & ks(k) & "\b", "#(" & k.ToString & ")")
         Next
-        fff = fff.Replace("#", "")
+        fff = fff.Replace("#", "x")
         fff = Run_Function.GetShortFunctionExpress(fff)
 
         kk = 0
@@ -781,6 +781,8 @@ mdsd:
         End If
 
         errstr = My.Computer.FileSystem.ReadAllText(fff_file, Encoding.UTF8)
+        My.Computer.FileSystem.DeleteFile(fff_file)
+        My.Computer.FileSystem.DeleteFile(data_file)
 
         ' The result file must end every value with "," and every row with ";", so the last empty
         ' piece is dropped. For example, "0.1,0.2,;0.3,0.4,;" gives a 2x2 matrix. Columns are
