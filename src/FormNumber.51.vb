@@ -257,6 +257,7 @@ Label0:
                 lrs(j) = lca(j)
             ElseIf lrs(j) * lrs(j - 1) <> lca(j - 1) Then
                 DispContant("第" & (j + 1).ToString & "层权重系数矩阵维数有误")
+                Return
             End If
         Next
         ' Equal element and row counts mean one column, so the last layer yields the single value
@@ -403,7 +404,9 @@ Label0:
         ' @XN is the last column index of the sample matrix and @XM its last row index.
         strFilePath = RegReplace(strFilePath, "@XN", (Math3.K1.Length / Math3.m - 1).ToString)
         strFilePath = RegReplace(strFilePath, "@XM", (Math3.m - 1).ToString)
+        Dim TempFile As String = tempStr
         tempStr = RunCode(strFilePath, False) '第几次迭代,残差
+        System.IO.File.Delete(TempFile)
         If tempStr = "" Then
             DispContant("执行出错,请检查输入参数是否有误")
             Return
