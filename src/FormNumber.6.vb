@@ -323,9 +323,9 @@ Partial Public Class FormNumber
                 n1 += 1
             Loop
             If n1 > 0 Then
-                ' A single remaining coefficient is a constant. It is cut to one zero element and
-                ' rejected below for having too few coefficients.
-                If n1 = k.Length - 1 Then
+                ' A single remaining coefficient, or none, is a constant. It is cut to one zero
+                ' element and rejected below for having too few coefficients.
+                If n1 >= k.Length - 1 Then
                     ReDim k(0, 0)
                 Else
                     Dim i1 As Integer = 0
