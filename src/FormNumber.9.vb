@@ -221,6 +221,10 @@ Partial Public Class FormNumber
             For IsType = 0 To A4
                 ' Results overwrite A2 cell by cell before it is stored in the target variable.
                 A2(IndexMath, IsType) = Run_Function.Gamma(A2(IndexMath, IsType), OK1)
+                If OK1 = False Then
+                    DispContant("错误的变量:" & f)
+                    Exit Sub
+                End If
             Next
         Next
         IndexMath = MathIndex(name_)
@@ -591,7 +595,7 @@ Partial Public Class FormNumber
             Return True
         End Try
         If Datas.Length = 1 Then '对于矩阵中的数据
-            If I1 < 0 Or I1 > A1.Length Then
+            If I1 < 1 Or I1 > A1.Length Then
                 DispContant("索引范围有误")
                 Return True
             End If
@@ -621,7 +625,7 @@ Partial Public Class FormNumber
         ElseIf Datas(1) = "" Then '带有行整体数据
             I2 = A1.GetLength(0) '行数
             I3 = A1.Length \ I2
-            If I1 < 0 Or I1 > I2 Then
+            If I1 < 1 Or I1 > I2 Then
                 DispContant("索引有误")
                 Return True
             End If
