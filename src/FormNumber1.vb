@@ -462,8 +462,8 @@ Partial Public Class FormNumber
         ' becomes x.
         If a.StartsWith("+") Then a = Mid(a, 2, a.Length - 1)
         a = a.Replace("*" + x + "^0", "")
-        a = RegReplace(a, x + "^1\b", x)
-        a = RegReplace(a, "\b1\*", "")
+        a = RegReplace(a, x + "\^1\b", x)
+        a = RegReplace(a, "(?<![\w.])1\*", "")
         a = "方程:" + a + "=0 的根如下" + vbNewLine
         ' i becomes the index of the leading nonzero coefficient, so leading zeros lower the
         ' degree. All-zero or constant input gives a degree below 1 and is rejected.
@@ -493,6 +493,7 @@ Partial Public Class FormNumber
                     maxIndex = maxIndex - 1
                     Kz(0, maxIndex) = Kz(0, m)
                 Next
+                m = 1
                 i = maxIndex
                 maxIndex = Kz.Length - 1
                 index = maxIndex - i
