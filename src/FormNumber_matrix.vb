@@ -87,7 +87,7 @@ Partial Public Class FormNumber
 
     Private Sub Cmd(ByVal comment() As String)
         Dim Line As String, I, Index As Integer
-        Dim p As Process
+        Dim p As Process = Nothing
         Dim Output As String = Nothing
         Try
             p = New Process
@@ -109,9 +109,8 @@ Partial Public Class FormNumber
                 p.StandardInput.WriteLine(comment(I))
             Next
             ' "exit" ends the shell so that standard output reaches end of stream. WaitForExit
-            ' caps the wait at 10 seconds before reading.
+            ' caps the wait at 10 seconds after reading.
             p.StandardInput.WriteLine("exit")
-            p.WaitForExit(10000)
             Do While Not p.StandardOutput.EndOfStream
                 Line = p.StandardOutput.ReadLine
                 If Line <> "" Then
@@ -126,9 +125,12 @@ Partial Public Class FormNumber
                     Output = Output & vbCrLf & Line
                 End If
             Loop
+            p.WaitForExit(10000)
             DispContant(Output)
         Catch ex As Exception
             DispContant("cmd命令执行出错")
+        Finally
+            If p IsNot Nothing Then p.Dispose()
         End Try
     End Sub
 
@@ -491,7 +493,7 @@ Partial Public Class FormNumber
         ' Each line gets its own zero-margin paragraph. The first line gets one through the
         ' prefix, the rest by replacing each line feed.
         Code = s & Code.Replace(vbLf, s)
-        s = "<Div style=""MARGIN:0cm 0cm 0pt;FONT-FAMILY:" & RichTextBox_math1.Font.FontFamily.Name & ";" & RichTextBox_math1.Font.Size.ToString & "pt;"">"
+        s = "<Div style=""MARGIN:0cm 0cm 0pt;FONT-FAMILY:" & RichTextBox_math1.Font.FontFamily.Name & ";FONT-SIZE:" & RichTextBox_math1.Font.Size.ToString & "pt;"">"
         Code = s & "<meta http-equiv=""content-type"" content=""text/html;charset=gbk""/><FONT color=""" & GetHtmlColor(RichTextBox_math1.ForeColor.ToArgb) & """>" & _
         Code & "</FONT></Div>"
         History = History_
