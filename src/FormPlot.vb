@@ -265,6 +265,7 @@ Public Class FormPlot
             k = CInt(SF.Width)
             If k > Me.y_Length Then Me.y_Length = k
         Next
+        G.Dispose()
 
         Me.ShowMouse = False
         Me.Label_showpoint.Hide()
@@ -499,11 +500,12 @@ Public Class FormPlot
                 ' value leaves the style unchanged.
                 a1 = InputBox("请在文本框里输入2n个正整数[1-30],相邻数据以逗号分隔,其中奇数项代表短划线长度（像素），偶数项代表空白区域长度(像素)", "自定义线形")
                 Try
-                    a1.Replace(" ", "")
+                    a1 = a1.Replace(" ", "")
                     If a1 <> "" Then
                         a2 = a1.Split(",")
                         If a2.Length Mod 2 <> 0 Then
                             MessageBox.Show("数据个数不是偶数个")
+                            Me.TopMost = NewTopMost
                             Exit Sub
                         Else
                             Dim k As Integer = a2.Length - 1, c(k) As Single
@@ -513,6 +515,7 @@ Public Class FormPlot
                                 c(k) = CInt(a2(k))
                                 If c(k) < 1.0F Or c(k) > 30.0F Then
                                     MessageBox.Show("数据范围有误")
+                                    Me.TopMost = NewTopMost
                                     Exit Sub
                                 End If
                                 k -= 1
@@ -677,6 +680,7 @@ Public Class FormPlot
                 mpx1(0).Y = CInt(GraEx - (Me.pens(CurveIndex).Width + 2.0F))
                 mpx1(1).Y = CInt(GraEx + (Me.pens(CurveIndex).Width + 2.0F))
                 MyGra.DrawLine(TempPen, mpx1(0), mpx1(1))
+                TempPen.Dispose()
             ElseIf Me.PointType(CurveIndex) = 9 Then '乘号
                 TempPen = New Pen(Me.PointBrush(CurveIndex), Me.pens(CurveIndex).Width)
                 mpx1(0).X = CInt(CurveW + 15 - (Me.pens(CurveIndex).Width + 2.0F))
@@ -686,6 +690,7 @@ Public Class FormPlot
                 MyGra.DrawLine(TempPen, mpx1(0), mpx1(1))
                 mpx1(0).Y = mpx1(1).Y : mpx1(1).Y = CInt(GraEx + (Me.pens(CurveIndex).Width + 2.0F))
                 MyGra.DrawLine(TempPen, mpx1(0), mpx1(1))
+                TempPen.Dispose()
             End If
 
             MyGra.DrawString(Me.PlotName(CurveIndex), Me.Font, Brushes.Black, CurveW + 32, GraEx - 6)
@@ -715,6 +720,7 @@ Public Class FormPlot
         ' unit.
         Ex = Me.x_Value(Me.xk.Length - 1) - Me.x_Value(0) 'Ex为总长（数值）
         Ey = Me.y_Value(Me.yk.Length - 1) - Me.y_Value(0)
+        If Ey = 0.0 Then Ey = 1.0
         K_3 = Me.Matrix_x.Length
         If Me.PolorCoor Then
             ' In polar mode the radius is half the smaller of width + 100 and height, and the
@@ -762,6 +768,7 @@ Public Class FormPlot
                 Next
                 ' Polar points are in outer-bitmap coordinates, so lines and markers go straight
                 ' onto MyGra and are not clipped to a plot rectangle.
+                If gtemp IsNot MyGra Then gtemp.Dispose()
                 gtemp = MyGra            '不建新图，直接在图上添加
             Else
                 For L = 0 To K_2
@@ -1023,6 +1030,7 @@ Public Class FormPlot
                             gtemp.DrawLine(TempPen, mpx1(0), mpx1(1))
                         End If
                     End While
+                    TempPen.Dispose()
                 ElseIf PointType(K_3) = 9 Then '乘号
                     TempPen = New Pen(Me.PointBrush(K_3), Me.pens(K_3).Width)
                     K_2 = CInt(Me.pens(K_3).Width + 2.0F)
@@ -1040,6 +1048,7 @@ Public Class FormPlot
                             gtemp.DrawLine(TempPen, mpx1(0), mpx1(1))
                         End If
                     End While
+                    TempPen.Dispose()
                 ElseIf PointType(K_3) = 10 Then
                     K_2 = CInt(5.0F + pens(K_3).Width)
                     k = K_2 \ 2
@@ -1062,6 +1071,8 @@ Public Class FormPlot
         ' Copying the inner bitmap into place clips Cartesian lines and markers to the plot
         ' rectangle.
         If Not Me.PolorCoor Then MyGra.DrawImage(Btemp, GraH, GraW - GraEy, K_1, GraEy)
+        If gtemp IsNot MyGra Then gtemp.Dispose()
+        Btemp.Dispose()
 
         ' PointMin is the left-bottom pixel of the plot area and PointMax its width and height.
         ' Mouse read-out and zoom use them to turn pixels back into data values. In polar mode
@@ -1102,6 +1113,7 @@ Public Class FormPlot
                     Ey += Math.PI / 4
                     n += 45
                 End While
+                GridPen.Dispose()
             End If
             SS.Alignment = StringAlignment.Far
             GraH = GraH - GraEy - 10
@@ -1133,8 +1145,11 @@ Public Class FormPlot
             MyGra.TranslateTransform(5, GraW + K_1 \ 2)
             MyGra.RotateTransform(270)
             MyGra.DrawImage(Btemp, 0, 0, K_1, CurveW)
+            gtemp.Dispose() : Btemp.Dispose() : MyGra.Dispose()
 
+            Dim OldImage As Image = Me.PictureBox_Plot.Image
             Me.PictureBox_Plot.Image = TempBitmap
+            If OldImage IsNot Nothing Then OldImage.Dispose()
 
         Else
 
@@ -1203,6 +1218,7 @@ Public Class FormPlot
                 For n = 0 To K_1 : MyGra.DrawLine(GridPen, x_axis(n), K_3, x_axis(n), L) : Next
                 K_3 = x_axis(0) : L = x_axis(K_1)
                 For n = 0 To K_2 : MyGra.DrawLine(GridPen, K_3, y_axis(n), L, y_axis(n)) : Next
+                GridPen.Dispose()
             End If
 
             n = Me.xk.Length - 1
@@ -1224,8 +1240,11 @@ Public Class FormPlot
             MyGra.TranslateTransform(20, L + K_1 \ 2)  '这两步很重要
             MyGra.RotateTransform(270)
             MyGra.DrawImage(Btemp, 0, 0, K_1, CurveW)
+            gtemp.Dispose() : Btemp.Dispose() : MyGra.Dispose()
 
+            Dim OldImage As Image = Me.PictureBox_Plot.Image
             Me.PictureBox_Plot.Image = TempBitmap
+            If OldImage IsNot Nothing Then OldImage.Dispose()
         End If
 
     End Sub
@@ -1266,6 +1285,7 @@ Public Class FormPlot
                 index = CInt(G.MeasureString(nametemp, Me.Font).Width)
                 If index > Me.CurveNameLength Then Me.CurveNameLength = index
             Next
+            G.Dispose()
             Me.Plot()
         End If
         Me.TopMost = NewTopMost
@@ -1304,7 +1324,7 @@ Public Class FormPlot
             Dim LW As Integer
             Try
                 LW = nametemp
-                If LW < 1 Or LW > 72 Or LW = Me.pens(Myindex).Width Then Exit Sub
+                If LW < 1 Or LW > 72 Or LW = Me.pens(Myindex).Width Then Me.TopMost = NewTopMost : Exit Sub
             Catch ex As Exception
                 Me.TopMost = NewTopMost
                 Exit Sub
@@ -1417,7 +1437,10 @@ Public Class FormPlot
                 SmallGra.DrawLine(Drawing.Pens.Blue, Point1.X, e.Y, e.X, e.Y)
                 SmallGra.DrawLine(Drawing.Pens.Blue, Point1.X, Point1.Y, e.X, Point1.Y)
             End If
+            SmallGra.Dispose()
+            Dim OldImage As Image = Me.PictureBox_Plot.Image
             Me.PictureBox_Plot.Image = SmallImage
+            If OldImage IsNot Nothing Then OldImage.Dispose()
         End If
 
         Dim TempK As Integer
@@ -1649,7 +1672,7 @@ Public Class FormPlot
         Dim NewTopMost As Boolean = Me.TopMost, Myvalue As String, Mydouble As Double
 
         Me.TopMost = False
-        Myvalue = InputBox("输入每个刻度的间隔值", "间隔", Me.yk(1) - Me.yk(0))
+        Myvalue = InputBox("输入每个刻度的间隔值", "间隔", Me.y_Value(1) - Me.y_Value(0))
         Mydouble = 0.0
         Try
             Mydouble = CDbl(Myvalue)
@@ -1665,6 +1688,7 @@ Public Class FormPlot
                 Mydouble = CInt(G.MeasureString(Myvalue, Me.Font).Width)
                 If Mydouble > Me.y_Length Then Me.y_Length = Mydouble
             Next
+            G.Dispose()
             Me.Plot()
         End If
         Me.TopMost = NewTopMost
@@ -1688,13 +1712,14 @@ Public Class FormPlot
             Exit Sub
         End Try
         Me.TopMost = NewTopMost
-        If Me.SetCoordinateObj(Me.Max_Y, Me.Min_y, Me.y_Value, Me.yk, Me.yk(1) - Me.yk(0), Mydouble) = True Then
+        If Me.SetCoordinateObj(Me.Max_Y, Me.Min_y, Me.y_Value, Me.yk, Me.y_Value(1) - Me.y_Value(0), Mydouble) = True Then
             Me.y_Length = Nothing
             Dim G As Graphics = Me.PictureBox_Plot.CreateGraphics
             For Each Myvalue In Me.yk
                 Mydouble = CInt(G.MeasureString(Myvalue, Me.Font).Width)
                 If Mydouble > Me.y_Length Then Me.y_Length = Mydouble
             Next
+            G.Dispose()
             Me.Plot()
         End If
     End Sub
@@ -1729,6 +1754,7 @@ Public Class FormPlot
                         l = CInt(G.MeasureString(Me.yk(k), Me.Font).Width)
                         If l > Me.y_Length Then Me.y_Length = l
                     End While
+                    G.Dispose()
                     Me.Plot()
                     Exit While
 
@@ -1747,7 +1773,7 @@ Public Class FormPlot
         Dim NewTopMost As Boolean = Me.TopMost, Myvalue As String, Mydouble As Double
 
         Me.TopMost = False
-        Myvalue = InputBox("输入每个刻度的间隔值", "间隔", Me.xk(1) - Me.xk(0))
+        Myvalue = InputBox("输入每个刻度的间隔值", "间隔", Me.x_Value(1) - Me.x_Value(0))
         Mydouble = 0.0
         Try
             Mydouble = CDbl(Myvalue)
@@ -1776,7 +1802,7 @@ Public Class FormPlot
             Exit Sub
         End Try
         Me.TopMost = NewTopMost
-        If Me.SetCoordinateObj(Me.Max_X, Me.Min_x, Me.x_Value, Me.xk, Me.xk(1) - Me.xk(0), Mydouble) = True Then
+        If Me.SetCoordinateObj(Me.Max_X, Me.Min_x, Me.x_Value, Me.xk, Me.x_Value(1) - Me.x_Value(0), Mydouble) = True Then
             Me.Plot()
         End If
     End Sub
