@@ -119,12 +119,14 @@ Partial Public Class FormPlotData
     ''' </summary>
     Private Function OpenFile(ByRef FileName As String) As Boolean
         Try
+            Dim OldImage As Image = BitOld
             BitOld = Image.FromFile(FileName)
             BitTemp = New Bitmap(BitOld)
             BitTemp2 = New Bitmap(BitOld)
             BitTemp3 = New Bitmap(BitOld)
             PictureBox_obj.SizeMode = PictureBoxSizeMode.AutoSize
             PictureBox_obj.Image = BitTemp
+            If OldImage IsNot Nothing AndAlso OldImage IsNot BitOld Then OldImage.Dispose()
 
             ' -1 marks corners and the search marker as unset. The mouse and marker code tests for
             ' exactly this value.
@@ -311,6 +313,7 @@ Partial Public Class FormPlotData
             Exit Sub
         End If
 
+        Dim OldTemp As Image = BitTemp
         If MouseShow = 1 Then
             Dim G As Graphics
             ' The crosshair sits 8 px up and left of the pointer so the pointer does not hide it.
@@ -329,6 +332,7 @@ Partial Public Class FormPlotData
             G.DrawLine(Draw10Pen, 0, Y, PictureBox_obj.Width, Y)
             G.DrawLine(Draw10Pen, X, 0, X, PictureBox_obj.Height)
             PictureBox_obj.Image = BitTemp
+            G.Dispose()
         ElseIf MouseShow = 2 Then
             NumericUpDown_x3.Value = e.X
             NumericUpDown_y3.Value = e.Y
@@ -345,15 +349,17 @@ Partial Public Class FormPlotData
                     G.DrawLine(Draw10Pen, e.X, Color_y, e.X, e.Y)
                     G.DrawLine(Draw10Pen, Color_x, Color_y, Color_x, e.Y)
                     PictureBox_obj.Image = BitTemp
+                    G.Dispose()
                 End If
             Else
                 If Color_x2 = -1 Then
                     BitTemp = New Bitmap(BitTemp2)
                     G = Graphics.FromImage(BitTemp)
                     DrawSearch(G)
-                    G.DrawLine(Draw10Pen, 0, Y, PictureBox_obj.Width, Y)
-                    G.DrawLine(Draw10Pen, X, 0, X, PictureBox_obj.Height)
+                    G.DrawLine(Draw10Pen, 0, e.Y, PictureBox_obj.Width, e.Y)
+                    G.DrawLine(Draw10Pen, e.X, 0, e.X, PictureBox_obj.Height)
                     PictureBox_obj.Image = BitTemp
+                    G.Dispose()
                 Else
                     BitTemp = New Bitmap(BitTemp2)
                     G = Graphics.FromImage(BitTemp)
@@ -363,6 +369,7 @@ Partial Public Class FormPlotData
                     G.DrawLine(Draw10Pen, e.X, Color_y2, e.X, e.Y)
                     G.DrawLine(Draw10Pen, Color_x2, Color_y2, Color_x2, e.Y)
                     PictureBox_obj.Image = BitTemp
+                    G.Dispose()
                 End If
             End If
         ElseIf MouseShow = 3 And MouseIsMove Then
@@ -386,7 +393,9 @@ Partial Public Class FormPlotData
             G.DrawLine(Draw10Pen, xx, yy + 10, xx, yy - 10)
             G.DrawLine(Draw10Pen, xx + 10, yy, xx - 10, yy)
             PictureBox_obj.Image = BitTemp
+            G.Dispose()
         End If
+        If OldTemp IsNot Nothing AndAlso OldTemp IsNot BitTemp AndAlso OldTemp IsNot BitTemp2 AndAlso OldTemp IsNot BitTemp3 Then OldTemp.Dispose()
         PictureBox_obj.Refresh()
     End Sub
 
@@ -455,11 +464,10 @@ Partial Public Class FormPlotData
         ' Starting from the clean BitTemp3 removes the previously drawn curve.
         BitTemp2 = New Bitmap(BitTemp3)
         Dim G As Graphics = Graphics.FromImage(BitTemp2)
-        ' With an empty list c is -1 and p has no elements. A line needs at least two points,
-        ' hence c > 0.
+        ' With an empty list c is -1 and p has no elements. A line needs at least two points.
         Dim c As Integer = ListView_data.Items.Count - 1
         Dim p(c) As Point
-        If c > 0 Then
+        If c >= 0 Then
             While c >= 0
                 ' Cell text is converted implicitly to Integer, so cells must hold whole numbers.
                 p(c).X = ListView_data.Items(c).SubItems(1).Text
@@ -468,7 +476,9 @@ Partial Public Class FormPlotData
             End While
             ' When the text reads "折线", a smoothed spline through the points is drawn. Otherwise
             ' straight segments are drawn.
-            If 折线ToolStripMenuItem.Text = "折线" Then
+            If p.Length < 2 Then
+                ' A single point has no line; only its dot is drawn below.
+            ElseIf 折线ToolStripMenuItem.Text = "折线" Then
                 G.DrawCurve(PenDraw, p)
             Else
                 G.DrawLines(PenDraw, p)
