@@ -320,7 +320,7 @@ L1:
                 ' line's centre rather than its edge.
                 FindColor(y, x, Brightness_Default, Hue_Default, Saturation_Default)
 
-                If Start_ >= 0 AndAlso (x = Color_Data(0, ii) And Color_Data(1, Start_) = y) Then
+                If Start_ >= 0 AndAlso (x = Color_Data(0, Start_) And Color_Data(1, Start_) = y) Then
                     x += 1
                 Else
                     ' Start_ is the index of the last stored point. A value of -1 means none,
@@ -514,7 +514,7 @@ L1:
     Private Function ColorIsSimilarity(ByRef Brightness As Single, ByRef Hue As Single, ByRef Saturation As Single, ByRef c As Color) As Boolean
         ' Weighted squared distance in HSB space. A colour matches when the distance is at most
         ' Color_MaxValue. The ByRef arguments are only read.
-        Dim JL! = (((Brightness - c.GetBrightness) ^ 2) * Brightness_Weight + ((Hue - c.GetHue) ^ 2) * Hue_Weight +
+        Dim JL! = (((Brightness - c.GetBrightness) ^ 2) * Brightness_Weight + (Math.Min(Math.Abs(Hue - c.GetHue), 360 - Math.Abs(Hue - c.GetHue)) ^ 2) * Hue_Weight +
                    ((Saturation - c.GetSaturation) ^ 2) * Saturation_Weight)
         If JL <= Color_MaxValue Then Return True Else Return False
     End Function
@@ -632,6 +632,12 @@ L1:
 
     Private Sub FormPlotData_DragEnter(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles Me.DragEnter
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then
+            e.Effect = DragDropEffects.Copy
+        End If
+    End Sub
+
+    Private Sub FormPlotData_DragDrop(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles Me.DragDrop
+        If e.Data.GetDataPresent(DataFormats.FileDrop) Then
             ' Only the first dropped file is opened.
             Me.OpenFile(e.Data.GetData(DataFormats.FileDrop)(0))
         End If
@@ -733,8 +739,8 @@ L1:
         ListView_data.Items.Insert(R_pos, Item_)
         Item_.Selected = True
 
-        ' Rewrites the number column from the inserted row to the end.
-        For R_pos = R_pos To List_max
+        ' Rewrites the number column from the first moved row to the end.
+        For R_pos = Math.Min(R_pos, R_pos - MoveInteral) To List_max
             ListView_data.Items(R_pos).SubItems(0).Text = R_pos.ToString
         Next
     End Sub
