@@ -237,8 +237,8 @@ Partial Public Class FormPlotData
     Private Sub ToolStripMenuItem17_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem17.Click
         Dim Str As String = InputBox("此参数范围[0,6.28318530717958]", "最大差值", Color_MaxValue.ToString)
         Try
-            Dim Temp As Single = CDbl(Str)
-            ' The upper bound is 2π. The value is narrowed to Single before the comparison.
+            Dim Temp As Double = CDbl(Str)
+            ' The upper bound is 2π. The value is compared as a Double.
             If Temp < 0 Or Temp > 6.28318530717958 Then
                 MessageBox.Show("输入参数有误,此参数范围[0,6.28318530717958]", "出错")
                 Return
@@ -529,11 +529,15 @@ Partial Public Class FormPlotData
             End Try
 
             ' Redrawing from the base copy each time erases the previous crosshair.
+            Dim OldBit As Image = BitTemp
             BitTemp = New Bitmap(BitTemp2)
 
             Dim Graphic As Graphics = Graphics.FromImage(BitTemp) '创建绘图对象
             Graphic.DrawLine(Draw10Pen, a, b + 10, a, b - 10)
             Graphic.DrawLine(Draw10Pen, a + 10, b, a - 10, b)
+            Graphic.Dispose()
+            PictureBox_obj.Image = BitTemp  '把图片放下去
+            If OldBit IsNot Nothing AndAlso OldBit IsNot BitTemp2 Then OldBit.Dispose()
             ' When not following the mouse, only the image is refreshed. Otherwise execution falls
             ' through and moves the cursor to the point.
             If MouseIsMove = 0 Then
@@ -541,12 +545,20 @@ Partial Public Class FormPlotData
                 Return
             End If
         ElseIf MouseShow = 1 Or MouseShow = 0 Then
-            NumericUpDown_x3.Value = x0
-            NumericUpDown_y3.Value = y0
+            Try
+                NumericUpDown_x3.Value = x0
+                NumericUpDown_y3.Value = y0
+            Catch ex As Exception
+                Return
+            End Try
+            Dim OldBit As Image = BitTemp
             BitTemp = New Bitmap(BitTemp2)
             Dim Graphic As Graphics = Graphics.FromImage(BitTemp) '创建绘图对象
             Graphic.DrawLine(Draw10Pen, 0, y0, PictureBox_obj.Width, y0)    '绘制横线
             Graphic.DrawLine(Draw10Pen, x0, 0, x0, PictureBox_obj.Height)    '绘制竖线
+            Graphic.Dispose()
+            PictureBox_obj.Image = BitTemp  '把图片放下去
+            If OldBit IsNot Nothing AndAlso OldBit IsNot BitTemp2 Then OldBit.Dispose()
             If MouseShow = 0 Then
                 PictureBox_obj.Image = BitTemp  '把图片放下去
                 Return
@@ -675,8 +687,10 @@ Jp:
 
         ' The search marker is drawn onto the displayed image, not BitTemp2, so the next redraw
         ' from the base removes it.
-        Dim Graphic As Graphics = Graphics.FromImage(PictureBox_obj.Image)
-        DrawSearch(Graphic)
+        Using Graphic As Graphics = Graphics.FromImage(PictureBox_obj.Image)
+            DrawSearch(Graphic)
+        End Using
+        PictureBox_obj.Invalidate()
     End Sub
 
     Private Sub 取消ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles 取消ToolStripMenuItem.Click
