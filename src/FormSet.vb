@@ -684,7 +684,7 @@ over:
             Dim Str2 As String = Me.ComboBox_Font2.SelectedItem
             ' The context menus always get a 14.25 pt font; only the family comes from the
             ' selection.
-            Fon = New Font(Str2, "14.25")
+            Fon = New Font(Str2, 14.25F)
             FormNumber.ContextMenuStrip11.Font = Fon
             FormNumber.ContextMenuStrip13.Font = Fon
             ' Button_Matrix keeps its own size and takes only the family. Button_Express gets that
@@ -693,7 +693,7 @@ over:
             FormNumber.Button_Express.Font = FormNumber.Button_Matrix.Font
             SetF()
         Catch ex As Exception
-
+            MessageBox.Show("设置失败")
         End Try
     End Sub
 End Class
