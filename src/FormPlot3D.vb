@@ -1657,12 +1657,13 @@ Public Class FormPlot3D
             Dim data As String = InputBox("请在文本框里输入2n个正整数[1-30],相邻数据以逗号分隔,其中奇数项代表短划线长度（像素），偶数项代表空白区域长度(像素)", "自定义线形")
             Try
                 '设置自定义
-                data.Replace(" ", "")
+                data = data.Replace(" ", "")
                 If data <> "" Then
                     Dim Numbers() As String = data.Split(","c), NumberArray() As Single, i As Integer
                     '得到数组
                     If Numbers.Length Mod 2 <> 0 Then
                         MessageBox.Show("数据个数不是偶数个")
+                        TopMost = k
                         Exit Sub
                     End If
                     '判断数据个数
@@ -1673,6 +1674,7 @@ Public Class FormPlot3D
                         NumberArray(i) = CInt(Numbers(i))
                         If NumberArray(i) < 1 Or NumberArray(i) > 30 Then
                             MessageBox.Show("数据范围有误")
+                            TopMost = k
                             Exit Sub
                         End If
                         i -= 1
