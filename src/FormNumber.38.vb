@@ -866,6 +866,7 @@ label:
         ' division if it fails.
         If Not Run_Function.Math_Matrix_GolubSolve(A, r + 1, B, 1.0E-12, Matrix_x) Then
             Matrix_x = Run_Function.Math_Matrix_Div_Gauss(A, B, False)
+            If Matrix_x Is Nothing Then DispContant("求解失败，请仔细检查矩阵是否有误") : Return
         End If
 
         Index0 = MathIndex(Names(0))
