@@ -346,7 +346,7 @@ MyNext:
         ' Each line feed starts a new paragraph with zero margins.
         S = Sp + S.Replace(vbLf, Sp)
         Dim StrCode As String = "<div style=""MARGIN:0cm 0cm 0pt;FONT-FAMILY:" + _
-            RichTextBox_Code.Font.FontFamily.Name + ";" + RichTextBox_Code.Font.Size.ToString + _
+            RichTextBox_Code.Font.FontFamily.Name + ";FONT-SIZE:" + RichTextBox_Code.Font.Size.ToString + _
             "pt;"">"
         S = StrCode + "<meta http-equiv=""content-type"" content=""text/html;charset=gbk""/><FONT color=""" + _
             FormNumber.GetHtmlColor(RichTextBox_Code.ForeColor.ToArgb) + """>" + S + "</FONT></div>"
@@ -899,10 +899,16 @@ MyNext:
     End Sub
 
     Private Sub FormProgram_DragEnter(sender As Object, e As DragEventArgs) Handles Me.DragEnter
+        If e.Data.GetDataPresent(DataFormats.FileDrop) Then
+            e.Effect = DragDropEffects.Copy
+        End If
+    End Sub
+
+    Private Sub FormProgram_DragDrop(sender As Object, e As DragEventArgs) Handles Me.DragDrop
         Dim fn As String
         Try
-            ' The file opens on DragEnter, not on drop. Only the first dropped path is used, and
-            ' anything that is not an existing file is ignored.
+            ' Only the first dropped path is used, and anything that is not an existing file is
+            ' ignored.
             fn = e.Data.GetData(DataFormats.FileDrop)(0)
             If Not My.Computer.FileSystem.FileExists(fn) Then Exit Sub
         Catch ex As Exception
