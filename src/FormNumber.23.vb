@@ -683,6 +683,7 @@ RandomStart:
                     t.K1(i, j) = CDbl(MyBitmap.GetPixel(j, i).ToArgb)
                 Next
             Next
+            MyBitmap.Dispose()
             显示矩阵(t.K1, t.m, m1)
         Else '保存
             m1 = GetMathIndex(ImageMatrix)
