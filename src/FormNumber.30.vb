@@ -227,6 +227,8 @@ Partial Public Class FormNumber
             Try
                 MaxSpeed_ = MaxA
             Catch ex As Exception
+                DispContant("参数上限值有误")
+                Return
             End Try
 
             Try
@@ -257,6 +259,8 @@ Partial Public Class FormNumber
             Try
                 MaxSpeed_ = MinA
             Catch ex As Exception
+                DispContant("参数下限值有误")
+                Return
             End Try
 
             Try
