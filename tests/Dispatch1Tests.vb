@@ -5,6 +5,7 @@ Public Class Dispatch1Tests
         TypeMatrix("d1a=[1.2345 -0.5]")
         Assert.Matches("d1s =\s+\[ 0\.943983323944\d*\s+-0\.479425538604\d* \]", TypeMatrix("d1s=sin(d1a)"))
         Assert.Matches("\[ 1\.23000+\s+-0\.50000+ \]", TypeMatrix("d1r=round(d1a,2)"))
+        Assert.Matches("\[ 1\.2345000+\s+-0\.50000+ \]", TypeMatrix("d1r=round(d1a,16)"))
         Assert.Matches("\[ 6\.0+ \]", TypeMatrix("bitxor(12,10)"))
         Assert.Matches("\[-1\.0+ \]", TypeMatrix("bitnot(0)"))
         Assert.Equal("acos函数不能接收2这个参数,因为acos运算对象只能在[-1,1]之间.", TypeMatrix("acos(2)"))
@@ -28,6 +29,9 @@ Public Class Dispatch1Tests
         Assert.Matches("\[ 5\.0+ \]", TypeMatrix("symvalue(""x^2+y"",x,y,2,1)"))
         Assert.Equal("symvalue参数个数有问题", TypeMatrix("symvalue(""x^2+y"",x,y,2)"))
         Assert.Equal("d1t = " & vbCrLf & """61,62""", TypeMatrix("d1t=stringtoascii(""ab"")"))
+        Assert.Equal("d1t = " & vbCrLf & """""", TypeMatrix("d1t=stringtoascii("""")"))
+        ' A formula longer than a code line is split between tokens, not inside a name.
+        Assert.Matches("\[ 42\.0+ \]", TypeMatrix("symvalue(""" & String.Join("+", Enumerable.Repeat("x", 42)) & """,x,1)"))
         Assert.Equal("d1u = " & vbCrLf & """ab""", TypeMatrix("d1u=asciitostring(61,62)"))
     End Sub
 
@@ -48,6 +52,13 @@ Public Class Dispatch1Tests
         Assert.Equal("第2个参数有误", TypeMatrix("find(d1b,<>,2)"))
         Assert.Matches("d1v =\s+\[ 4\.0+ \]\s+d1ij =\s+\[ 2\.0+\s+2\.0+ \]", TypeMatrix("[d1v,d1ij]=max(d1b)"))
         Assert.Matches("\[ 3\.0+ \]", TypeMatrix("getarrydata(d1b,2,1)"))
+        Assert.Equal("索引范围有误", TypeMatrix("getarrydata(d1b,0)"))
+        Assert.Equal("索引有误", TypeMatrix("getarrydata(d1b,0,)"))
+        Assert.Matches("\[ 1\.0+\s+2\.0+\s+3\.0+\s+4\.0+ \]", TypeMatrix("pow(d1b,1)"))
+        TypeMatrix("d1g=[1,2;3,4;5,6]")
+        Assert.Matches("d1g =\s+\[ 3\.0+\s+4\.0+\s+5\.0+\s+6\.0+ \]", TypeMatrix("d1g=getrow(d1g,2,3,1)"))
+        TypeMatrix("d1h=[1,2]")
+        Assert.Matches("d1h =\s+\[ 1\.0+\s+2\.0+\s+3\.0+ \]", TypeMatrix("d1h=[d1h,3]"))
         Assert.Equal("toeplitz函数的参数个数有误,用法:toeplitz(x,y)", TypeMatrix("toeplitz(d1x1)"))
     End Sub
 
@@ -63,6 +74,7 @@ Public Class Dispatch1Tests
     <Fact>
     Public Sub SpecialFunctionsMatchKnownValues()
         Assert.Matches("\[ 24\.0+ \]", TypeMatrix("gamma(5)"))
+        Assert.Equal("错误的变量:0", TypeMatrix("gamma(0)"))
         Assert.Matches("\[ 0\.842700792949\d* \]", TypeMatrix("erf(1)"))
         Assert.Matches("\[ 1\.644934066848\d* \]", TypeMatrix("zeta(2)"))
         Assert.Matches("\[ 0\.765197686557\d* \]", TypeMatrix("bessel(1,0,0)"))

@@ -27,6 +27,22 @@ Public Class Dispatch2Tests
     End Sub
 
     <Fact>
+    Public Sub PolynomialRootsAndTaylorTerms()
+        TypeMatrix("d2p=[0,0,1,0,-4]")
+        Assert.Matches("d2q =\s+\[ 2\.0+\s+0\.0+\s+-2\.0+\s+0\.0+ \]", TypeMatrix("d2q=poly4solve(d2p,x)"))
+        TypeMatrix("d2p=[0,0,0.1,-1]")
+        Assert.StartsWith("方程:0.1*x-1=0 的根如下", TypeMatrix("d2q=poly4solve(d2p,x)"))
+        TypeMatrix("d2p=[0,0]")
+        Assert.Equal("多项式系数个数必须大于1才有意义", TypeMatrix("d2q=polyeig(d2p,x)"))
+        Assert.Equal("计算出错,请仔细检查表达式是否有误!", TypeMatrix("d2t=taylor(""abs(x)"",x,1,2)"))
+    End Sub
+
+    <Fact>
+    Public Sub IntegerLinearProgramKeepsTheObjectiveConstant()
+        Assert.Matches("d2l =\s+\[ 14\.0+ \]", TypeMatrix("d2l=lineprog(""x+y+10"",""x+y<=4"",""x,y"",0,10,1,12,1)"))
+    End Sub
+
+    <Fact>
     Public Sub AssignmentProblem()
         TypeMatrix("d2c=[4,2;3,5]")
         Assert.Matches("d2v =\s+\[ 5\.0+ \]", TypeMatrix("[d2p,d2v]=linprogassign(d2c)"))

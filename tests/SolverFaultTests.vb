@@ -21,6 +21,18 @@ Public Class SolverFaultTests
     End Sub
 
     <Fact>
+    Public Sub SingularSystemsAreRefusedAndLeaveTheOutputAlone()
+        TypeMatrix("fass=[1,2;2,4]")
+        TypeMatrix("fask=[5]")
+        Assert.Equal("执行命令的时候出错,请确认你的矩阵非奇异.", TypeMatrix("[fask,fasl,fasu]=lup(fass)"))
+        Assert.Equal("执行命令的时候出错,请确认你的矩阵非奇异.", TypeMatrix("[fask,fasl,fasu,fasv]=lupq(fass)"))
+        Assert.Equal(5.0, ValueOf("fask")(0, 0))
+        TypeMatrix("fasb=[1;3]")
+        Assert.Equal("求解失败，请仔细检查矩阵是否有误", TypeMatrix("fasx=solveequationgauss(fass,fasb)"))
+        Assert.Equal("求解失败，请仔细检查矩阵是否有误", TypeMatrix("div0(fass,fasb)"))
+    End Sub
+
+    <Fact>
     Public Sub ImportedSymbolThatIsNotDefinedComesBack()
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath, "faimport.txt").Replace("/", "\")
         TypeMatrix("fasy=""abc""")

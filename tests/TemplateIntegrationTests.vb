@@ -39,6 +39,10 @@ Public Class TemplateIntegrationTests
         v = TypeValues("tim=intergalmultiple2(""x^2+y"",20000,x,0,tib2,y,0,1)")
         Assert.Equal(5 / 6.0, v(0)(0), 3)
         Assert.Equal(8 / 3.0 + 1, v(0)(1), 2)
+        v = TypeValues("tim=intergalmultiple2(""x^2+y"",20000,y,0,1,x,0,tib2)")
+        Assert.Equal(5 / 6.0, v(0)(0), 3)
+        TypeMatrix("tic2=[1;2]")
+        Assert.Contains("第8矩阵变量维数不对应", TypeMatrix("tim=intergalmultiple2(""x+y"",100,x,0,tib2,y,0,tic2)"))
         Assert.Contains("参数个数有误", TypeMatrix("tim=intergalmultiple2(""x"",100,x,0,1,y)"))
     End Sub
 

@@ -37,6 +37,9 @@ Public Class TemplateSolverTests
             Assert.True(r(1).Max() < 0.000001)
         Next
         Assert.Contains("第9个参数必须为矩阵变量", TypeMatrix("tsy=solveimplicitdichotomy(""y^2+tsu^2-4"",y,1,3000,3000,1e-12,5,0,nosuch)"))
+        ' A 1x1 extra matrix stands for every point.
+        TypeMatrix("tsk=[4]")
+        Near({2, Math.Sqrt(3), Math.Sqrt(1.75)}, TypeValues("tsy=solveimplicitdichotomy(""y^2+tsu^2-tsk"",y,1,3000,3000,1e-12,5,0,tsu,tsk)")(0), 0.000000000001)
     End Sub
 
     <Fact>
