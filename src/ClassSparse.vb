@@ -1875,7 +1875,7 @@ Next_Loop2:
     ''' The residual is checked before each update, so Findi counts the updates applied to the
     ''' returned X. Returns -1 on a size mismatch.
     ''' </summary>
-    Public Function SolveLineEquation_RNSD(ByRef B() As Double, ByRef X() As Double, ByRef LoopSuma As Integer, ByRef Error_ As Double, ByRef Findi As Integer) As Integer
+    Public Function SolveLineEquation_RNSD(ByRef B() As Double, ByRef X() As Double, ByRef LoopSum As Integer, ByRef Error_ As Double, ByRef Findi As Integer) As Integer
         If m <> n Or B.Length <> m + 1 Then
             Return -1
         End If
@@ -1898,7 +1898,7 @@ Next_Loop2:
         Next
         Error_O = 1.0E+200
         Loop_ = 0
-        Do While Loop_ < LoopSuma And Error_O > Error_
+        Do While Loop_ < LoopSum And Error_O > Error_
             Mul(Newi, Anand)
             Pai1 = 0
             For i = 0 To n
@@ -1937,7 +1937,7 @@ Next_Loop2:
             Loop_ = Loop_ + 1
         Loop
         Error_ = Error_O
-        LoopSuma = Loop_
+        LoopSum = Loop_
         Return 1
 
     End Function
@@ -2532,12 +2532,12 @@ Next_Loop2:
 
     ''' <summary>
     ''' Power iteration for the eigenvalue of largest magnitude. The estimate is the Rayleigh
-    ''' quotient q · A q with q of unit length, so its sign is kept. LoopSun in is the last pass
-    ''' index, allowing up to LoopSun + 1 products; out it is the pass at convergence, or LoopSun +
+    ''' quotient q · A q with q of unit length, so its sign is kept. LoopSum in is the last pass
+    ''' index, allowing up to LoopSum + 1 products; out it is the pass at convergence, or LoopSum +
     ''' 1 when the For ran out. Error_ in is the relative-change tolerance, out the last relative
     ''' change. Returns False for a non-square matrix.
     ''' </summary>
-    Public Function GetMaxEigtorEigValue(ByRef LoopSun As Integer, ByRef Error_ As Double, ByRef EigTor(,) As Double, ByRef EigValue As Double) As Boolean
+    Public Function GetMaxEigtorEigValue(ByRef LoopSum As Integer, ByRef Error_ As Double, ByRef EigTor(,) As Double, ByRef EigValue As Double) As Boolean
         If m <> n Then
             Return False
         End If
@@ -2563,7 +2563,7 @@ Next_Loop2:
             Q0(i) = t
         Next
 
-        For index_k = 0 To LoopSun
+        For index_k = 0 To LoopSum
 
             Mul(Q0, Q1)
             l = 0
@@ -2592,7 +2592,7 @@ Next_Loop2:
         For i = 0 To m
             EigTor(i, 0) = Q0(i)
         Next
-        LoopSun = index_k
+        LoopSum = index_k
         EigValue = l_old
         Error_ = l_final
         Return True

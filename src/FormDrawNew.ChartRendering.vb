@@ -675,15 +675,15 @@ Partial Public Class FormDrawNew
 
             ' ly is the centre line of the current row and n the top of its text. DrawWidth now
             ' holds the marker's x at the middle of the sample line. Label_Line_Height 20 and
-            ' Label_Line_Lenght 40 put the first line at y 10, the marker at x 20 and the name at
+            ' Label_Line_Length 40 put the first line at y 10, the marker at x 20 and the name at
             ' x 42.
-            n = 1 : ly = Label_Line_Height \ 2 : DrawWidth = Label_Line_Lenght \ 2
+            n = 1 : ly = Label_Line_Height \ 2 : DrawWidth = Label_Line_Length \ 2
 
             For Each DrawClass In Obj
                 ' Only series shown in the plot get a row, and rows advance only for them, so
                 ' hidden series leave no gaps.
                 If DrawClass.IsShowLine Or DrawClass.IsShowPoint Then
-                    If DrawClass.IsShowLine Then Draw.DrawLine(DrawClass.LineColor, 1, ly, Label_Line_Lenght, ly)
+                    If DrawClass.IsShowLine Then Draw.DrawLine(DrawClass.LineColor, 1, ly, Label_Line_Length, ly)
                     If DrawClass.IsShowPoint Then
                         DrawPoint0.X = DrawWidth : DrawPoint0.Y = ly
                         If DrawClass.PointIsFill Then
@@ -783,7 +783,7 @@ Partial Public Class FormDrawNew
                         End If
 
                     End If
-                    If DrawClass.Name <> "" Then Draw.DrawString(DrawClass.Name, AxisNameFont, AxisBrush, Label_Line_Lenght + 2, n)
+                    If DrawClass.Name <> "" Then Draw.DrawString(DrawClass.Name, AxisNameFont, AxisBrush, Label_Line_Length + 2, n)
                     ly = ly + Label_Line_Height : n = n + Label_Line_Height
                 End If
             Next

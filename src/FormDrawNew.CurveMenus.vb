@@ -70,7 +70,7 @@ Partial Public Class FormDrawNew
                 New_ControlB = CType(New_Control.DropDownItems.Add("圆"), System.Windows.Forms.ToolStripMenuItem)
                 AddHandler New_ControlB.Click, AddressOf PointRound
                 New_ControlB = CType(New_Control.DropDownItems.Add("正方形"), System.Windows.Forms.ToolStripMenuItem)
-                AddHandler New_ControlB.Click, AddressOf PointSqure
+                AddHandler New_ControlB.Click, AddressOf PointSquare
                 New_ControlB = CType(New_Control.DropDownItems.Add("菱形"), System.Windows.Forms.ToolStripMenuItem)
                 AddHandler New_ControlB.Click, AddressOf Pointrhombus
                 New_ControlB = CType(New_Control.DropDownItems.Add("上三角"), System.Windows.Forms.ToolStripMenuItem)
@@ -126,7 +126,7 @@ Partial Public Class FormDrawNew
                 New_ControlB = CType(New_Control.DropDownItems.Add("圆"), System.Windows.Forms.ToolStripMenuItem)
                 AddHandler New_ControlB.Click, AddressOf PointRound
                 New_ControlB = CType(New_Control.DropDownItems.Add("正方形"), System.Windows.Forms.ToolStripMenuItem)
-                AddHandler New_ControlB.Click, AddressOf PointSqure
+                AddHandler New_ControlB.Click, AddressOf PointSquare
                 New_ControlB = CType(New_Control.DropDownItems.Add("菱形"), System.Windows.Forms.ToolStripMenuItem)
                 AddHandler New_ControlB.Click, AddressOf Pointrhombus
                 New_ControlB = CType(New_Control.DropDownItems.Add("上三角"), System.Windows.Forms.ToolStripMenuItem)
@@ -347,7 +347,7 @@ Partial Public Class FormDrawNew
         AllEnable(sender)
         EnablePoint(sender)
     End Sub
-    Private Sub PointSqure(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PointSquare(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim Obj0 As ToolStripMenuItem = CType(sender.OwnerItem.OwnerItem, ToolStripMenuItem)
         Dim Index As Integer = Obj0.ToolTipText
         Dim On_obj As ClassDraw = Obj(Index)
@@ -356,7 +356,7 @@ Partial Public Class FormDrawNew
         EnablePoint(sender)
     End Sub
     ''' <summary>
-    ''' PointType codes set by these handlers: PointRound 0, PointSqure 1, Pointrhombus 2, PointUp
+    ''' PointType codes set by these handlers: PointRound 0, PointSquare 1, Pointrhombus 2, PointUp
     ''' 3, PointDown 4, PointLeft 5, PointRight 6.
     ''' </summary>
     Private Sub PointRound(ByVal sender As System.Object, ByVal e As System.EventArgs)

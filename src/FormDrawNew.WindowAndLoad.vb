@@ -161,9 +161,9 @@ Partial Public Class FormDrawNew
             PictureBox_Label.Visible = False
         Else
             ' 16 pixels per unit of pen width, so a 2-wide pen gives a 32-pixel sample.
-            Label_Line_Lenght = Len2 * 16
+            Label_Line_Length = Len2 * 16
             Label_Line_Height = CInt(Me.GetHeightWeight("w", AxisNameFont).Height + 3)
-            Len1 = Len1 + (Label_Line_Lenght + 2 + 1)
+            Len1 = Len1 + (Label_Line_Length + 2 + 1)
             ' Drops the trailing gap after the last row. For example, three rows of height 17 give
             ' 3 × 20 − 1 = 59.
             Len = Len - 1

@@ -128,7 +128,7 @@ Partial Class FormDrawNew
     Public Label_x_min As Integer
     Public Label_y_min As Integer
     Public Label_y_max As Integer
-    Public Label_Line_Lenght As Integer
+    Public Label_Line_Length As Integer
     Public Label_Line_Height As Integer
     Public Draw_LineColor As Pen = New Pen(Brushes.Red, 1)
     ''' <summary>

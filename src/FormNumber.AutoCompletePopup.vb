@@ -416,7 +416,7 @@ jiemian:
             Next
         Else
             Dim n As Integer, s As String
-            s = FunctionPlurlName
+            s = FunctionPluralName
             n = PluralRunData.Count
             Do While n > 0
                 n -= 1
@@ -557,7 +557,7 @@ jiemian:
 			Dim zcobj As ListBox, qn As Match, qn2 As Regex, qnInfo As FileInfo
 			If Button_Matrix.Enabled Then
 				zcobj = ListBox2
-				For Each qn In regs1.Matches(FunctionPlurlName)
+				For Each qn In regs1.Matches(FunctionPluralName)
 					ret &= qn.Value & ","
 				Next
 				'再遍历变量
@@ -572,7 +572,7 @@ jiemian:
 			Else
 				zcobj = ListBox1
 				'先遍历函数
-				For Each qn In regs1.Matches(FunctinoNameVar)
+				For Each qn In regs1.Matches(FunctionNameVar)
 					ret &= qn.Value & ","
 				Next
 				'再遍历变量

@@ -54,10 +54,10 @@ Partial Public Class FormNumber
     Private Sub ToolStripMenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem10.Click
         Dim cmdName As String
         cmdName = StrConvSK(RichTextBox_math1.SelectedText.ToLower.Replace(" ", "")) '进行简写转换
-        ' Names in FunctinoNameVar are delimited by "|", so wrapping the selection in bars matches
+        ' Names in FunctionNameVar are delimited by "|", so wrapping the selection in bars matches
         ' only a whole name, not part of a longer one. An empty selection goes straight to the
         ' file help.
-        If cmdName <> "" And (FunctinoNameVar.ToLower.IndexOf("|" & cmdName & "|") > -1) Then
+        If cmdName <> "" And (FunctionNameVar.ToLower.IndexOf("|" & cmdName & "|") > -1) Then
             Helpommant(cmdName, Nothing)
             Exit Sub
         End If
@@ -77,7 +77,7 @@ Partial Public Class FormNumber
 
     End Sub
 
-    Private Sub Spline3(ByVal x As String, ByVal y As String, ByVal valves As String)
+    Private Sub Spline3(ByVal x As String, ByVal y As String, ByVal xValues As String)
         ' Numbers are held as 1 x 1 arrays, so each argument may be a number or a matrix variable.
         Dim ret(,) As Double = New Double(0, 0) {}    '保存三次样条插值曲线系数
         Dim k(,) As Double = New Double(0, 0) {}
@@ -119,10 +119,10 @@ Partial Public Class FormNumber
             k2 = Math1(index).K1
         End If
         '获取第三个参数
-        index = GetMathIndex(valves)
+        index = GetMathIndex(xValues)
         If index = -1 Then
             Try
-                k3(0, 0) = CDbl(valves)
+                k3(0, 0) = CDbl(xValues)
             Catch ex As Exception
                 DispContant("第3个参数有误")
                 Exit Sub

@@ -5,7 +5,7 @@ Partial Public Class FormNumber
     Inherits Form
 
             '--------------------------逻辑运算-------------------------------------
-    Private Function RunProgromCode_Call_3(ByVal f As String) As String
+    Private Function RunProgramCode_Call_3(ByVal f As String) As String
         '判断数值式是否成立,是则返回"1",否则"0"
 
         Dim temp1 As String
@@ -101,7 +101,7 @@ Partial Public Class FormNumber
 
             ' After this call, m = -1 means a whole matrix. Otherwise m and n are zero-based
             ' element indices, and a plain number comes back as a 1x1 matrix with m = n = 0.
-            Dim Math0 As Matrix = Judeg_Matrix(StrArr1(0), m, n)
+            Dim Math0 As Matrix = Judge_Matrix(StrArr1(0), m, n)
             If Index4 = 10 Then
                 ' A bare value counts as false when its magnitude is below 1e-10 and as true
                 ' otherwise.
@@ -127,7 +127,7 @@ Partial Public Class FormNumber
             End If
             lIf = True
             ' This local Math1 hides the field Math1 for the rest of the loop body.
-            Dim Math1 As Matrix = Judeg_Matrix(StrArr1(1), m2, n2)
+            Dim Math1 As Matrix = Judge_Matrix(StrArr1(1), m2, n2)
             If m = -1 Then
                 Dim row, col As Integer
                 row = Math0.m
@@ -495,7 +495,7 @@ f222:                   If lIf And Not IfJudge Then
     ''' Accepts "Name(r,c)", "Name(k)", a variable name, or a number. Returns Nothing for an unknown
     ''' name or an out-of-range single index. The outputs i and j carry the zero-based position.
     ''' </summary>
-    Private Function Judeg_Matrix(ByVal a As String, ByRef i As Integer, ByRef j As Integer) As Matrix
+    Private Function Judge_Matrix(ByVal a As String, ByRef i As Integer, ByRef j As Integer) As Matrix
         Dim ix As Integer
         Dim Math0 As Matrix
         ix = a.IndexOf("(") '如果有 Name(m,n) 形式下面解析 
@@ -565,9 +565,9 @@ f222:                   If lIf And Not IfJudge Then
     End Function
             Private Function Reg_Judge_Call(ByVal temp As Match) As String '替换函数,不能有ByRef变量参数
         Dim f As String = Mid(temp.Value, 2, temp.Length - 2)
-        Return RunProgromCode_Call_3(f)
+        Return RunProgramCode_Call_3(f)
     End Function
-    Private Function RunProgromCode_Call_2(ByVal temp As Match) As String '替代函数,不能有ByRef变量参数
+    Private Function RunProgramCode_Call_2(ByVal temp As Match) As String '替代函数,不能有ByRef变量参数
         ' Wraps the matched text in "$" on both sides.
         Return "$" & temp.Value & "$"
     End Function

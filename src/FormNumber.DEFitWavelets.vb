@@ -6,7 +6,7 @@ Partial Public Class FormNumber
     ''' column per name in xname, and one parameter is fitted per name in aname.
     ''' </summary>
     Private Sub nlinFitDE(ByRef f As String, ByRef aname As String, ByRef xname As String, ByRef y As String, ByRef x As String, ByRef a0 As String, ByRef NGroup As String, ByRef LoopSum As String, ByRef Error_ As String, ByRef Zoon As String, ByRef Maxa As String, ByRef Mina As String, ByRef Name_ As String)
-        Dim NumberD, sign_, m, n, i, j, NGrou, jj As Integer, xx0() As Double, yy0(,) As Double, A1() As Double, AbsErr, Zoon0, Value0 As Double, aMax() As Double, Min_a() As Double
+        Dim NumberD, sign_, m, n, i, j, GroupCount, jj As Integer, xx0() As Double, yy0(,) As Double, A1() As Double, AbsErr, Zoon0, Value0 As Double, aMax() As Double, Min_a() As Double
         Dim s() As String, t() As String, a_fni As Integer
         ' aname and xname may name stored symbols; if so, their stored text replaces them before
         ' splitting on commas.
@@ -61,9 +61,9 @@ Partial Public Class FormNumber
         Try
             ' Negative counts are taken by absolute value. Text that cannot be converted falls
             ' back to 100 per group, 3000 loops, 1E-16 error and zoom 2.
-            NGrou = Math.Abs(CInt(NGroup))
+            GroupCount = Math.Abs(CInt(NGroup))
         Catch ex As Exception
-            NGrou = 100
+            GroupCount = 100
         End Try
         LoopSum = GetSymMatrix(LoopSum)
         Try
@@ -173,7 +173,7 @@ Partial Public Class FormNumber
                 Next i
             End Try
         End If
-        f = Run_Function.nlinFitDE(f, t, s, xx0, yy0, A1, Zoon0, jj, AbsErr, NGrou, aMax, Min_a)
+        f = Run_Function.nlinFitDE(f, t, s, xx0, yy0, A1, Zoon0, jj, AbsErr, GroupCount, aMax, Min_a)
         ' An empty result signals a failed evaluation, "1" signals success, and any other text is
         ' an error message to show.
         If f = "" Then

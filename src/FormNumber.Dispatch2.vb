@@ -28,7 +28,7 @@ Partial Public Class FormNumber
             Case "nonlinarrylm"
                 If 参数个数2(c, a, "f,x,x0,d0,error,n,v,type") Then NonlinArryLM(a(0), a(1), a(2), a(3), a(4), a(5), a(6), ans, CInt(Val(a(7))))
             Case "rosenbrock"
-                If 参数个数2(c, a, "f,x,x0,a,b,error,n") Then RosenbrockLmit(a(0), a(1), a(2), a(3), a(4), a(5), a(6), ans)
+                If 参数个数2(c, a, "f,x,x0,a,b,error,n") Then RosenbrockLimit(a(0), a(1), a(2), a(3), a(4), a(5), a(6), ans)
             Case "nlinsolvepso", "nlinsolvepso2"
                 If 参数个数2(c, a, "f,x,x0,vmax,vmin,wmax,wmin,c1,c2,x2,n,error,nbird,seed") Then
                     nlinSolvePSO(a(0), a(1), a(2), a(3), a(4), a(5), a(6), a(7), a(8), a(9), a(10), a(11), a(12), a(13), ans, c = "nlinsolvepso2")

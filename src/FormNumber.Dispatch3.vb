@@ -145,9 +145,9 @@ Partial Public Class FormNumber
             Case "geometrylineinterface"
                 If 参数有误3(c, a, 4, 4, "geometrylineinterface(point1,point2,f,type)") Then Return True
                 If 类型码3(p(3), 4, t) Then GeometryLineInterFace(p(0), p(1), p(2), t, ans)
-            Case "geomertypoint"
-                If 参数有误3(c, a, 2, 3, "geomertypoint(point,line1[,line2])") Then Return True
-                GeomertyPoint(p(0), p(1), If(a.Length = 3, p(2), Nothing), ans)
+            Case "GeometryPoint"
+                If 参数有误3(c, a, 2, 3, "GeometryPoint(point,line1[,line2])") Then Return True
+                GeometryPoint(p(0), p(1), If(a.Length = 3, p(2), Nothing), ans)
             Case "geometryplot"
                 If 参数有误3(c, a, 4, 4, "geometryplot(f,x0,x,type)") Then Return True
                 GeometryPlot(p(0), p(1), p(2), p(3))
@@ -263,7 +263,7 @@ Partial Public Class FormNumber
 
             Case "runcode"
                 If 参数有误3(c, a, 1, 1, "runcode(code|path)") Then Return True
-                RunProgromCode(p(0), e)
+                RunProgramCode(p(0), e)
             Case "help"
                 If 参数有误3(c, a, 1, 1, "help(name)") Then Return True
                 Helpommant(p(0), e)

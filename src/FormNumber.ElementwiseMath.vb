@@ -522,7 +522,7 @@ Partial Public Class FormNumber
         Dim FunctionNamePath As String = ApplicationDirectoryName
         ' The name list is lowered here but name_ is not, so a match needs name_ already in lower
         ' case and enclosed by "|" in the list.
-        If FunctinoNameVar.ToLower.IndexOf("|" & name_ & "|") <> -1 Then
+        If FunctionNameVar.ToLower.IndexOf("|" & name_ & "|") <> -1 Then
             Dim FH As New FormHelp
             FH.BackColor = Me.BackColor
             FH.TopMost = Me.TopMost

@@ -228,7 +228,7 @@ Partial Public Class FormNumber
 
         Dim Math2() As Matrix
         Dim index, i2 As Integer
-        Dim InerVal, a1, a2 As Double
+        Dim Interval, a1, a2 As Double
         Dim dimension1_index, Dimension2_index, super_dime1, super_dimen2 As Integer
         Dim MinValue, MaxValue As Double
         Dim m1 As Matrix
@@ -253,8 +253,8 @@ Partial Public Class FormNumber
         End If
 
         Try
-            InerVal = CDbl(InterVal_)
-            If InerVal <= 0 Then DispContant("第2个参数有误,此值必须大于0") : Exit Sub
+            Interval = CDbl(InterVal_)
+            If Interval <= 0 Then DispContant("第2个参数有误,此值必须大于0") : Exit Sub
         Catch ex As Exception : DispContant("第2个参数有误") : Exit Sub
         End Try
 
@@ -266,16 +266,16 @@ Partial Public Class FormNumber
 
         Dimension2_index = m1.m - 1 : dimension1_index = m1.K1.Length \ m1.m - 1
 
-        super_dimen2 = CInt(Floor((MaxValue - MinValue) / InerVal))
+        super_dimen2 = CInt(Floor((MaxValue - MinValue) / Interval))
 
         ReDim Matrix_x(0, super_dimen2), Matrix_y(0, super_dimen2)
         For i As Integer = 0 To super_dimen2
-            Matrix_x(0, i) = MinValue + InerVal * i
+            Matrix_x(0, i) = MinValue + Interval * i
         Next
         For i As Integer = 0 To Dimension2_index
             For j As Integer = 0 To dimension1_index
                 If (m1.K1(i, j) >= MinValue And m1.K1(i, j) <= MaxValue) Then
-                    super_dimen2 = CInt(Floor((m1.K1(i, j) - MinValue) / InerVal))
+                    super_dimen2 = CInt(Floor((m1.K1(i, j) - MinValue) / Interval))
                     Matrix_y(0, super_dimen2) += 1
                 End If
             Next
@@ -388,15 +388,15 @@ Partial Public Class FormNumber
         End If
     End Sub
 
-    Private Sub FileSplit(ByVal FizeSizeLimit As String)
+    Private Sub FileSplit(ByVal FileSizeLimit As String)
         Dim path As New OpenFileDialog
-        Dim FizeSizeLimit_long, x As Long
+        Dim FileSizeLimit_long, x As Long
         Dim n As Long
         Dim n1 As Integer
-        If FizeSizeLimit = "" Then FizeSizeLimit_long = 4 : GoTo Step2
+        If FileSizeLimit = "" Then FileSizeLimit_long = 4 : GoTo Step2
         Try
-            FizeSizeLimit_long = CLng(FizeSizeLimit)
-            If CDbl(FizeSizeLimit) < 1 Then DispContant("参数不能小于1") : Exit Sub
+            FileSizeLimit_long = CLng(FileSizeLimit)
+            If CDbl(FileSizeLimit) < 1 Then DispContant("参数不能小于1") : Exit Sub
         Catch ex As Exception
             DispContant("参数有误") : Exit Sub
         End Try
@@ -418,10 +418,10 @@ Step2:
                 While (n > 0)
                     WriteFileStream = New FileStream(file_ & "." & n1.ToString, FileMode.Create)
                     n1 += 1
-                    If FizeSizeLimit_long >= 100 Then
-                        x = FizeSizeLimit_long
+                    If FileSizeLimit_long >= 100 Then
+                        x = FileSizeLimit_long
                     Else
-                        x = Readfilestream.Length \ FizeSizeLimit_long + 1
+                        x = Readfilestream.Length \ FileSizeLimit_long + 1
                     End If
                     While (x >= 1024)
                         n = Readfilestream.Read(buffer, 0, 1024)

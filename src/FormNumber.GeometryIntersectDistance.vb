@@ -13,7 +13,7 @@ Partial Public Class FormNumber
 
     ''寻找直线与曲面的交点
     ''直线 变量-点向式 或两点坐标,点的话则拥有名字且坐标值在点的变量中,不是的话,则直接用数字表示; IsType---3 代表 ,变量表示的是曲面函数;  =2 ,代表变量表示的是一个曲面 ;  =1  IsType 代表 有两个参数,分别代表 直线,平面;  IsType 为 0 时 ,第二个参数可以省略,第四个参数即保存结果的就都不能省略.
-    Private Sub GeometryLineInterFace(ByVal point1 As String, ByVal point2 As String, ByVal f As String, ByVal IsTyep As Integer, ByVal name_ As String)
+    Private Sub GeometryLineInterFace(ByVal point1 As String, ByVal point2 As String, ByVal f As String, ByVal IsType As Integer, ByVal name_ As String)
         Dim ii As Integer
         Dim A(0, 0), b(0, 0), C(0, 0) As Double
         ii = GetMathIndex(point1)
@@ -38,7 +38,7 @@ Partial Public Class FormNumber
             ' line is b + t*A. t=0 gives point2 and t=1 gives point1. Example: (1,2,3) and (0,0,1)
             ' give A=(1,2,2).
             A(0, 0) -= b(0, 0) : A(0, 1) -= b(0, 1) : A(0, 2) -= b(0, 2)
-            If IsTyep = 3 Then
+            If IsType = 3 Then
                 ii = GetSymIndex(f)
                 If ii > -1 Then f = SymsMath(1, ii)
                 f = f.ToLower
@@ -95,7 +95,7 @@ Partial Public Class FormNumber
                 If C(0, 0) = 0 And C(0, 1) = 0 And C(0, 2) = 0 Then
                     point1 = f & ":里面的参数数据无法构成一个平面." : GoTo L1
                 End If
-                If IsTyep = 1 Then
+                If IsType = 1 Then
                     For ii = 0 To 2
                         b(0, ii) = C(0, ii) * A(0, ii)
                         C(0, ii) *= C(0, ii)
@@ -137,7 +137,7 @@ Partial Public Class FormNumber
                     Next
                 End If
             End If
-            ' The stored result is a 1*3 point, or a single angle when IsTyep is 1.
+            ' The stored result is a 1*3 point, or a single angle when IsType is 1.
             ii = MathIndex(name_)
             Math1(ii).m = 1
             Math1(ii).SetK(C)
@@ -154,7 +154,7 @@ L1:
 
 
     ''''求点到直线,面的距离; point_点; line1是变量,否则就是直线的斜率; line2为参数,为空时,line1是面的参数; 第二种情况是求点到直线的距离,则这时line1是直线的斜率,line2是直线上某点的坐标
-    Private Sub GeomertyPoint(ByVal point_ As String, ByVal line1 As String, ByVal line2 As String, ByVal name_ As String)
+    Private Sub GeometryPoint(ByVal point_ As String, ByVal line1 As String, ByVal line2 As String, ByVal name_ As String)
         Dim ii As Integer
         Dim point(,), x(,), dx(,) As Double, m As Double()
 

@@ -280,7 +280,7 @@ Re1:
         显示矩阵(N, Math1(img0).m, img0)
     End Sub
 
-    Private Sub ImageMedianFilter(ByVal img As String, ByVal n As String, ByVal IsModfiy As String)
+    Private Sub ImageMedianFilter(ByVal img As String, ByVal n As String, ByVal IsModify As String)
         Dim img0 As Integer = GetMathIndex(img)
         If img0 = -1 Then
             DispContant("第1个参数必须为矩阵变量")
@@ -301,13 +301,13 @@ Re1:
             Exit Sub
         End Try
 
-        IsModfiy = GetSymMatrix(IsModfiy)
+        IsModify = GetSymMatrix(IsModify)
 
         Dim filtered(,) As Double
         ReDim filtered(0, 0)
 
         ' Any flag value other than "0" turns the option on.
-        filtered = Run_Function.ImageMedianFilter(Math1(img0).K1, m, IsModfiy <> "0")
+        filtered = Run_Function.ImageMedianFilter(Math1(img0).K1, m, IsModify <> "0")
 
         img0 = MathIndex(Names(0))
         Math1(img0).K1 = filtered

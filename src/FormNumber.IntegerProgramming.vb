@@ -19,7 +19,7 @@ Partial Public Class FormNumber
         'LoopSum0算法最大循环次数=3000
 
         Dim v0(0) As Double, Vmin(0), Vmax(0) As Double
-        Dim s As String, condtions(0) As String, SF, SZ As String
+        Dim s As String, conditions(0) As String, SF, SZ As String
         Dim t, k, j, n, m As Integer, v As Double, nbird As Integer, LoopSum As Integer
         Dim MaxM(0) As Boolean
         Dim a1, a2 As Integer, a3 As Integer, c As Integer
@@ -343,25 +343,25 @@ Partial Public Class FormNumber
         ' penalised alike. ≥ becomes >, and a resulting ">>" is then collapsed.
         Condition = Condition.Replace(">=", ">").Replace("=>", ">").Replace("<=", "<").Replace("=<", "<")
         Condition = Condition.Replace("≥", ">").Replace(">>", ">").Replace("≤", "<").Replace("<<", "<")
-        condtions = Condition.Split(",")
-        n = condtions.Length - 1
+        conditions = Condition.Split(",")
+        n = conditions.Length - 1
         ' Each constraint becomes a penalty on z. "a>b" sets z=a-(b) and "a<b" sets z=b-(a), both
         ' adding z^2 only when z<0. "a=b" always adds z^2, and a bare expression is taken as
         ' expr>=0.
         For k = 0 To n
-            j = condtions(k).IndexOf(">")
+            j = conditions(k).IndexOf(">")
             If j = -1 Then
                 GoTo lb3
             Else
                 ' An operator at the very start or end would leave one side empty.
-                If j + 1 = condtions(k).Length Or j = 0 Then
+                If j + 1 = conditions(k).Length Or j = 0 Then
                     DispContant("第2个参数表达式有误")
                     Exit Sub
                 Else
                     ' Mid is 1-based: the first part takes the j characters before the operator at
                     ' zero-based j, the second takes everything after it.
-                    Var = Mid(condtions(k), 1, j)
-                    Condition = Mid(condtions(k), j + 2, condtions(k).Length - j - 1)
+                    Var = Mid(conditions(k), 1, j)
+                    Condition = Mid(conditions(k), j + 2, conditions(k).Length - j - 1)
                 End If
             End If
 lb2:
@@ -371,26 +371,26 @@ lb1:        Var = Run_Function.GetShortFunctionExpress(Var)
             GoTo lb4
 
 lb3:
-            j = condtions(k).IndexOf("<")
+            j = conditions(k).IndexOf("<")
             If j <> -1 Then
-                If j + 1 = condtions(k).Length Or j = 0 Then
+                If j + 1 = conditions(k).Length Or j = 0 Then
                     DispContant("第2个参数表达式有误")
                     Exit Sub
                 Else
-                    Condition = Mid(condtions(k), 1, j)
-                    Var = Mid(condtions(k), j + 2, condtions(k).Length - j - 1)
+                    Condition = Mid(conditions(k), 1, j)
+                    Var = Mid(conditions(k), j + 2, conditions(k).Length - j - 1)
                 End If
                 GoTo lb2
             Else
-                j = condtions(k).IndexOf("=")
+                j = conditions(k).IndexOf("=")
                 If j <> -1 Then
-                    Var = Mid(condtions(k), 1, j)
-                    Condition = Mid(condtions(k), j + 2, condtions(k).Length - j - 1)
+                    Var = Mid(conditions(k), 1, j)
+                    Condition = Mid(conditions(k), j + 2, conditions(k).Length - j - 1)
                     Var = "z=" & Var & "-(" & Condition & ")"
                     Var = Run_Function.GetShortFunctionExpress(Var)
                     SF = SF & Var & vbCrLf & "f0+=z^2" & vbCrLf
                 Else
-                    Var = "z=" & condtions(k)
+                    Var = "z=" & conditions(k)
                     GoTo lb1
                 End If
             End If
@@ -414,14 +414,14 @@ lb4:
         Else
             ' Result text is "a,b;point". The first part's second field is the optimum for
             ' Names(0) and its first field goes to Names(2); the second part is the best point.
-            condtions = SF.Split(";")
-            Vars0 = condtions(0).Split(",")
+            conditions = SF.Split(";")
+            Vars0 = conditions(0).Split(",")
             k = MathIndex(Names(0))
             Math1(k).m = 1
             Math1(k).K1(0, 0) = CDbl(Vars0(1))
             显示矩阵(Math1(k).K1, 1, k)
             If Names.Length > 1 Then
-                Vars0 = condtions(1).Split(",")
+                Vars0 = conditions(1).Split(",")
                 n = v0.Length - 1
                 '-------------------------------------------------------------
                 k = MathIndex(Names(1))
@@ -444,7 +444,7 @@ lb4:
                 Next
                 显示矩阵(Math1(k).K1, 1, k)
                 If Names.Length > 2 Then
-                    Vars0 = condtions(0).Split(",")
+                    Vars0 = conditions(0).Split(",")
                     k = MathIndex(Names(2))
                     Math1(k).m = 1
                     Math1(k).K1(0, 0) = CDbl(Vars0(0))
@@ -458,7 +458,7 @@ lb4:
     ''' Keeps the rows of matrix a whose column ColN (1-based) compares to values under the given
     ''' operator, and stores them in Names(0).
     ''' </summary>
-    Private Sub FindInCol(ByVal a As String, ByVal ColN As String, ByVal condtiont As String, ByVal values As String)
+    Private Sub FindInCol(ByVal a As String, ByVal ColN As String, ByVal condition As String, ByVal values As String)
         '例如:x=FindInCol(Z,2,=,2)
         '将矩阵第2列的值=2筛选出来
         'x=FindInCol(Z,2,>=,2)
@@ -489,19 +489,19 @@ lb4:
                 Exit Sub
             End Try
             '---------------------------------------
-            k = GetSymIndex(condtiont)
+            k = GetSymIndex(condition)
             If k <> -1 Then
-                condtiont = SymsMath(1, k)
+                condition = SymsMath(1, k)
             End If
-            If condtiont = "=" Then
+            If condition = "=" Then
                 tp1 = 0   '=
-            ElseIf condtiont = ">" Then
+            ElseIf condition = ">" Then
                 tp1 = 1   '>
-            ElseIf condtiont = ">=" Or condtiont = "=>" Or condtiont = ">>" Or condtiont = "≥" Then
+            ElseIf condition = ">=" Or condition = "=>" Or condition = ">>" Or condition = "≥" Then
                 tp1 = 2   '>=
-            ElseIf condtiont = "<" Then
+            ElseIf condition = "<" Then
                 tp1 = -1   '<
-            ElseIf condtiont = "<=" Or condtiont = "=<" Or condtiont = "<<" Or condtiont = "≤" Then
+            ElseIf condition = "<=" Or condition = "=<" Or condition = "<<" Or condition = "≤" Then
                 tp1 = -2   '<=
             Else
                 DispContant("第3个参数有误")

@@ -350,15 +350,15 @@ Partial Public Class FormNumber
             ProgramInfo = My.Computer.FileSystem.ReadAllText(ProgramInfo, System.Text.Encoding.Default)
             ' Sections are delimited by 【 and 】. A missing section yields "".
             Reg = New Regex("(?i)(?<=Plurl_Key_Pop=【)[^】]+")
-            Me.FunctionPlurlName = Reg.Match(ProgramInfo).Value.Replace(vbCrLf, "")
+            Me.FunctionPluralName = Reg.Match(ProgramInfo).Value.Replace(vbCrLf, "")
             Reg = New Regex("(?i)(?<=Matrix_Key_Pop=【)[^】]+")
-            Me.FunctinoNameVar = Reg.Match(ProgramInfo).Value.Replace(vbCrLf, "")
+            Me.FunctionNameVar = Reg.Match(ProgramInfo).Value.Replace(vbCrLf, "")
             Reg = New Regex("(?i)(?<=RunCode=【)[^】]+")
             ' RunCodeFunction is wrapped in CRLF even when the section is empty.
             Me.RunCodeFunction = vbCrLf & Reg.Match(ProgramInfo).Value & vbCrLf
         End If
-        ' FunctinoNameVar stays Nothing only when KeyWord.sk is absent.
-        If Me.FunctinoNameVar Is Nothing Then Me.FunctinoNameVar = ""
+        ' FunctionNameVar stays Nothing only when KeyWord.sk is absent.
+        If Me.FunctionNameVar Is Nothing Then Me.FunctionNameVar = ""
         Me.SetApplicationBackColor(Me.MatrixBack)
     End Sub
 

@@ -9,7 +9,7 @@ Partial Public Class FormNumber
 	''' [1,2;3,4;5,6]. Extra source elements are dropped and missing ones stay 0. Returns the new
 	''' row count, or 0 when either size is below 1.
 	''' </summary>
-	Private Function Bulid(ByVal A(,) As Double, ByVal m1 As Integer, ByVal newm As Integer, ByVal newn As Integer, ByRef Ret(,) As Double) As Integer
+	Private Function Build(ByVal A(,) As Double, ByVal m1 As Integer, ByVal newm As Integer, ByVal newn As Integer, ByRef Ret(,) As Double) As Integer
 		'目的：将矩阵转置，然后再拉伸成给定的大小
 		'传入参数：newm:新的行数()，newn:新的列数()
 		'返回参数：Ret:生成的拉伸矩阵变量

@@ -865,10 +865,10 @@ s1:
                         re(0, 0) = Run_Function.Math_MulSum(A, Math1(l).m, CInt(ch))
                         If re(0, 0) = 0 Then DispContant("第二个参数设置有误") : Exit Sub
                         m = 1
-                    ElseIf c = "bulid" Then
+                    ElseIf c = "Build" Then
                         ' The two-argument form passes the same number for both size arguments;
                         ' the three-argument form passes two.
-                        m = Bulid(A, Math1(l).m, ch, ch, re)
+                        m = Build(A, Math1(l).m, ch, ch, re)
                         If m = 0 Then DispContant("使用bulid构建矩阵时,矩阵维数必须大于0") : Exit Sub
                     ElseIf c = "eigs" Then
                         m = Math1(l).m
@@ -1066,8 +1066,8 @@ s1:
                                 If m = 0 Then DispContant("设置的维数不正确") : Exit Sub
                             ElseIf c = "eig" Then
                                 If Run_Function.Math_Matrix_EigenValue(A, Math1(ba(0)).m, CInt(bb(1)), CInt(bb(2)), re, False) = False Then DispContant("计算失败") : Exit Sub
-                            ElseIf c = "bulid" Then
-                                m = Bulid(A, Math1(ba(0)).m, CInt(bb(1)), CInt(bb(2)), re)
+                            ElseIf c = "Build" Then
+                                m = Build(A, Math1(ba(0)).m, CInt(bb(1)), CInt(bb(2)), re)
                                 If m = 0 Then DispContant("使用bulid构建矩阵时,其维数不能小于1.") : Exit Sub
                             ElseIf c = "get" Then
                                 m = GetMatrix(A, Math1(ba(0)).m, CInt(bb(1)), CInt(bb(2)), re)

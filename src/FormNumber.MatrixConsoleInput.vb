@@ -62,7 +62,7 @@ Partial Public Class FormNumber
             End If
         ElseIf e.KeyCode = Keys.V And e.Modifiers = Keys.Control Then 'ctrl+v 粘贴 2013年5月20日 添加
             ' The key is suppressed so the box's own paste does not insert the text a second time.
-            Paste_Rixh(RichTextBox_math1, Clipboard.GetText, True)
+            Paste_Rich(RichTextBox_math1, Clipboard.GetText, True)
             e.SuppressKeyPress = True
         ElseIf e.KeyValue = Keys.Down Or e.KeyValue = Keys.Up Then
             If ListBox1.Visible = True Then

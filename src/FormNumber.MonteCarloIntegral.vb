@@ -335,20 +335,20 @@ error2:
         Dim ww1() As Double
         Dim ww2() As Double
         Dim r As Random
-        Dim sedn As Integer
+        Dim SeedValue As Integer
         ' An empty or unparsable seed uses the tick count, so results then differ between calls.
         If sed = "" Then
-            sedn = Environment.TickCount
+            SeedValue = Environment.TickCount
             GoTo mdsd
         End If
         sed = GetSymMatrix(sed)
         Try
-            sedn = sed
+            SeedValue = sed
         Catch
-            sedn = Environment.TickCount
+            SeedValue = Environment.TickCount
         End Try
 mdsd:
-        r = New Random(sedn)
+        r = New Random(SeedValue)
 
         n0 = GetSymMatrix(n0)
         a0 = GetSymMatrix(a0)

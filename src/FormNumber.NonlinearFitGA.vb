@@ -835,13 +835,13 @@ Partial Public Class FormNumber
     ''' Evaluates the Mittag-Leffler function element by element over a matrix, or over a single
     ''' value when z0 is not a matrix variable.
     ''' </summary>
-    Private Sub MittagLeffler(ByVal z0 As String, ByVal Alpha0 As String, ByVal Beat0 As String, ByVal n0 As String, ByVal name_ As String)
+    Private Sub MittagLeffler(ByVal z0 As String, ByVal Alpha0 As String, ByVal Beta0 As String, ByVal n0 As String, ByVal name_ As String)
         Dim i, j, k As Integer
         Dim myM, myN As Integer
 
         Dim Complex1 As Plural
         Dim Alpha As Double
-        Dim Beat As Double
+        Dim BetaValue As Double
         Dim z1 As Double(,)
 
         ReDim z1(0, 0)
@@ -874,9 +874,9 @@ Partial Public Class FormNumber
             Exit Sub
         End Try
         Try
-            Beat = GetSymMatrix(Beat0)
+            BetaValue = GetSymMatrix(Beta0)
         Catch
-            DispContant("无法识别的数据:" & Beat0)
+            DispContant("无法识别的数据:" & Beta0)
             Exit Sub
         End Try
         Try
@@ -896,7 +896,7 @@ Partial Public Class FormNumber
                 ' result. Only the real part of each result is kept.
                 Complex1.Real = z1(j, k)
                 Complex1.Imag = 0.0#
-                Complex1 = Run_Function.MittagLeffler(Alpha, Beat, Complex1, i)
+                Complex1 = Run_Function.MittagLeffler(Alpha, BetaValue, Complex1, i)
                 z1(j, k) = Complex1.Real
             Next
         Next

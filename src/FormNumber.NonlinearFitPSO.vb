@@ -7,7 +7,7 @@ Imports System.IO
 Imports System.Math
 Partial Public Class FormNumber
     Inherits System.Windows.Forms.Form
-    Private Sub nlinFitPSO3(ByVal f As String, ByVal a_Name As String, ByVal x_Name As String, ByVal y_Data As String, ByVal x_Data As String, ByVal a0 As String, ByVal NBird As String, ByVal LoopSum As String, ByVal ErrorAbs As String, ByVal c1 As String, ByVal c2 As String, ByVal weight As String, ByVal Accelerate_A As String, ByVal MaxSpeed As String, ByVal MinSpeed As String, ByVal MaxA As String, ByVal MinA As String, ByRef Tyep_ As Short, ByRef Name_ As String)
+    Private Sub nlinFitPSO3(ByVal f As String, ByVal a_Name As String, ByVal x_Name As String, ByVal y_Data As String, ByVal x_Data As String, ByVal a0 As String, ByVal NBird As String, ByVal LoopSum As String, ByVal ErrorAbs As String, ByVal c1 As String, ByVal c2 As String, ByVal weight As String, ByVal Accelerate_A As String, ByVal MaxSpeed As String, ByVal MinSpeed As String, ByVal MaxA As String, ByVal MinA As String, ByRef Type_ As Short, ByRef Name_ As String)
         Dim c, d, e As Double
         Dim random_test As Random
         Dim Speed_max() As Double
@@ -440,7 +440,7 @@ Partial Public Class FormNumber
             End If
         Next
         DataText = DataText & A(c_).ToString & vbCrLf
-        If Tyep_ = 0 Then
+        If Type_ = 0 Then
             For n = 0 To Nl
                 DataText = DataText & Speed_max(n).ToString & ","
                 K = K + 1
@@ -484,15 +484,15 @@ Partial Public Class FormNumber
         DataText = DataText & A_min(c_).ToString
         IO.File.AppendAllText(TempFilePath, DataText, Encoding.UTF8)
 
-        ' Tyep_ selects the template: 0 uses nlinFitPSO3.sym, which also receives speed limits. 1
+        ' Type_ selects the template: 0 uses nlinFitPSO3.sym, which also receives speed limits. 1
         ' and 2 use nlinFit2.sym and nlinFit4.sym, which receive neither speeds nor swarm
         ' coefficients.
         DataText = ApplicationDirectoryName
-        If Tyep_ = 0 Then
+        If Type_ = 0 Then
             DataText = DataText & "nlinFitPSO3.sym"
-        ElseIf Tyep_ = 1 Then
+        ElseIf Type_ = 1 Then
             DataText = DataText & "nlinFit2.sym"
-        ElseIf Tyep_ = 2 Then
+        ElseIf Type_ = 2 Then
             DataText = DataText & "nlinFit4.sym"
         End If
         If My.Computer.FileSystem.FileExists(DataText) = False Then
@@ -504,7 +504,7 @@ Partial Public Class FormNumber
         ' The template is read with the system default encoding, while the data file is written as
         ' UTF-8.
         code = My.Computer.FileSystem.ReadAllText(DataText, System.Text.Encoding.Default)
-        If Tyep_ = 0 Then
+        If Type_ = 0 Then
             code = code.Replace("@C1", c.ToString).Replace("@C2", d.ToString).Replace(
 "@A", weightv.ToString)
             code = code.Replace("@W", A_1.ToString).Replace("@LoopSum", NbarCn.ToString).Replace(
@@ -514,7 +514,7 @@ Partial Public Class FormNumber
             ' are left alone.
             code = code.Replace("@PN", K_NbarSum.ToString).Replace(
             "@FilePath", TempFilePath).Replace("@F", f)
-        ElseIf Tyep_ = 1 Or Tyep_ = 2 Then
+        ElseIf Type_ = 1 Or Type_ = 2 Then
             code = code.Replace("@LS", NbarCn.ToString).Replace("@EA", e.ToString)
             code = code.Replace("@BN", K_NbarSum.ToString).Replace("@PH", TempFilePath).Replace("@F", f)
         End If

@@ -5,7 +5,7 @@ Partial Public Class FormNumber
 
     '定义矩阵
     '符号初始化
-    Private Sub nlinSolvePSO3(ByVal f As String, ByVal x_Name As String, ByVal x0 As String, ByVal NBird As String, ByVal LoopSum As String, ByVal ErrorAbs As String, ByVal c1 As String, ByVal c2 As String, ByVal weight As String, ByVal Accelerate_A As String, ByVal MaxSpeed As String, ByVal MinSpeed As String, ByVal MaxA As String, ByVal MinA As String, ByRef Tyep_ As Short, ByRef Name_ As String)
+    Private Sub nlinSolvePSO3(ByVal f As String, ByVal x_Name As String, ByVal x0 As String, ByVal NBird As String, ByVal LoopSum As String, ByVal ErrorAbs As String, ByVal c1 As String, ByVal c2 As String, ByVal weight As String, ByVal Accelerate_A As String, ByVal MaxSpeed As String, ByVal MinSpeed As String, ByVal MaxA As String, ByVal MinA As String, ByRef Type_ As Short, ByRef Name_ As String)
         Dim LoopSum_ As Integer, bird_ As Integer
         Dim MaxSpeed_, c1_, c2_, ErrorAbs_ As Double
         Dim A0() As Double  '初始值 
@@ -314,7 +314,7 @@ Partial Public Class FormNumber
             temp = 1
         End Try
         Dim temp_stra2 As String = ""
-        ' File layout: one comma-separated line each for start values, then (Tyep_ 0 only) max
+        ' File layout: one comma-separated line each for start values, then (Type_ 0 only) max
         ' speeds and min speeds, then upper bounds and lower bounds. The last line has no trailing
         ' newline.
         Dim TempFilex As String = Run_Function.GetTempFilePath
@@ -335,7 +335,7 @@ Partial Public Class FormNumber
         ' Only the first len1 values of each row get a trailing comma. The last value is added
         ' after the loop with the line end.
         i1 = len1 - 1
-        If Tyep_ = 0 Then '多了上下限
+        If Type_ = 0 Then '多了上下限
             For k1 = 0 To i1
                 temp_stra2 = temp_stra2 + vmax1(k1).ToString + ","
                 shai += 1
@@ -382,16 +382,16 @@ Partial Public Class FormNumber
 
         '-------------------------------------------------------------------------
         temp_stra2 = ApplicationDirectoryName
-        ' Any other Tyep_ leaves a directory path, which fails the existence check below.
-        If Tyep_ = 0 Then
+        ' Any other Type_ leaves a directory path, which fails the existence check below.
+        If Type_ = 0 Then
             temp_stra2 += "nlinSolvePSO3.sym"
-        ElseIf Tyep_ = 1 Then
+        ElseIf Type_ = 1 Then
             temp_stra2 += "nlinSolve.sym"
-        ElseIf Tyep_ = 2 Then
+        ElseIf Type_ = 2 Then
             temp_stra2 += "nlinSolveMinGA.sym"
-        ElseIf Tyep_ = 3 Then
+        ElseIf Type_ = 3 Then
             temp_stra2 += "nlinSolveMinPSO.sym"
-        ElseIf Tyep_ = 4 Then
+        ElseIf Type_ = 4 Then
             temp_stra2 += "nlinSolve2.sym"
         End If
 
@@ -417,7 +417,7 @@ Partial Public Class FormNumber
         name_1 = temp1
         len1 = name_1.Length - 1
         ' For a system of equations, f returns the sum of squared residuals, so a root gives 0.
-        If Tyep_ = 0 Then
+        If Type_ = 0 Then
             f = "f(x)"
             x_Name = "Public Function f(ByRef x() As Double)As Double"
             x_Name += vbNewLine + "Dim j As Integer"
@@ -439,9 +439,9 @@ Partial Public Class FormNumber
         Else
             ' Minimisation types use only the first expression as the cost. Equation-system types
             ' use the sum of squares of all expressions.
-            If Tyep_ = 2 Or Tyep_ = 3 Then
+            If Type_ = 2 Or Type_ = 3 Then
                 f = "ret=" + Run_Function.GetShortFunctionExpress(name_1(0)) + vbNewLine
-            ElseIf Tyep_ = 1 Or Tyep_ = 4 Then
+            ElseIf Type_ = 1 Or Type_ = 4 Then
                 f = ""
                 For k1 = 0 To len1
                     f = f + "temp=" + Run_Function.GetShortFunctionExpress(name_1(k1))

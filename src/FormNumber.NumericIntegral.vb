@@ -450,7 +450,7 @@ call4:
         Me.DispContant(name_ + " = """ + tempfun + """")
     End Sub
 
-    Public Sub RunProgromCode(ByVal a As String, ByRef e As Object)
+    Public Sub RunProgramCode(ByVal a As String, ByRef e As Object)
         Dim index, I As Integer
         Dim tempfun, TempHistory As String
         TempHistory = History
@@ -508,7 +508,7 @@ call4:
         Button_Max.BackColor = BackColor
 
         Try
-            RunProgromCode_Call(a, e)
+            RunProgramCode_Call(a, e)
         Catch ex As Exception
             Me.DispContant("代码有误:" + ex.Message)
         End Try
@@ -523,7 +523,7 @@ call4:
             Button_topan.BackColor = BackColor
             Button_Close.BackColor = BackColor
         End If
-        ' RunProgromCode_Call relies on these fields, so it works only while a RunProgromCode run
+        ' RunProgramCode_Call relies on these fields, so it works only while a RunProgramCode run
         ' is in progress.
         Reg_IfLoop = Nothing
         Reg_Judge = Nothing
@@ -532,14 +532,14 @@ call4:
         History = TempHistory
     End Sub
 
-    Private Sub RunProgromCode_Call(ByVal f As String, ByRef e As Object)
+    Private Sub RunProgramCode_Call(ByVal f As String, ByRef e As Object)
         Dim A_ As String
         Dim tempfun, vh As String
         Dim i, x, indexBrace As Integer
         Dim vicq As Boolean
         Dim arry(0) As String
 
-        tempfun = Reg_IfLoop.Replace(f, AddressOf RunProgromCode_Call_2)
+        tempfun = Reg_IfLoop.Replace(f, AddressOf RunProgramCode_Call_2)
         tempfun = tempfun.Replace("$$", "$")
         ' Collapsing "$$" and trimming an outer "$" keep Split from making empty pieces between
         ' adjacent blocks and at the ends.
@@ -577,12 +577,12 @@ call4:
 retest:
             ' Only the result "1" counts as true. A loop re-tests after each pass, with no
             ' iteration limit.
-            If RunProgromCode_Call_3(vh) <> "1" Then
+            If RunProgramCode_Call_3(vh) <> "1" Then
             ElseIf vicq Then
-                RunProgromCode_Call(A_, e)
+                RunProgramCode_Call(A_, e)
                 GoTo retest
             Else
-                RunProgromCode_Call(A_, e)
+                RunProgramCode_Call(A_, e)
             End If
         Next
     End Sub

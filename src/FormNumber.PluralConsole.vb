@@ -368,7 +368,7 @@ Partial Public Class FormNumber
             Next
         ElseIf e.KeyCode = Keys.V And e.Modifiers = Keys.Control Then
             '输入的是Ctrl+v
-            Paste_Rixh(RichTextBox_express, Clipboard.GetText, True)
+            Paste_Rich(RichTextBox_express, Clipboard.GetText, True)
             e.SuppressKeyPress = True
         ElseIf e.KeyValue = 40 Or e.KeyValue = 38 Then ' up down
             ' Up or down moves focus into ListBox2 when it is showing, selecting its last or first
@@ -460,7 +460,7 @@ Partial Public Class FormNumber
             name = "ans" '将结果给Ans
             ' A bare function name, matched between "|" delimiters, opens help instead of being
             ' evaluated.
-            If FunctionPlurlName.ToLower.IndexOf("|" & str & "|") <> -1 Then
+            If FunctionPluralName.ToLower.IndexOf("|" & str & "|") <> -1 Then
                 OpenHelp(str)
                 Exit Sub
             End If
@@ -472,7 +472,7 @@ Partial Public Class FormNumber
                 RichTextBox_express.AppendText(vbCrLf & "禁用的变量名称:" & name & ",因为此名称是特殊的常量.")
                 GoTo SetSelection
             End If
-            If FunctionPlurlName.ToLower.IndexOf("|" & name & "|") <> -1 Then
+            If FunctionPluralName.ToLower.IndexOf("|" & name & "|") <> -1 Then
                 RichTextBox_express.AppendText(vbCrLf & "禁用的变量名称:" & name & ",因为此名称是程序内置的函数名.")
                 GoTo SetSelection
             End If
@@ -658,10 +658,10 @@ SetSelection:
     End Function
 
     Private Sub 粘贴ToolStripMenuItem12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 粘贴ToolStripMenuItem12.Click
-        Paste_Rixh(RichTextBox_express, Clipboard.GetText, True)
+        Paste_Rich(RichTextBox_express, Clipboard.GetText, True)
     End Sub
 
-    Private Sub Paste_Rixh(ByRef RichObj As RichTextBox, ByVal s As String, ByRef IsUp As Boolean)
+    Private Sub Paste_Rich(ByRef RichObj As RichTextBox, ByVal s As String, ByRef IsUp As Boolean)
         ' With highlighting on and a paste of at most 10000 characters, the paste is done in the
         ' hidden RichTextBox_HighlightFunction. Only the lines from the old selection start to the
         ' new caret are recoloured there, and then the Rtf is copied back.

@@ -13,7 +13,7 @@ Partial Public Class FormNumber
     End Sub
 
 #Region "非线性方程组的简单求解和优化求解"
-    Private Sub RosenbrockLmit(f1 As String, x1 As String, x01 As String, a1 As String, b1 As String, erro1 As String, loop1 As String, name_ As String)
+    Private Sub RosenbrockLimit(f1 As String, x1 As String, x01 As String, a1 As String, b1 As String, erro1 As String, loop1 As String, name_ As String)
         Dim i, WuSuo As Integer
 
         i = GetSymIndex(x1)

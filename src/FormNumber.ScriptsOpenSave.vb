@@ -381,7 +381,7 @@ Partial Public Class FormNumber
         Dim openFileDialog1 As New OpenFileDialog
         openFileDialog1.Filter = "*.txt|*.txt|*.*|*.*"
         If openFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
-            RunProgromCode(openFileDialog1.FileName, Nothing)
+            RunProgramCode(openFileDialog1.FileName, Nothing)
         End If
     End Sub
     Private Sub ToolStripMenuItem4_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripMenuItem4.Click
@@ -521,7 +521,7 @@ Partial Public Class FormNumber
         End If
         Return "<F=" & colorc & """>" & temp.Value & "</FONT>"
     End Function
-    Public Function GetFontSizze(ByRef i As Integer) As Single
+    Public Function GetFontSize(ByRef i As Integer) As Single
         ' Indexes 0 to 11 map to fixed point sizes. Any other value gives 42.
         If i = 0 Then Return 7.5
         If i = 1 Then Return 9

@@ -803,7 +803,7 @@ Partial Public Class FormNumber
     End Sub
 
     Private Sub 粘贴ToolStripMenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 粘贴ToolStripMenuItem10.Click
-        Paste_Rixh(RichTextBox_math1, Clipboard.GetText, True)
+        Paste_Rich(RichTextBox_math1, Clipboard.GetText, True)
     End Sub
 
     Private Sub 复制ToolStripMenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 复制ToolStripMenuItem10.Click

@@ -141,7 +141,7 @@ Partial Public Class FormNumber
         Dim str1 As String = ApplicationDirectoryName & "DefineFunction\"
         Dim j As Integer
         Dim IpPath As String = str1 & "Matrix\"
-        Dim S As String = FunctinoNameVar
+        Dim S As String = FunctionNameVar
         If My.Computer.FileSystem.DirectoryExists(IpPath) Then
             For Each S2 As String In My.Computer.FileSystem.GetFiles(IpPath)
                 j = InStrRev(S2, Chr(92))
@@ -610,12 +610,12 @@ Partial Public Class FormNumber
         ' The replacement goes through a MatchEvaluator, so "$" in ReplaceText is copied as
         ' written and is not read as a group reference. Ans only carries the text to the callback
         ' and is restored afterwards.
-        texts = R.Replace(texts, AddressOf RegReplase_Call)
+        texts = R.Replace(texts, AddressOf RegReplace_Call)
         Ans = b
         Return texts
     End Function
 
-    Private Function RegReplase_Call(ByVal temp As Match) As String
+    Private Function RegReplace_Call(ByVal temp As Match) As String
         Return Ans
     End Function
 

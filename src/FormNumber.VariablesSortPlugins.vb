@@ -603,10 +603,10 @@ Partial Public Class FormNumber
         Dim Obj As New FormHelp
         Dim str As String
         str = StrConvSK(RichTextBox_express.SelectedText.ToLower.Replace(" ", ""))
-        ' And does not short-circuit, so FunctionPlurlName must be set even when nothing is
+        ' And does not short-circuit, so FunctionPluralName must be set even when nothing is
         ' selected. The name must appear between "|" delimiters in that list. The topic path uses
         ' the selected text with spaces removed but not lowercased.
-        If (str = "") = False And FunctionPlurlName.ToLower.IndexOf("|" + str + "|") <> -1 Then
+        If (str = "") = False And FunctionPluralName.ToLower.IndexOf("|" + str + "|") <> -1 Then
             str = "算式解析\" + RichTextBox_express.SelectedText.Replace(" ", "")
         Else
             str = "备用文件\更新历史"

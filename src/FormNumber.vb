@@ -147,8 +147,8 @@ Partial Public Class FormNumber
     Private PopLength As Integer
     Private PopStart As Integer
     Private PopIsTrue As Boolean = False
-    Private FunctionPlurlName As String = "|Sin|"
-    Private FunctinoNameVar As String = "|Sin|"
+    Private FunctionPluralName As String = "|Sin|"
+    Private FunctionNameVar As String = "|Sin|"
     'Integral
     Public Reg_Integral_0 As New Regex("integral*\((?>[^\(\)]+|\((?<Open>)|\)(?<-Open>))*(?(Open)(?!))\)")
     ''' <summary>

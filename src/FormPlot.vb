@@ -137,13 +137,13 @@ Public Class FormPlot
             ReDim Me.PointBrush(L) : ReDim PointType(L)
             ReDim Me.ShowLine(L) : ReDim Me.FillColor(L)
         End If
-        Dim Rondom As New Random
+        Dim RandomGen As New Random
 
         Dim Myitem, Mysubitem As ToolStripMenuItem
         For L = 0 To Me.pens.Length - 1
             If Me.pens(L) Is Nothing Then
                 ' Random.Next excludes its upper bound, so each channel is 0 to 254.
-                m = Rondom.Next(0, 255) : k = Rondom.Next(0, 255) : F = Rondom.Next(0, 255)
+                m = RandomGen.Next(0, 255) : k = RandomGen.Next(0, 255) : F = RandomGen.Next(0, 255)
                 Me.pens(L) = New Pen(Color.FromArgb(m, k, F))
                 Me.pens(L).Width = 2
                 Me.pensFill(L) = Drawing.Pens.Black

@@ -728,19 +728,19 @@ L1:
         R_pos = ListView_data.SelectedIndices(0)
 
         ' The target index must stay within the list.
-        If R_pos + MoveInteral < 0 Or R_pos + MoveInteral > List_max Then
+        If R_pos + MoveStep < 0 Or R_pos + MoveStep > List_max Then
             MessageBox.Show("移动距离超出范围")
             Exit Sub
         End If
 
         Item_ = ListView_data.Items(R_pos)
-        R_pos += MoveInteral
+        R_pos += MoveStep
         Item_.Remove()
         ListView_data.Items.Insert(R_pos, Item_)
         Item_.Selected = True
 
         ' Rewrites the number column from the first moved row to the end.
-        For R_pos = Math.Min(R_pos, R_pos - MoveInteral) To List_max
+        For R_pos = Math.Min(R_pos, R_pos - MoveStep) To List_max
             ListView_data.Items(R_pos).SubItems(0).Text = R_pos.ToString
         Next
     End Sub

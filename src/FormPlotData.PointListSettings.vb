@@ -58,7 +58,7 @@ Partial Public Class FormPlotData
     Private Sub 设置ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles 设置ToolStripMenuItem.Click
         ' Negative moves up and positive moves down. Zero is rejected below because it would not
         ' move anything.
-        Dim Str As String = InputBox("移动间隔,上移为负,下移为正", "间隔", MoveInteral.ToString).Replace(" ", "")
+        Dim Str As String = InputBox("移动间隔,上移为负,下移为正", "间隔", MoveStep.ToString).Replace(" ", "")
 
         If Str = "" Then Return
 
@@ -73,7 +73,7 @@ Partial Public Class FormPlotData
             MessageBox.Show("间隔不能为0")
             Return
         Else
-            MoveInteral = value
+            MoveStep = value
         End If
 
 

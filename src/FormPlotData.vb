@@ -29,7 +29,7 @@ Partial Public Class FormPlotData
     ''' it for every later use.
     ''' </summary>
     Dim PenDraw As New System.Drawing.Pen(Brushes.DarkRed, 2)
-    Dim MoveInteral As Integer = -1
+    Dim MoveStep As Integer = -1
     ''' <summary>
     ''' Fields without an initializer start at zero. That covers these coordinates, the interval
     ''' values and the colour weights until they are explicitly set.

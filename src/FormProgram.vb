@@ -1038,7 +1038,7 @@ MyNext:
         If FormNumber.Button_Matrix.Enabled Then
             FormNumber.Button_Matrix_Click(Nothing, Nothing)
         End If
-        FormNumber.RunProgromCode(RichTextBox_Code.Text, Nothing)
+        FormNumber.RunProgramCode(RichTextBox_Code.Text, Nothing)
     End Sub
 
     Private Sub ToolStripMenuItem4_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem4.Click

@@ -321,7 +321,7 @@ over:
                 If Me.ComboBox_FontSize.SelectedItem Is Nothing Then
                     size = FormNumber.RichTextBox_math1.Font.Size
                 Else
-                    size = FormNumber.GetFontSizze(Me.ComboBox_FontSize.SelectedIndex)
+                    size = FormNumber.GetFontSize(Me.ComboBox_FontSize.SelectedIndex)
                 End If
                 f = FormNumber.FindFont(Me.ComboBox_Font.SelectedItem, size, Pral)
                 FormNumber.Label_Jiantou.Hide()
