@@ -82,7 +82,6 @@ Public Class FormHelp
     Private RegIndex As Integer
     Private RegSearchIndex As Integer
     Private Reg_Search As System.Text.RegularExpressions.Regex
-    Private SearchText As String
     Private IsSearch As Boolean = False
     Private H_x As Integer
     Private H_x0 As Integer
@@ -978,7 +977,6 @@ TempNew:        If PageCurrentIndex <> -1 Then
         Dim Num As Integer = ListView_Search.Items.Count - 1
         Dim SearchNum As Integer = -1 '载入按钮的数量
         ListView_Search.Items.Clear()
-        SearchText = s
         If CheckBox_Reg.Checked = False Then
             ' The text is a regular expression. Unless case-sensitive is checked, it gets an (?i)
             ' prefix.
@@ -1013,7 +1011,6 @@ TempNew:        If PageCurrentIndex <> -1 Then
         Dim Num As Integer = ListView_Index.Items.Count - 1
         Dim SearchNum As Integer = -1 '载入按钮的数量
         ListView_Search.Items.Clear()
-        SearchText = s
         If CheckBox_Reg.Checked = False Then
             s = "(?i)" & s
         End If

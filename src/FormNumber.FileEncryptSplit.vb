@@ -229,7 +229,7 @@ Partial Public Class FormNumber
         Dim Math2() As Matrix
         Dim index, i2 As Integer
         Dim Interval, a1, a2 As Double
-        Dim dimension1_index, Dimension2_index, super_dime1, super_dimen2 As Integer
+        Dim dimension1_index, Dimension2_index, super_dimen2 As Integer
         Dim MinValue, MaxValue As Double
         Dim m1 As Matrix
         Dim FormPlot1 As FormFPlot

@@ -499,8 +499,6 @@ L7:
             ' TopMost setting.
             If FormSet.WindowState = FormWindowState.Minimized Then FormSet.WindowState = FormWindowState.Normal
         End If
-        Dim ee As Font
-        ee = RichTextBox_math1.Font
         FormSet.Show()
     End Sub
     '程序开发专用

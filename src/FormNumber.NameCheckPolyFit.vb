@@ -60,7 +60,6 @@ Partial Public Class FormNumber
 
     Private Sub PolyFit_Call(ByVal x As String, ByVal y As String, ByVal n As String, ByVal erro As String, ByVal name_ As String)
         Dim m As Integer, i As Integer, J As Integer, k As Integer
-        Dim Erroi As Integer
         i = GetMathIndex(x)
         If i = -1 Then
             DispContant("无法识别的矩阵变量:" & x)
@@ -74,7 +73,6 @@ Partial Public Class FormNumber
         n = GetSymMatrix(n)
         Try
             k = CInt(n)
-            Erroi = Erroi
         Catch ex As Exception
             DispContant("参数填写有误")
             Exit Sub
