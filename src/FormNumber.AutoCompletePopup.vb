@@ -387,7 +387,7 @@ jiemian:
 		For i = 0 To m
 			For j = 0 To n
 				k = arry(i, j)
-				l = CDbl(CLng(k))
+				l = CLng(k)
 				n1 = 0R
 				Do While k > 2R
 					k -= 1

@@ -166,7 +166,7 @@ Partial Public Class FormNumber
         obj = StrConvSK(obj)
         Cs = obj.Split(":")
 
-        Dim a As Integer, s As String
+        Dim a As Integer
 
         If Cs.Length = 3 Then
             Try
@@ -187,8 +187,7 @@ Partial Public Class FormNumber
 
                 IsOk = True
                 ' The result is not zero-padded, e.g. 7, 5, 9 gives "7:5:9".
-                s = Hour0.ToString & ":" & Minute0.ToString & ":" & Second0.ToString
-                Return s
+                Return Hour0.ToString & ":" & Minute0.ToString & ":" & Second0.ToString
             Catch ex As Exception
 
             End Try

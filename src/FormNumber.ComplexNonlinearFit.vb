@@ -62,8 +62,6 @@ Partial Public Class FormNumber
             var(2) = SymsMath(1, j)
         End If
         Vba = var(2)
-        delimStr = ","
-        delimiter = delimStr.ToCharArray()
         stringbuf1 = Vba.Split(delimiter) '使用分隔符类
         ' Parameters become #(k) and variables &(j,k) first, and only afterwards a and x, so a
         ' later name such as a or x cannot match text already substituted. Example: names "a,b"

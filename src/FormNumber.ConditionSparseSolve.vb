@@ -564,8 +564,7 @@ f222:                   If lIf And Not IfJudge Then
         Return Math2
     End Function
             Private Function Reg_Judge_Call(ByVal temp As Match) As String '替换函数,不能有ByRef变量参数
-        Dim f As String = Mid(temp.Value, 2, temp.Length - 2)
-        Return RunProgramCode_Call_3(f)
+        Return RunProgramCode_Call_3(Mid(temp.Value, 2, temp.Length - 2))
     End Function
     Private Function RunProgramCode_Call_2(ByVal temp As Match) As String '替代函数,不能有ByRef变量参数
         ' Wraps the matched text in "$" on both sides.

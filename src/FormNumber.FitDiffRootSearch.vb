@@ -7,7 +7,6 @@ Partial Public Class FormNumber
     ''' member may start.
     ''' </summary>
     Private Function RunCode_Call(ByVal code As String) As String
-        Dim ret As String
 
         Dim QReg As New System.Text.RegularExpressions.Regex("(?i)\bmin\(")
         If QReg.IsMatch(code) Then
@@ -40,9 +39,7 @@ Partial Public Class FormNumber
             End If
         End If
 
-        ret = code
-
-        Return ret
+        Return code
     End Function
     ''' <summary>
     ''' Loads the digit text from Calculator\&lt;Filename&gt;.s beside the executable into symbol
@@ -422,7 +419,6 @@ Partial Public Class FormNumber
     ''' least x's shape.
     ''' </summary>
     Private Function Cov(ByVal x(,) As Double, ByVal y(,) As Double, ByVal m As Integer) As Double
-        Dim ret As Double
 
         Dim r As Integer
         Dim k As Integer
@@ -463,9 +459,7 @@ Partial Public Class FormNumber
         Else
             m = x.Length
         End If
-        ret = sumx / m
-
-        Return ret
+        Return sumx / m
     End Function
     Private Sub Searchx(ByVal f As String, ByVal a As String, ByVal b As String, ByVal n As String, ByVal Er As String, ByVal x As String)
         Dim T As String
@@ -656,7 +650,6 @@ Partial Public Class FormNumber
     Private Function Diff_Call(ByVal f As String, ByVal x As String, ByVal x0 As String, _
                                ByVal h As String, ByVal Type_ As String) As String
         Dim n As Integer
-        Dim ret As String
         Dim T As String
         ' Renames the variable to x because the generated script declares only x; \b leaves longer
         ' names that contain it intact.
@@ -719,8 +712,7 @@ Partial Public Class FormNumber
         T &= vbNewLine & "Return f(0).ToString"
         T &= vbNewLine & "End Function"
 
-        ret = RunCode(T, False)
-        Return ret
+        Return RunCode(T, False)
     End Function
     ''' <summary>
     ''' Builds a Toeplitz matrix whose first column is x and first row is y, each flattened row by

@@ -31,8 +31,7 @@ Partial Public Class FormNumber
         End If
 
         '函数名称
-        Dim ls1 As String = x_Name
-        name_1 = ls1.Split(",")
+        name_1 = x_Name.Split(",")
         Dim k_ As Integer = name_1.Length - 1
         Dim s_Name(k_) As String
         For Py_ = 0 To k_

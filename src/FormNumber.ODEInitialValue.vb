@@ -114,7 +114,7 @@ Partial Public Class FormNumber
             Y1 = Math1(i).K1
             ' The column count comes from total length over rows: a 3×4 t matrix has 12 elements,
             ' so col1 = 12 \ 3 - 1 = 3.
-            col1 = Y1.Length \ CInt(row1 + 1) - 1
+            col1 = Y1.Length \ (row1 + 1) - 1
         End If
 
 
@@ -139,7 +139,7 @@ Partial Public Class FormNumber
             m = Math1(i).m
             ' Initial values are flattened row by row, so their count, not their shape, must match
             ' the number of variables.
-            k = Math1(i).K1.Length \ CInt(m) - 1
+            k = Math1(i).K1.Length \ m - 1
             m = m - 1
             j = Math1(i).K1.Length - 1
             ReDim Y2(j)
@@ -440,7 +440,7 @@ Partial Public Class FormNumber
                 If j <> -1 Then
                     ND1 = Math1(j)
                     h1 = ND1.m - 1
-                    k = ND1.K1.Length \ CInt(ND1.m) - 1
+                    k = ND1.K1.Length \ ND1.m - 1
                     ' A 2×2 matrix A is written as "A = [1,2" CRLF "3,4]". String variables are
                     ' quoted, and unknown items are copied verbatim.
                     s = s + ND1.Name & " = ["

@@ -12,8 +12,7 @@ Partial Public Class FormNumber
         '将一切数字类型的绘图转换到SymPlot函数中
         '一般绘图:komplexplot,plotpolar
         'typ_=show,fplot,vector,compass,komplexplot,feather,quiver,plotpolar,splot,surf
-        Dim str As String = fs
-        Dim strarr() As String = str.Split(",")
+        Dim strarr() As String = fs.Split(",")
         Dim n As Integer
         Dim i As Integer
         n = strarr.Length
@@ -103,8 +102,7 @@ Partial Public Class FormNumber
         '将一切数字类型的绘图转换到SymPlot函数中
         '一般绘图:komplexplot,plotpolar
         'typ_=show,fplot,vector,compass,komplexplot,feather,quiver,plotpolar,splot,surf
-        Dim str As String = fs
-        Dim strarr() As String = str.Split(",")
+        Dim strarr() As String = fs.Split(",")
         Dim i As Integer
         i = strarr.Length - 1
         Dim Identify(i) As Integer

@@ -323,10 +323,8 @@ DispRet:
             ' ends the call silently.
             If IsDispConstant Then
                 Dim f As New OpenFileDialog
-                Dim iResult As DialogResult
                 f.Filter = "*.txt|*.txt|*.*|*.*"
-                iResult = f.ShowDialog
-                If iResult = DialogResult.OK Then
+                If f.ShowDialog = DialogResult.OK Then
                     FilePath = f.FileName
                 Else
                     Exit Sub

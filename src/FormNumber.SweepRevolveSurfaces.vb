@@ -465,7 +465,7 @@ Partial Public Class FormNumber
         End If
         '第4个旋转角度参数有误
         Try
-            sita2 = CDbl(Rota)
+            sita2 = Rota
         Catch ex As Exception
             DispContant("第4个旋转角度参数有误")
             Exit Sub

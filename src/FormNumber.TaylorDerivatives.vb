@@ -43,7 +43,7 @@ LabName:    DispContant("非矩阵变量:" & pox)
         End If
         Math1(ix).GetK(mat)
         ' The y coordinates must match the x matrix in both value count and row count.
-        If mat.Length <> mat_.Length Or CInt(m + 1) <> Math1(ix).m Then
+        If mat.Length <> mat_.Length Or m + 1 <> Math1(ix).m Then
             DispContant("矩阵维数不对应:" & poy)
             Exit Sub
         End If

@@ -703,8 +703,6 @@ Partial Public Class FormNumber
     ''' least 3x3. The identity gives 3.
     ''' </summary>
     Private Function MechanicsI2(ByVal A(,) As Double) As Double
-        Dim a1 As Double
-        a1 = A(0, 0) * (A(2, 2) + A(1, 1)) - A(0, 2) * A(2, 0) - A(0, 1) * A(1, 0) - A(2, 1) * A(1, 2) + A(2, 2) * A(1, 1)
-        Return a1
+        Return A(0, 0) * (A(2, 2) + A(1, 1)) - A(0, 2) * A(2, 0) - A(0, 1) * A(1, 0) - A(2, 1) * A(1, 2) + A(2, 2) * A(1, 1)
     End Function
 End Class
