@@ -171,17 +171,17 @@ Partial Public Class FormNumber
         If Cs.Length = 3 Then
             Try
                 a = CInt(Cs(0))
-                If a < 0 Or a > 23 Then GoTo label
+                If a < 0 Or a > 23 Then GoTo Invalid
 
                 Hour0 = a
 
                 a = CInt(Cs(1))
-                If a < 0 Or a > 59 Then GoTo label
+                If a < 0 Or a > 59 Then GoTo Invalid
 
                 Minute0 = a
 
                 a = CInt(Cs(2))
-                If a < 0 Or a > 59 Then GoTo label
+                If a < 0 Or a > 59 Then GoTo Invalid
 
                 Second0 = a
 
@@ -194,7 +194,7 @@ Partial Public Class FormNumber
         End If
 
 ' Also reached on a conversion failure, so fields already assigned are cleared here.
-label:
+Invalid:
         Hour0 = 0 : Minute0 = 0 : Second0 = 0
         IsOk = False
         Return "0:0:0"

@@ -38,7 +38,7 @@ Partial Public Class FormNumber
                     GoTo StartWrite
                 Else
                     IsOK = 0
-                    GoTo foo
+                    GoTo StoreResult
                 End If
             End If
         End If
@@ -51,7 +51,7 @@ Partial Public Class FormNumber
                 My.Computer.FileSystem.WriteAllText(Temp, "", False) '文件不存在，创建文件
             Catch ex As Exception
                 IsOK = 0
-                GoTo foo
+                GoTo StoreResult
             End Try
         End If
         'j 是最后一个参数的索引，即最后一个要打印的数据是 var(j)
@@ -111,7 +111,7 @@ StartWrite:
             End If
         Next
         My.Computer.FileSystem.WriteAllText(Temp, Content, n) '这里不能添加变量进行计算
-foo:
+StoreResult:
         ' The outcome is stored as a 1x1 matrix in Names(0): 1 once writing has started, 0 when
         ' the file cannot be created or the dialog is cancelled.
         k = MathIndex(Names(0))

@@ -339,7 +339,7 @@ error2:
         ' An empty or unparsable seed uses the tick count, so results then differ between calls.
         If sed = "" Then
             SeedValue = Environment.TickCount
-            GoTo mdsd
+            GoTo MakeRandom
         End If
         sed = GetSymMatrix(sed)
         Try
@@ -347,7 +347,7 @@ error2:
         Catch
             SeedValue = Environment.TickCount
         End Try
-mdsd:
+MakeRandom:
         r = New Random(SeedValue)
 
         n0 = GetSymMatrix(n0)

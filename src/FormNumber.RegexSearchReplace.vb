@@ -478,7 +478,7 @@ DispRet:
                         If My.Computer.FileSystem.DirectoryExists(Mid(NewFileName, 1, i)) Then
                             ContentText = My.Computer.FileSystem.ReadAllText(ContentText, System.Text.Encoding.Default)
                             For Each Mats In Reg1.Matches(FileName)
-                                ' With CRLF lines, step 435 leaves each match as
+                                ' With CRLF lines, the replace= rewriting above leaves each match as
                                 ' "pattern\r\r\n@=text\r", so splitting on CR puts the pattern in
                                 ' Regs(0) and "\n@=text" in Regs(2). The three characters "\n@="
                                 ' are dropped below, and a bare "\n@=" means an empty replacement.

@@ -426,10 +426,10 @@ SPl2:
                 DxWusuo = .m : WuSuo = .K1.Length \ DxWusuo - 1 : DxWusuo -= 1 : i1 = 0 : i2 = dian2.Length
                 For j As Integer = 0 To DxWusuo
                     For j1 As Integer = 0 To WuSuo
-                        x0(i1) = .K1(j, j1) : i1 += 1 : If i1 = i2 Then GoTo Nouse
+                        x0(i1) = .K1(j, j1) : i1 += 1 : If i1 = i2 Then GoTo PadRest
                     Next
                 Next
-Nouse:
+PadRest:
                 ' Variables beyond the end of the matrix are padded with a fixed start value.
                 Do While i1 < i2
                     x0(i1) = 0.12328352385255 : i1 += 1

@@ -1,4 +1,4 @@
-''' <summary>Slips of the first commit typed into the matrix console (issue 27, items 1-7).</summary>
+''' <summary>Slips of the first commit typed into the matrix console.</summary>
 Public Class SlipTests
     <Fact>
     Public Sub MatricesOverSeveralLinesAndScriptLinesEachRun()
