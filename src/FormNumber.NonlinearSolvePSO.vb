@@ -7,7 +7,7 @@ Partial Public Class FormNumber
     '符号初始化
     Private Sub nlinSolvePSO3(ByVal f As String, ByVal x_Name As String, ByVal x0 As String, ByVal NBird As String, ByVal LoopSum As String, ByVal ErrorAbs As String, ByVal c1 As String, ByVal c2 As String, ByVal weight As String, ByVal Accelerate_A As String, ByVal MaxSpeed As String, ByVal MinSpeed As String, ByVal MaxA As String, ByVal MinA As String, ByRef Type_ As Short, ByRef Name_ As String)
         Dim LoopSum_ As Integer, bird_ As Integer
-        Dim MaxSpeed_, c1_, c2_, ErrorAbs_ As Double
+        Dim Bound_, c1_, c2_, ErrorAbs_ As Double
         Dim A0() As Double  '初始值 
         '----------------------------------
         Dim V1 As Double '加速度
@@ -15,8 +15,8 @@ Partial Public Class FormNumber
         Dim len1, i1, k1, j As Integer
         Dim temp As Double
         Dim temp1() As String
-        Dim V0() As Double '参数上限
-        Dim MaxA1() As Double '参数下限
+        Dim ParamMax() As Double '参数上限
+        Dim ParamMin() As Double '参数下限
         Dim Py_ As Integer
         Dim r1_ As System.Random
         Dim vmax1() As Double '速度上限
@@ -43,8 +43,8 @@ Partial Public Class FormNumber
         ReDim A0(0)
         ReDim vmax1(0)
         ReDim vmin1(0)
-        ReDim V0(0)
-        ReDim MaxA1(0)
+        ReDim ParamMax(0)
+        ReDim ParamMin(0)
         r1_ = New System.Random(System.Environment.TickCount)
         ' With no start value, each variable starts at a random value in [0, 100).
         If x0 = "" Then '如果不输入变量,随机取值
@@ -152,22 +152,22 @@ Partial Public Class FormNumber
         len1 = A0.Length - 1
         ReDim vmax1(len1) '速度上限
         ReDim vmin1(len1) '速度下限
-        ReDim V0(len1) '参数上限
-        ReDim MaxA1(len1) '参数下限
+        ReDim ParamMax(len1) '参数上限
+        ReDim ParamMin(len1) '参数下限
 
         shai = GetMathIndex(MaxSpeed)
         If shai = -1 Then
             Try
-                ' MaxSpeed_ carries every scalar bound in turn. If parsing fails, it keeps
-                ' whatever the previous block stored, which is 0 for the first block.
-                MaxSpeed_ = MaxSpeed
+                ' Bound_ carries every scalar bound in turn. A speed limit that fails to parse
+                ' keeps whatever the previous block stored, which is 0 for the first block.
+                Bound_ = MaxSpeed
             Catch ex As Exception
 
             End Try
 
             Try
                 For k1 = 0 To len1
-                    vmax1(k1) = MaxSpeed_
+                    vmax1(k1) = Bound_
                 Next
             Catch ex As Exception
                 DispContant("第11个参数有误")
@@ -193,13 +193,13 @@ Partial Public Class FormNumber
         '---------------------------------------------------------------
         If shai = -1 Then
             Try
-                MaxSpeed_ = MinSpeed
+                Bound_ = MinSpeed
             Catch ex As Exception
             End Try
 
             Try
                 For k1 = 0 To len1
-                    vmin1(k1) = MaxSpeed_
+                    vmin1(k1) = Bound_
                 Next
             Catch ex As Exception
                 DispContant("第12个参数有误")
@@ -224,7 +224,7 @@ Partial Public Class FormNumber
         shai = GetMathIndex(MaxA)
         If shai = -1 Then
             Try
-                MaxSpeed_ = MaxA
+                Bound_ = MaxA
             Catch ex As Exception
                 DispContant("参数上限值有误")
                 Return
@@ -232,7 +232,7 @@ Partial Public Class FormNumber
 
             Try
                 For k1 = 0 To len1
-                    V0(k1) = MaxSpeed_
+                    ParamMax(k1) = Bound_
                 Next
             Catch ex As Exception
                 DispContant("参数上限值有误")
@@ -248,7 +248,7 @@ Partial Public Class FormNumber
             i1 = Math1(shai).m : k1 = Math1(shai).K1.Length \ i1 - 1 : i1 -= 1
             For Py_ = 0 To i1
                 For j = 0 To k1
-                    V0(Py_ * (k1 + 1) + j) = Math1(shai).K1(Py_, j)
+                    ParamMax(Py_ * (k1 + 1) + j) = Math1(shai).K1(Py_, j)
                 Next j
             Next Py_
         End If
@@ -256,7 +256,7 @@ Partial Public Class FormNumber
         shai = GetMathIndex(MinA)
         If shai = -1 Then
             Try
-                MaxSpeed_ = MinA
+                Bound_ = MinA
             Catch ex As Exception
                 DispContant("参数下限值有误")
                 Return
@@ -264,7 +264,7 @@ Partial Public Class FormNumber
 
             Try
                 For k1 = 0 To len1
-                    MaxA1(k1) = MaxSpeed_
+                    ParamMin(k1) = Bound_
                 Next
             Catch ex As Exception
                 DispContant("参数下限值有误")
@@ -279,7 +279,7 @@ Partial Public Class FormNumber
             i1 = Math1(shai).m : k1 = Math1(shai).K1.Length \ i1 - 1 : i1 -= 1
             For Py_ = 0 To i1
                 For j = 0 To k1
-                    MaxA1(Py_ * (k1 + 1) + j) = Math1(shai).K1(Py_, j)
+                    ParamMin(Py_ * (k1 + 1) + j) = Math1(shai).K1(Py_, j)
                 Next j
             Next Py_
         End If
@@ -296,13 +296,13 @@ Partial Public Class FormNumber
                 vmin1(k1) = temp
             End If
 
-            If V0(k1) < MaxA1(k1) Then
-                temp = V0(k1)
-                V0(k1) = MaxA1(k1)
-                MaxA1(k1) = temp
+            If ParamMax(k1) < ParamMin(k1) Then
+                temp = ParamMax(k1)
+                ParamMax(k1) = ParamMin(k1)
+                ParamMin(k1) = temp
             End If
-            If A0(k1) > V0(k1) Or A0(k1) < MaxA1(k1) Then
-                A0(k1) = (V0(k1) - MaxA1(k1)) * r1_.NextDouble() + MaxA1(k1)
+            If A0(k1) > ParamMax(k1) Or A0(k1) < ParamMin(k1) Then
+                A0(k1) = (ParamMax(k1) - ParamMin(k1)) * r1_.NextDouble() + ParamMin(k1)
             End If
         Next
         weight = GetSymMatrix(weight)
@@ -358,7 +358,7 @@ Partial Public Class FormNumber
         End If
         '参数上限与下限
         For k1 = 0 To i1
-            temp_stra2 = temp_stra2 + V0(k1).ToString + ","
+            temp_stra2 = temp_stra2 + ParamMax(k1).ToString + ","
             shai += 1
             If shai >= 512 Then
                 shai = 0
@@ -366,9 +366,9 @@ Partial Public Class FormNumber
                 temp_stra2 = ""
             End If
         Next
-        temp_stra2 = temp_stra2 + V0(len1).ToString + vbNewLine
+        temp_stra2 = temp_stra2 + ParamMax(len1).ToString + vbNewLine
         For k1 = 0 To i1
-            temp_stra2 = temp_stra2 + MaxA1(k1).ToString + ","
+            temp_stra2 = temp_stra2 + ParamMin(k1).ToString + ","
             shai += 1
             If shai >= 512 Then
                 shai = 0
@@ -376,7 +376,7 @@ Partial Public Class FormNumber
                 temp_stra2 = ""
             End If
         Next k1
-        temp_stra2 = temp_stra2 + MaxA1(len1).ToString
+        temp_stra2 = temp_stra2 + ParamMin(len1).ToString
         System.IO.File.AppendAllText(TempFilex, temp_stra2, System.Text.Encoding.UTF8)
 
         '-------------------------------------------------------------------------
