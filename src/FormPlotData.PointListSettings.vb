@@ -540,10 +540,7 @@ Partial Public Class FormPlotData
             If OldBit IsNot Nothing AndAlso OldBit IsNot BitTemp2 Then OldBit.Dispose()
             ' When not following the mouse, only the image is refreshed. Otherwise execution falls
             ' through and moves the cursor to the point.
-            If MouseIsMove = 0 Then
-                PictureBox_obj.Image = BitTemp  '把图片放下去
-                Return
-            End If
+            If MouseIsMove = 0 Then Return
         ElseIf MouseShow = 1 Or MouseShow = 0 Then
             Try
                 NumericUpDown_x3.Value = x0
@@ -559,10 +556,7 @@ Partial Public Class FormPlotData
             Graphic.Dispose()
             PictureBox_obj.Image = BitTemp  '把图片放下去
             If OldBit IsNot Nothing AndAlso OldBit IsNot BitTemp2 Then OldBit.Dispose()
-            If MouseShow = 0 Then
-                PictureBox_obj.Image = BitTemp  '把图片放下去
-                Return
-            End If
+            If MouseShow = 0 Then Return
         Else
             Return
         End If
@@ -570,7 +564,6 @@ Partial Public Class FormPlotData
         ' from client (108,58) to screen.
         Dim Tp As Point = PictureBox_obj.PointToScreen(New Point(x0 + 8, y0 + 8))
         FormNumber.SetCursorPos(Tp.X, Tp.Y) '移动鼠标到指定位置
-        PictureBox_obj.Image = BitTemp  '把图片放下去
     End Sub
 
 
