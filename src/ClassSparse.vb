@@ -692,7 +692,7 @@ Next_Loop2:
             ' On the first pass Pai and Ap are still zero, so Pai becomes p1 whatever the
             ' coefficient is.
             If loop_index <> 0 Then
-                Alfa = told / (Fu * FurMel)
+                Alfa = temp / (Fu * FurMel)
             End If
             told = temp
             For is_ = 0 To n

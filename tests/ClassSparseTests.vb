@@ -46,4 +46,14 @@ Public Class ClassSparseTests
         Dim a = Sparse(New Double(,) {{4, 1, 1}, {1, 1, 2}, {3, 2, 2}})
         Assert.Equal(-1, a.SolveLineEquation_CG(New Double() {1, 2}, err, loops, x, found))
     End Sub
+
+    <Fact>
+    Public Sub StabilizedBiCGSolvesNonsymmetricSystem()
+        Dim s = Sparse(New Double(,) {{4, 1, 1}, {1, 1, 2}, {2, 2, 1}, {5, 2, 2}, {1, 2, 3}, {3, 3, 2}, {6, 3, 3}})
+        Dim x(2) As Double, err As Double = 1.0E-20, loops As Integer = 4, found As Integer
+        Assert.True(s.SolveLineEquation_BICGS(New Double() {1, 2, 3}, err, loops, x, found))
+        Assert.Equal(0.1875, x(0), 9)
+        Assert.Equal(0.25, x(1), 9)
+        Assert.Equal(0.375, x(2), 9)
+    End Sub
 End Class
