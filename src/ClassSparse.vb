@@ -1783,6 +1783,7 @@ Next_Loop2:
                 Continue For
             End If
             sum1 = 0
+            t0 = 0
             Do While Not Old Is Nothing
                 If Old.j = i Then
                     t0 = Old.Value

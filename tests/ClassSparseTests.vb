@@ -56,4 +56,14 @@ Public Class ClassSparseTests
         Assert.Equal(0.25, x(1), 9)
         Assert.Equal(0.375, x(2), 9)
     End Sub
+
+    <Fact>
+    Public Sub RelaxedGaussSeidelHandlesRowWithoutDiagonal()
+        Dim s = Sparse(New Double(,) {{4, 1, 1}, {1, 1, 2}, {5, 2, 2}, {1, 2, 3}, {1, 3, 1}})
+        Dim x(2) As Double, w As Double = 1.5, err As Double = 1.0E-20, loops As Integer = 200, found As Integer
+        Assert.Equal(1, s.SolveLineEquation_SOR(New Double() {5, 6, 1}, x, w, loops, err, found))
+        Assert.Equal(1, x(0), 6)
+        Assert.Equal(1, x(1), 6)
+        Assert.Equal(1, x(2), 6)
+    End Sub
 End Class
