@@ -1100,10 +1100,11 @@ Public Class FormPlot3D
             x1 = scalex * (MaxX - MinX) + MaxX
             y1 = scalex * (MaxY - MinY) + MaxY
             scalex = P_Contour.K1(0, Min_index)
-            ' The second endpoint lies on the Min_–Mid_ edge when the level is below Mid_, and on
+            ' The second endpoint lies on the Min_–Mid_ edge when the level is below Mid_ or Mid_
+            ' equals Max_ (the level is then Max_, and the endpoint is the Mid_ vertex), and on
             ' the Mid_–Max_ edge otherwise. These formulas rely on the vertices being ordered Max_
             ' ≥ Mid_ ≥ Min_.
-            If Mid_ > scalex Then
+            If Mid_ > scalex Or Mid_ = Max_ Then
                 scalex = (scalex - Mid_) / (Mid_ - Min_)
                 x2 = scalex * (MidX - MinX) + MidX
                 y2 = scalex * (MidY - MinY) + MidY

@@ -109,6 +109,14 @@ Public Class Dispatch3Tests
     End Sub
 
     <Fact>
+    Public Sub ContourPlotDrawsLevelsThroughGridNodes()
+        TypeMatrix("d3cx=[0,1,2,3,4;0,1,2,3,4];d3cy=[0,0,0,0,0;1,1,1,1,1];d3cw=[4,3,2,1,0;4,3,2,1,0];")
+        TypeMatrix("plot3d(d3cx,d3cy,d3cw,4)")
+        Assert.True(Opened("FormPlot3D"))
+        CloseForms(Function(w) TypeOf w Is FormPlot3D)
+    End Sub
+
+    <Fact>
     Public Sub ScriptsRunAndHelpOpens()
         Dim f As String = IO.Path.Combine(IO.Path.GetTempPath, "d3code.txt").ToLower
         IO.File.WriteAllText(f, "d3i=0" & vbLf & "d3s=0" & vbLf & "loop(d3i<3)" & vbLf & "{" & vbLf & "d3i=d3i+1" & vbLf & "d3s=d3s+d3i" & vbLf & "}")
