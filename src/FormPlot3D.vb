@@ -1063,14 +1063,14 @@ Public Class FormPlot3D
             MidX = x1 : MidY = y1 : Mid_ = z1
         End If
         If z3 > Max_ Then
+            MinX = MidX : MinY = MidY : Min_ = Mid_
+            MidX = MaxX : MidY = MaxY : Mid_ = Max_
             MaxX = x3 : MaxY = y3 : Max_ = z3
-            MidX = x1 : MidY = y1 : Mid_ = z1
-            MinX = x2 : MinY = y2 : Min_ = z2
-        ElseIf z3 < z2 Then
+        ElseIf z3 < Mid_ Then
             MinX = x3 : MinY = y3 : Min_ = z3
         Else
+            MinX = MidX : MinY = MidY : Min_ = Mid_
             MidX = x3 : MidY = y3 : Mid_ = z3
-            MinX = x2 : MinY = y2 : Min_ = z2
         End If
         ' Returns early when every level lies at or outside the triangle's value span, or when the
         ' triangle is flat. The flat test also keeps the divisions by Max_ - Min_ below from

@@ -113,6 +113,24 @@ Public Class Dispatch3Tests
         TypeMatrix("d3cx=[0,1,2,3,4;0,1,2,3,4];d3cy=[0,0,0,0,0;1,1,1,1,1];d3cw=[4,3,2,1,0;4,3,2,1,0];")
         TypeMatrix("plot3d(d3cx,d3cy,d3cw,4)")
         Assert.True(Opened("FormPlot3D"))
+        '等高线的像素数: 线色为(255-k,50,k)
+        Dim count = Function() OnUi(Function()
+                                        Dim b As New Drawing.Bitmap(Application.OpenForms.OfType(Of FormPlot3D).First.PictureBox_3D.Image)
+                                        Dim n As Integer = 0
+                                        For x As Integer = 0 To b.Width - 1
+                                            For y As Integer = 0 To b.Height - 1
+                                                Dim c = b.GetPixel(x, y)
+                                                If c.G = 50 AndAlso CInt(c.R) + c.B = 255 AndAlso c.B Mod 51 = 0 Then n += 1
+                                            Next
+                                        Next
+                                        Return n
+                                    End Function)
+        Dim down As Integer = count()
+        CloseForms(Function(w) TypeOf w Is FormPlot3D)
+        'z=x与z=4-x的等高线互为镜像
+        TypeMatrix("d3cz=[0,1,2,3,4;0,1,2,3,4];plot3d(d3cx,d3cy,d3cz,4)")
+        Assert.True(Opened("FormPlot3D"))
+        Assert.InRange(count(), down * 0.95, down * 1.05)
         CloseForms(Function(w) TypeOf w Is FormPlot3D)
     End Sub
 
