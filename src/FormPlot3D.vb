@@ -1791,7 +1791,9 @@ Public Class FormPlot3D
                 Item.Text = "关闭"
             End If
         End If
-        ' Negating DrawType hides or shows the curve while keeping its type.
+        ' Negating DrawType hides or shows the curve while keeping its type. A curve object has
+        ' type 0, which negating leaves unchanged, so its line is hidden or shown instead.
+        If DrawType(index_i) = 0 Then DrawCurveIsHide(index_i) = (sender.Text = "开启")
         DrawType(index_i) = 0 - DrawType(index_i)
         SetObjColor(index_i)
         Plot3D()

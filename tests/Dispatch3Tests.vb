@@ -109,6 +109,36 @@ Public Class Dispatch3Tests
     End Sub
 
     <Fact>
+    Public Sub CurveOffHidesTheCurve()
+        TypeMatrix("d3vx=[0,1,2,3,4;0,1,2,3,4];d3vy=[0,0,0,0,0;1,1,1,1,1];d3vz=[0,1,0,1,0;1,0,1,0,1];")
+        TypeMatrix("plot3d(d3vx,d3vy,d3vz)")
+        Assert.True(Opened("FormPlot3D"))
+        '曲线颜色的像素数
+        Dim count = Function() OnUi(Function()
+                                        Dim p3 = Application.OpenForms.OfType(Of FormPlot3D).First
+                                        Dim b As New Drawing.Bitmap(p3.PictureBox_3D.Image)
+                                        Dim n As Integer = 0
+                                        For x As Integer = 0 To b.Width - 1
+                                            For y As Integer = 0 To b.Height - 1
+                                                If b.GetPixel(x, y).ToArgb = p3.DrawCurvePen(0).Color.ToArgb Then n += 1
+                                            Next
+                                        Next
+                                        Return n
+                                    End Function)
+        Dim shown As Integer = count()
+        OnUi(Function()
+                 Dim p3 = Application.OpenForms.OfType(Of FormPlot3D).First
+                 Dim obj = CType(p3.ContextMenuStrip1.Items.Cast(Of ToolStripItem).First(Function(i) i.ToolTipText = "0"), ToolStripMenuItem)
+                 Dim curve = CType(obj.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = "曲线"), ToolStripMenuItem)
+                 Assert.Equal("关闭", curve.DropDownItems(0).Text)
+                 curve.DropDownItems(0).PerformClick()
+                 Return True
+             End Function)
+        Assert.True(count() < shown \ 10, shown & " -> " & count())
+        CloseForms(Function(w) TypeOf w Is FormPlot3D)
+    End Sub
+
+    <Fact>
     Public Sub ContourPlotDrawsLevelsThroughGridNodes()
         TypeMatrix("d3cx=[0,1,2,3,4;0,1,2,3,4];d3cy=[0,0,0,0,0;1,1,1,1,1];d3cw=[4,3,2,1,0;4,3,2,1,0];")
         TypeMatrix("plot3d(d3cx,d3cy,d3cw,4)")
