@@ -104,8 +104,8 @@ Partial Public Class FormNumber
             Dim Math0 As Matrix = Judge_Matrix(StrArr1(0), m, n)
             If Index4 = 10 Then
                 ' A bare value counts as false when its magnitude is below 1e-10 and as true
-                ' otherwise.
-                If Math.Abs(Math0.K1(m, n)) < 0.0000000001 Then
+                ' otherwise. A whole matrix (m = -1) is true only when every element is.
+                If If(m = -1, Math0.K1.Cast(Of Double)().Min(Function(v) Math.Abs(v)), Math.Abs(Math0.K1(m, n))) < 0.0000000001 Then
                     If IfJudge Then
                         Return "0"
                     ElseIf i < StrArr.Length - 1 Then
