@@ -576,6 +576,12 @@ Partial Public Class FormNumber
                                 XY2(n, 1) = P(n, 1)
                                 XY1(n, 0) = -P(n, 2)
                             Next
+                            ' Parallel but distinct lines also give rank 2 above; their two direction
+                            ' columns have rank 1.
+                            If Run_Function.Math_Matrix_Rank(XY2, 10) = 1 Then
+                                par1 = "2直线没有交点"
+                                GoTo error2
+                            End If
                             Run_Function.Math_Matrix_Pinv(XY2, P)
                             Run_Function.Math_Matrix_Mul(P, XY1, 3, XY2)
                             ReDim XY1(0, 2)

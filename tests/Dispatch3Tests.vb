@@ -59,6 +59,12 @@ Public Class Dispatch3Tests
     End Sub
 
     <Fact>
+    Public Sub LinesThatDoNotMeet()
+        TypeMatrix("d3la=[1,0,0];d3lb=[0,0,0];d3lc=[1,1,0];d3ld=[0,1,0];")
+        Assert.Contains("2直线没有交点", TypeMatrix("geometryline(d3la,d3lb,d3lc,d3ld,1)"))
+    End Sub
+
+    <Fact>
     Public Sub FilesAndOutsideHosts()
         Dim f As String = IO.Path.Combine(IO.Path.GetTempPath, "d3bytes.bin").ToLower
         TypeMatrix("d3d=[104,105];")
