@@ -671,6 +671,10 @@ Partial Public Class FormNumber
                                     H1(0) = (-R(0, 2) - R(0, 1) * H1(1)) / R(0, 0)
                                 ElseIf R(1, 0) <> 0 Then
                                     H1(0) = (-R(1, 2) - R(1, 1) * H1(1)) / R(0, 0)
+                                Else
+                                    ' Perpendicular directions (a·b = 0) scaled both leading coefficients to
+                                    ' zero, so row 0 is solved unscaled: t = a·(XY−XY2)/a², with S = -a².
+                                    H1(0) = -((XY(0, 0) - XY2(0, 0)) * XY1(0, 0) + (XY(0, 1) - XY2(0, 1)) * XY1(0, 1) + (XY(0, 2) - XY2(0, 2)) * XY1(0, 2)) / S
                                 End If
                                 R(0, 0) = 0
                                 For n = 0 To 2

@@ -65,6 +65,12 @@ Public Class Dispatch3Tests
     End Sub
 
     <Fact>
+    Public Sub DistanceBetweenPerpendicularSkewLines()
+        TypeMatrix("d3ka=[1,0,0];d3kb=[0,0,0];d3kc=[3,1,2];d3kd=[3,0,2];")
+        Assert.Equal({2.0}, Vals(TypeMatrix("d3ke=geometryline(d3ka,d3kb,d3kc,d3kd,3)")))
+    End Sub
+
+    <Fact>
     Public Sub FilesAndOutsideHosts()
         Dim f As String = IO.Path.Combine(IO.Path.GetTempPath, "d3bytes.bin").ToLower
         TypeMatrix("d3d=[104,105];")
