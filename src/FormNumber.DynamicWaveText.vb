@@ -93,9 +93,11 @@ StartWrite:
                         Content = Content + Math1(k).K1(i, M).ToString() + ","
                         Len = Len + 1
                         ' Len counts elements across all entries. After more than 512 of them the
-                        ' pending text is written with the same mode n, so the string stays short.
+                        ' pending text is written with mode n, so the string stays short; later
+                        ' writes append to it.
                         If Len > 512 Then
                             My.Computer.FileSystem.WriteAllText(Temp, Content, n) '这里计算结果，用变量
+                            n = True
                             Len = 0
                             Content = ""
                         End If

@@ -88,6 +88,16 @@ Public Class Dispatch3Tests
     End Sub
 
     <Fact>
+    Public Sub PrintTextOverwritesOnceThenKeepsEveryPart()
+        Dim f As String = IO.Path.Combine(IO.Path.GetTempPath, "d3print.txt").ToLower
+        TypeMatrix("d3m=ones(30,30);")
+        TypeMatrix("d3p=printtext(""" & f & """,d3m,0)")
+        Dim t As String = IO.File.ReadAllText(f)
+        Assert.StartsWith("d3m = [", t)
+        Assert.Equal(900, Text.RegularExpressions.Regex.Matches(t, "\b1\b").Count)
+    End Sub
+
+    <Fact>
     Public Sub PuzzlesAndSparseMatrices()
         TypeMatrix("d3n=[1,2,3];")
         Assert.Contains("1+2+3=6", TypeMatrix("fillnumbergame2(d3n,6,0,5)"))
