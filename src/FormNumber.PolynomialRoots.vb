@@ -577,7 +577,7 @@ Partial Public Class FormNumber
                         min_i = i
                     End If
                 Next
-                tempS = a(0, 0) * a(min_i, 0) + a(0, 1) * a(min_i, 1)
+                tempS = a(0, 0) * a(min_i, 0) - a(0, 1) * a(min_i, 1)
                 min_s = a(0, 0) + a(min_i, 0)
                 ans = "(x^2+" & min_s.ToString & "*x+" & tempS.ToString & ")*" & ans
                 ' The partner row is removed before row 0; removing row 0 first would shift every

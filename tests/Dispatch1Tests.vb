@@ -91,6 +91,8 @@ Public Class Dispatch1Tests
     Public Sub PolynomialsAreFactoredFittedAndEvaluated()
         TypeMatrix("d1q=[1 -3 2]")
         Assert.Equal("ans = ""(x-2)*(x-1)""", TypeMatrix("polyroots(d1q)"))
+        TypeMatrix("d1c=[1 -2 5]")
+        Assert.Equal("ans = ""(x^2-2*x+5)""", TypeMatrix("polyroots2(d1c)"))
         TypeMatrix("d1xs=[1 2 3]")
         TypeMatrix("d1ys=[3 5 7]")
         Assert.Matches("d1p =\s+\[ 2\.0+\s+1\.0+ \]", TypeMatrix("d1p=polyfit(d1xs,d1ys,1)"))
