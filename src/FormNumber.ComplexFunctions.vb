@@ -205,13 +205,11 @@ Partial Public Class FormNumber
         ' the imaginary part. Functions that yield only a real value (abs, arg, real, imag) leave
         ' column 1 at 0, and zero leaves non-positive parts at 0.
         Dim ka(rl, 1) As Double
-        ' Without a function name the text must split into exactly two pieces (len = 1). The
-        ' result rows are copied from the first piece's real and imaginary parts. Any other piece
-        ' count is reported as bad input.
+        ' Without a function name the text must be a single piece (len = 0), such as "x". The
+        ' result rows are copied from its real and imaginary parts. Any other piece count is
+        ' reported as bad input.
         If b = "" Then
-            ' Without a function name, a single value such as "x" has len = 0 and is rejected
-            ' here.
-            If len = 1 Then
+            If len = 0 Then
                 For j = 0 To rl
                     ka(j, 0) = lc(0, j, 0)
                     ka(j, 1) = lc(0, j, 1)

@@ -26,6 +26,16 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub PluralRunTakesASingleValue()
+        ' The text inside pluralrun(...) as the matrix console hands it on: one value, no function name
+        OnUi(Function()
+                 Calculator().PluralRun("2.5", "jpz")
+                 Return True
+             End Function)
+        Assert.Equal({2.5, 0.0}, ValueOf("jpz").Cast(Of Double))
+    End Sub
+
+    <Fact>
     Public Sub SavedVariablesImportBack()
         ' A path holding "\" is taken as it is (MONO_IOMAP maps it); one without opens a save dialog.
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath, "jobsave.txt")
