@@ -532,11 +532,12 @@ Partial Public Class FormNumber
                 End If
 
 
-                ' Count of steps after the first, rounded to the nearest integer by CType: 1:0.3:2
-                ' gives 3.33, so 3, and the values 1, 1.3, 1.6, 1.9. A zero step or a step
+                ' Count of steps after the first, rounded down so no value passes the end: 1:0.6:2
+                ' gives 1.67, so 1, and the values 1, 1.6. The small allowance keeps an end that
+                ' the steps reach but for rounding error, as in 1:0.1:2. A zero step or a step
                 ' pointing away from the end raises an exception here or at the first store, which
                 ' ends at the catch below.
-                i = CType((b(2) - b(0)) / b(1), Integer)
+                i = CType(Math.Floor((b(2) - b(0)) / b(1) + 0.0000000001), Integer)
                 Dim s1(,) As Double
                 ReDim s1(0, i)
                 s1(0, 0) = b(0)

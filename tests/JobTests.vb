@@ -11,6 +11,12 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub SteppedRangeStopsAtItsEnd()
+        Assert.Matches("^jr =\s+\[ 1\.0+    1\.60+ \]$", TypeMatrix("jr=1:0.6:2"))
+        Assert.Matches("    1\.90+    2\.0+ \]$", TypeMatrix("jr=1:0.1:2"))
+    End Sub
+
+    <Fact>
     Public Sub PluralRunGivesGamma()
         Assert.Matches("^g =\s+\[ 24\.0+    0\.0+ \]$", TypeMatrix("g=pluralrun(gamma(5))"))
     End Sub
