@@ -240,6 +240,7 @@ Partial Public Class FormNumber
                 Try
                     A_1 = CDbl(MaxSpeed)
                 Catch
+                    Throw
                 End Try
             Catch ex As Exception
                 DispContant("第14个参数有误")
@@ -271,6 +272,7 @@ Partial Public Class FormNumber
                 Try
                     A_1 = CDbl(MinSpeed)
                 Catch
+                    Throw
                 End Try
             Catch ex As Exception
                 DispContant("第15个参数有误")

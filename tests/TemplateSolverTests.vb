@@ -82,6 +82,8 @@ Public Class TemplateSolverTests
         Near({2, 0.3}, TypeValues("[tsa,tse]=nlinfitga(" & law & "0.9,0.2,0.5,0.955,5,0,60,3000,1e-20,7)")(0), 0.000001)
         Near({2, 0.3}, TypeValues("[tsa,tse]=nlinfitpso(" & law & "1,-1,0.9,0.4,2,2,2,3000,1e-20,30,5)")(0), 0.000001)
         Assert.Contains("第4个参数有误", TypeMatrix("tsa=nlinfit2(" & law.Replace("tsy", "nosuch") & "40,3000,1e-24,1.5,1.5,0.7,1,1,-1,10,-10)"))
+        Assert.Contains("第14个参数有误", TypeMatrix("tsa=nlinfitpso3(" & law & "40,3000,1e-24,1.5,1.5,0.7,1,abc,-1,10,-10)"))
+        Assert.Contains("第15个参数有误", TypeMatrix("tsa=nlinfitpso3(" & law & "40,3000,1e-24,1.5,1.5,0.7,1,1,abc,10,-10)"))
     End Sub
 
     <Fact>
