@@ -235,19 +235,33 @@ Partial Public Class FormNumber
                 fy = fy + "K4(" & i.ToString & ")=" + name_1(i) + "(y,t1)" + vbCrLf
             Next
         ElseIf Type_ = 3 Then
+            ' Each Runge-Kutta stage is taken for every unknown before y moves on to the next stage,
+            ' so coupled equations read the whole state of that stage.
             For i = 0 To j
-                namestr = name_1(i)
+                fy = fy + "K1(" & i.ToString & ")=" + name_1(i) + "(y,t1)" + vbCrLf
+            Next
+            For i = 0 To j
+                fy = fy & "y(" + i.ToString + ")=z1(" & i.ToString & ")+h2*K1(" & i.ToString & ")" + vbCrLf
+            Next
+            For i = 0 To j
+                fy = fy + "K2(" & i.ToString & ")=" + name_1(i) + "(y,th)" + vbCrLf
+            Next
+            For i = 0 To j
+                fy = fy & "y(" + i.ToString + ")=z1(" & i.ToString & ")+h2*K2(" & i.ToString & ")" + vbCrLf
+            Next
+            For i = 0 To j
+                fy = fy + "K3(" & i.ToString & ")=" + name_1(i) + "(y,th)" + vbCrLf
+            Next
+            For i = 0 To j
+                fy = fy & "y(" + i.ToString + ")=z1(" & i.ToString & ")+h*K3(" & i.ToString & ")" + vbCrLf
+            Next
+            For i = 0 To j
+                fy = fy + "K4(" & i.ToString & ")=" + name_1(i) + "(y,t2)" + vbCrLf
+            Next
+            For i = 0 To j
                 t = "(" + i.ToString + ")"
-                fy = fy & "K1=" & namestr & "(y,t1)" + vbCrLf
-                fy = fy & "y" & t + "=z1" + t + "+h2*K1" + vbCrLf
-                fy = fy & "K2=" & namestr & "(y,th)" + vbCrLf
-                fy = fy & "y" & t + "=z1" + t + "+h2*K2" + vbCrLf
-                fy = fy & "K3=" & namestr & "(y,th)" + vbCrLf
-                fy = fy & "y" & t + "=z1" + t + "+h*K3" + vbCrLf
-                fy = fy & "K4=" & namestr & "(y,t2)" + vbCrLf
-                fy = fy & "temp=K2+K3" + vbCrLf
-                fy = fy & "z2" & t + "=z1" + t + "+h6*(K1+temp+temp+K4)" + vbCrLf
-                fy = fy & "y" & t + "=z1" + t + vbCrLf
+                fy = fy & "temp=K2" & t + "+K3" & t + vbCrLf
+                fy = fy & "z2" & t + "=z1" + t + "+h6*(K1" & t + "+temp+temp+K4" & t + ")" + vbCrLf
             Next
 
             ' t0 and namestr are reused here to carry the Adams start-up and step code into @D and

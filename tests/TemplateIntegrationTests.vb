@@ -72,6 +72,9 @@ Public Class TemplateIntegrationTests
             Assert.Equal(2, r(2).Length)
         Next
         Assert.Contains("第2、4个参数不对应", TypeMatrix("tis=odesolverk4(""y2,-y1"",""y1,y2"",tit,1,0,1e-10,20)"))
+        ' With one doubling every Adams step is a start-up step, so the result is theirs alone.
+        TypeMatrix("tia=[0.3]")
+        Assert.Equal(Math.Sin(0.3), TypeValues("[tis,tic,tie]=odesolveadams(""y2,-y1"",""y1,y2"",tia,tiy,0,1e-14,1)")(0)(0), 5)
     End Sub
 
     <Fact>
