@@ -132,6 +132,7 @@ Public Class Dispatch3Tests
 
     <Fact>
     Public Sub CurveOffHidesTheCurve()
+        CloseForms(Function(w) TypeOf w Is FormPlot3D)
         TypeMatrix("d3vx=[0,1,2,3,4;0,1,2,3,4];d3vy=[0,0,0,0,0;1,1,1,1,1];d3vz=[0,1,0,1,0;1,0,1,0,1];")
         TypeMatrix("plot3d(d3vx,d3vy,d3vz)")
         Assert.True(Opened("FormPlot3D"))
@@ -162,6 +163,7 @@ Public Class Dispatch3Tests
 
     <Fact>
     Public Sub ContourPlotDrawsLevelsThroughGridNodes()
+        CloseForms(Function(w) TypeOf w Is FormPlot3D)
         TypeMatrix("d3cx=[0,1,2,3,4;0,1,2,3,4];d3cy=[0,0,0,0,0;1,1,1,1,1];d3cw=[4,3,2,1,0;4,3,2,1,0];")
         TypeMatrix("plot3d(d3cx,d3cy,d3cw,4)")
         Assert.True(Opened("FormPlot3D"))
