@@ -19,6 +19,21 @@ Public Class Dispatch3Tests
         Return False
     End Function
 
+    '打开的三维图中满足条件的像素数
+    Private Shared Function Pixels3D(ByVal hit As Func(Of FormPlot3D, Drawing.Color, Boolean)) As Integer
+        Return OnUi(Function()
+                        Dim p3 = Application.OpenForms.OfType(Of FormPlot3D).First
+                        Dim b As New Drawing.Bitmap(p3.PictureBox_3D.Image)
+                        Dim n As Integer = 0
+                        For x As Integer = 0 To b.Width - 1
+                            For y As Integer = 0 To b.Height - 1
+                                If hit(p3, b.GetPixel(x, y)) Then n += 1
+                            Next
+                        Next
+                        Return n
+                    End Function)
+    End Function
+
     <Fact>
     Public Sub BigNumbersKeepEveryDigit()
         Assert.Contains("d3x = ""123456789012345678901234567891""", TypeMatrix("d3x=bignumberadd(123456789012345678901234567890,1)"))
@@ -59,13 +74,9 @@ Public Class Dispatch3Tests
     End Sub
 
     <Fact>
-    Public Sub LinesThatDoNotMeet()
+    Public Sub ParallelAndPerpendicularSkewLines()
         TypeMatrix("d3la=[1,0,0];d3lb=[0,0,0];d3lc=[1,1,0];d3ld=[0,1,0];")
         Assert.Contains("2直线没有交点", TypeMatrix("geometryline(d3la,d3lb,d3lc,d3ld,1)"))
-    End Sub
-
-    <Fact>
-    Public Sub DistanceBetweenPerpendicularSkewLines()
         TypeMatrix("d3ka=[1,0,0];d3kb=[0,0,0];d3kc=[3,1,2];d3kd=[3,0,2];")
         Assert.Equal({2.0}, Vals(TypeMatrix("d3ke=geometryline(d3ka,d3kb,d3kc,d3kd,3)")))
     End Sub
@@ -137,17 +148,7 @@ Public Class Dispatch3Tests
         TypeMatrix("plot3d(d3vx,d3vy,d3vz)")
         Assert.True(Opened("FormPlot3D"))
         '曲线颜色的像素数
-        Dim count = Function() OnUi(Function()
-                                        Dim p3 = Application.OpenForms.OfType(Of FormPlot3D).First
-                                        Dim b As New Drawing.Bitmap(p3.PictureBox_3D.Image)
-                                        Dim n As Integer = 0
-                                        For x As Integer = 0 To b.Width - 1
-                                            For y As Integer = 0 To b.Height - 1
-                                                If b.GetPixel(x, y).ToArgb = p3.DrawCurvePen(0).Color.ToArgb Then n += 1
-                                            Next
-                                        Next
-                                        Return n
-                                    End Function)
+        Dim count = Function() Pixels3D(Function(p3, c) c.ToArgb = p3.DrawCurvePen(0).Color.ToArgb)
         Dim shown As Integer = count()
         OnUi(Function()
                  Dim p3 = Application.OpenForms.OfType(Of FormPlot3D).First
@@ -168,17 +169,7 @@ Public Class Dispatch3Tests
         TypeMatrix("plot3d(d3cx,d3cy,d3cw,4)")
         Assert.True(Opened("FormPlot3D"))
         '等高线的像素数: 线色为(255-k,50,k)
-        Dim count = Function() OnUi(Function()
-                                        Dim b As New Drawing.Bitmap(Application.OpenForms.OfType(Of FormPlot3D).First.PictureBox_3D.Image)
-                                        Dim n As Integer = 0
-                                        For x As Integer = 0 To b.Width - 1
-                                            For y As Integer = 0 To b.Height - 1
-                                                Dim c = b.GetPixel(x, y)
-                                                If c.G = 50 AndAlso CInt(c.R) + c.B = 255 AndAlso c.B Mod 51 = 0 Then n += 1
-                                            Next
-                                        Next
-                                        Return n
-                                    End Function)
+        Dim count = Function() Pixels3D(Function(p3, c) c.G = 50 AndAlso CInt(c.R) + c.B = 255 AndAlso c.B Mod 51 = 0)
         Dim down As Integer = count()
         CloseForms(Function(w) TypeOf w Is FormPlot3D)
         'z=x与z=4-x的等高线互为镜像
