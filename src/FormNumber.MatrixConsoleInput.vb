@@ -39,9 +39,9 @@ Partial Public Class FormNumber
                 If j = 0 Then
                     Str2 = RegReplace(RichTextBox_math1.Text, "//.*", "")
                     ' Offset of the line break before the last line, so the search below looks
-                    ' only in the earlier lines.
+                    ' only in the earlier lines; there are none when the console holds one line.
                     i = Str2.Length - Str1.Length
-                    j = InStrRev(Str2, "[", i)
+                    If i > 0 Then j = InStrRev(Str2, "[", i)
                     If j <> 0 Then
                         ' The statement starts after the last ";" or line break before the "[", so
                         ' a name such as "a=" written ahead of the bracket runs together with

@@ -7,6 +7,8 @@ Public Class SlipTests
         TypeMatrix("sam=[1 2", True)
         Assert.StartsWith("sam =", TypeMatrix("3 4]", True))
         Assert.Equal(New Double(,) {{1, 2}, {3, 4}}, ValueOf("sam"))
+        ' a "]" with no "[" on a console of one line has no earlier lines to search
+        TypeMatrix("sam]")
         ' a user function file, run as the start-up argument's file is, with one statement a line
         Dim dir As String = OnUi(Function() Calculator().ApplicationDirectoryName) & "DefineFunction\Matrix\"
         IO.Directory.CreateDirectory(dir)
