@@ -319,8 +319,9 @@ Partial Public Class FormNumber
 loop1:
         '处理第7个参数
         '-----------------------------------------------------------------------
-        If Type_ = 0 Then
-            If var3 = "" Then
+        ' 线性样条(type 1)是WF的1阶, 即核 r
+        If Type_ = 0 Or Type_ = 1 Then
+            If var3 = "" Or Type_ = 1 Then
                 n = 0
             Else
                 var3 = GetSymMatrix(var3)
@@ -591,8 +592,8 @@ loop1:
                 n = n + 1
             Next j
         Next i
-        '计算WF方法下的插值
-        If Type_ = 0 Then
+        '计算WF方法下的插值; 线性样条(type 1)是其中的1阶, 即核 r
+        If Type_ = 0 Or Type_ = 1 Then
             If n0 = "" Then
                 j = 8
             Else
@@ -609,7 +610,7 @@ loop1:
                 End Try
             End If
 
-            If var2 = "" Then
+            If var2 = "" Or Type_ = 1 Then
                 n = 0
             Else
                 var2 = GetSymMatrix(var2)

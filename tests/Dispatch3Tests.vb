@@ -67,6 +67,15 @@ Public Class Dispatch3Tests
     End Sub
 
     <Fact>
+    Public Sub ScatteredDataTakeTheLinearSpline()
+        ' type 1, the linear spline, reproduces a plane and the chords of y = x^2
+        TypeMatrix("d3x0=[0,1,0,1,0.5];d3y0=[0,0,1,1,0.5];d3f0=[0,1,1,2,1];d3qx=[0.25,0.75];d3qy=[0.25,0.5];")
+        Assert.Equal({0.5, 1.25}, Vals(TypeMatrix("d3f=interpolation2d(d3x0,d3y0,d3f0,d3qx,d3qy,,,,,1)")))
+        TypeMatrix("d3mx=[0;1;2];d3my=[0;1;4];d3mq=[0.5;1.5];")
+        Assert.Equal({0.5, 2.5}, Vals(TypeMatrix("d3h=interpolationmultivariable(d3mx,d3my,d3mq,,,,,1)")))
+    End Sub
+
+    <Fact>
     Public Sub CentroidOfTheUnitSquare()
         TypeMatrix("d3px=[0,1,1,0];d3py=[0,0,1,1];")
         Assert.Equal({0.5, 0.5}, Vals(TypeMatrix("d3c=polycentroid(d3px,d3py)")))
